@@ -1,0 +1,32 @@
+using Grasshopper.Kernel;
+using Grasshopper.Kernel.Parameters;
+using AllaTo.Properties;
+using AllaTo.Tools;
+
+namespace AllaTo.Components
+{
+    public class ModifySingleRebarComponent : CreateSingleRebarComponent
+    {
+        public ModifySingleRebarComponent() : base(ParamInfos.ModifySingleRebarComponent)
+        {
+            // The delete-on-empty option is hidden because this component only changes existing
+            // bars.
+            DeleteIfInputIsEmptyVisible = false;
+        }
+
+        protected override void RegisterInputParams(GH_Component.GH_InputParamManager pManager)
+        {
+            RegisterModelObjectInputParam(pManager, ParamInfos.TeklaSingleRebar, GH_ParamAccess.list, typeof(Tekla.Structures.Model.SingleRebar));
+            base.RegisterInputParams(pManager);
+        }
+
+        protected override void RegisterOutputParams(GH_Component.GH_OutputParamManager pManager)
+        {
+            base.RegisterOutputParams(pManager);
+        }
+
+        public override GH_Exposure Exposure => GH_Exposure.primary;
+
+        protected override System.Drawing.Bitmap Icon => Resources.ModifySingleBar;
+    }
+}

@@ -1,0 +1,43 @@
+Imports System
+Imports System.Drawing
+Imports Grasshopper.Kernel
+Imports Grasshopper.Kernel.Types
+
+Namespace ComplexComponents
+  ''' <summary>
+  ''' Hidden legacy function, kept so that saved files which reference this GUID still load. The
+  ''' GUID must stay unchanged.
+  ''' </summary>
+  Public Class Component_ACos_OBSOLETE
+    Inherits AbstractComplexFunction
+
+    Public Sub New()
+      MyBase.New("反余弦", "ACos", "Compute the arc-cosine of a complex angle.", "复数", "三角学")
+    End Sub
+
+    Protected Overrides Function PerformOperation(x As Complex) As Complex
+      ' Unlike the real arc-cosine, the complex arc-cosine is also defined outside [-1, 1], for
+      ' example at x = 2.
+      Return x.ACos()
+    End Function
+
+    Public Overrides ReadOnly Property Exposure As GH_Exposure
+      Get
+        Return GH_Exposure.hidden
+      End Get
+    End Property
+
+    Protected Overrides ReadOnly Property Icon As Bitmap
+      Get
+        Return Nothing
+      End Get
+    End Property
+
+    Public Overrides ReadOnly Property ComponentGuid As Guid
+      Get
+        Return New Guid("{8640C519-9BF6-4e9a-A108-75F9D89B2C58}")
+      End Get
+    End Property
+
+  End Class
+End Namespace
