@@ -1,0 +1,224 @@
+// The host's part, on the stand-in SDK: load the part libraries, place components, feed them
+// text as a panel would, wire them, click their menus, copy them through an archive, draw them,
+// and print what each solution gives.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using GH_IO.Serialization;
+using Grasshopper;
+using Grasshopper.Kernel;
+using Grasshopper.Kernel.Parameters;
+
+namespace Host
+{
+    public class HostSession
+    {
+        public static readonly string[] PartAssemblies =
+        {
+            "CurveComponents", "FieldComponents", "AllaTo", "IOComponents",
+            "MathComponents", "TriangulationComponents", "VectorComponents", "XformComponents",
+        };
+
+        static bool _loaded;
+
+        public GH_Document Document { get; } = new GH_Document();
+        public Dictionary<string, IGH_DocumentObject> Objects { get; } = new Dictionary<string, IGH_DocumentObject>();
+        readonly Dictionary<IGH_Param, Param_String> _panels = new Dictionary<IGH_Param, Param_String>();
+        readonly TextWriter _out;
+
+        public HostSession(TextWriter output) { _out = output; LoadLibraries(); }
+
+        /// <summary>Loads each part assembly found beside the host, runs its loading hooks and registers its object classes.</summary>
+        public static void LoadLibraries()
+        {
+            if (_loaded) return;
+            _loaded = true;
+            foreach (var name in PartAssemblies)
+            {
+                Type[] types;
+                try { types = Assembly.Load(name).GetTypes(); }
+                catch (FileNotFoundException) { continue; }
+                var proceed = types.Where(t => typeof(GH_AssemblyPriority).IsAssignableFrom(t) && !t.IsAbstract)
+                    .All(t => ((GH_AssemblyPriority)Activator.CreateInstance(t)).PriorityLoad() == GH_LoadingInstruction.Proceed);
+                if (!proceed) continue;
+                foreach (var t in types.Where(t => typeof(GH_AssemblyInfo).IsAssignableFrom(t) && !t.IsAbstract))
+                    Instances.ComponentServer.Libraries.Add((GH_AssemblyInfo)Activator.CreateInstance(t));
+                Instances.ComponentServer.ObjectTypes.AddRange(types.Where(t => t.IsPublic && !t.IsAbstract
+                    && typeof(IGH_DocumentObject).IsAssignableFrom(t) && t.GetConstructor(Type.EmptyTypes) != null));
+            }
+        }
+
+        public static void List(TextWriter o)
+        {
+            LoadLibraries();
+            foreach (var lib in Instances.ComponentServer.Libraries)
+                o.WriteLine($"library {lib.GetType().Assembly.GetName().Name}: {lib.Name} {lib.Version} [{lib.Id}] by {lib.AuthorName} - {lib.Description}");
+            foreach (var group in Instances.ComponentServer.ObjectTypes.GroupBy(t => t.Assembly.GetName().Name))
+            {
+                o.WriteLine($"assembly {group.Key}: {group.Count()} objects");
+                foreach (var t in group)
+                {
+                    var obj = (IGH_DocumentObject)Activator.CreateInstance(t);
+                    o.WriteLine($"  {t.FullName} | {obj.Name} | {obj.NickName} | {obj.Category} | {obj.SubCategory} | {obj.Exposure}{(obj.Obsolete ? " | obsolete" : "")}");
+                }
+            }
+        }
+
+        /// <summary>Runs a script: one command a line, '#' starts a comment.</summary>
+        public void Run(TextReader script)
+        {
+            string line;
+            while ((line = script.ReadLine()) != null)
+            {
+                line = line.Trim();
+                if (line.Length == 0 || line.StartsWith("#")) continue;
+                _out.WriteLine("> " + line);
+                try { Execute(line); }
+                catch (Exception e) when (!(e is OutOfMemoryException)) { _out.WriteLine("! " + e.GetType().Name + ": " + e.Message); }
+            }
+        }
+
+        public void Execute(string line)
+        {
+            var words = line.Split(new[] { ' ' }, 3, StringSplitOptions.RemoveEmptyEntries);
+            string Arg(int i) => i < words.Length ? words[i] : throw new ArgumentException("missing argument in: " + line);
+            switch (words[0])
+            {
+                case "place": Place(Arg(1), Arg(2)); break;
+                case "set": Set(Arg(1), words.Length > 2 ? words[2] : string.Empty); break;
+                case "wire": Wire(Arg(2), Arg(1)); break;
+                case "answer": Rhino.UI.FileDialogBase.NextAnswer = Arg(1) + (words.Length > 2 ? " " + words[2] : ""); break;
+                case "menu": Menu(Arg(1), Arg(2)); break;
+                case "copy": Copy(Arg(1), Arg(2)); break;
+                case "insert": Insert(Arg(1), Arg(2)); break;
+                case "draw": Draw(Arg(1)); return;
+                default: throw new ArgumentException("unknown command " + words[0]);
+            }
+            Document.NewSolution(false);
+            Print();
+        }
+
+        public IGH_DocumentObject Place(string id, string className)
+        {
+            var obj = Instances.ComponentServer.EmitObject(className) ?? throw new ArgumentException("no object class " + className);
+            Objects[id] = obj;
+            Document.AddObject(obj, false);
+            return obj;
+        }
+
+        /// <summary>Finds "id.param" (by index, nickname or name) among a component's inputs or outputs.</summary>
+        public IGH_Param Param(string reference, bool output)
+        {
+            var parts = reference.Split(new[] { '.' }, 2);
+            var obj = Objects[parts[0]];
+            if (obj is IGH_Param floating) return floating;
+            var list = output ? ((IGH_Component)obj).Params.Output : ((IGH_Component)obj).Params.Input;
+            if (parts.Length == 1) return list[0];
+            return int.TryParse(parts[1], out var i) ? list[i]
+                : list.FirstOrDefault(p => p.NickName == parts[1]) ?? list.First(p => p.Name == parts[1]);
+        }
+
+        /// <summary>Gives an input the text of a panel wired to it: items split by '|'.</summary>
+        public void Set(string input, string text)
+        {
+            var param = Param(input, false);
+            if (!_panels.TryGetValue(param, out var panel))
+            {
+                _panels[param] = panel = new Param_String();
+                Document.AddObject(panel, false);
+                param.AddSource(panel);
+            }
+            panel.SetPersistentData(text.Split('|').Select(s => (object)s.Trim()).ToArray());
+            panel.ExpireSolution(false);
+        }
+
+        public void Wire(string input, string output)
+        {
+            var target = Param(input, false);
+            target.AddSource(Param(output, true));
+            target.ExpireSolution(false);
+        }
+
+        /// <summary>Clicks a context-menu item; submenu items are written "item > sub item".</summary>
+        public void Menu(string id, string path)
+        {
+            var menu = new ToolStripDropDown();
+            Objects[id].AppendMenuItems(menu);
+            ToolStripItemCollection items = menu.Items;
+            ToolStripMenuItem found = null;
+            foreach (var step in path.Split('>').Select(s => s.Trim()))
+            {
+                found = items.OfType<ToolStripMenuItem>().FirstOrDefault(i => i.Text == step || i.Text.Replace("&", "") == step)
+                    ?? throw new ArgumentException("no menu item " + step);
+                items = found.DropDownItems;
+            }
+            found.PerformClick();
+        }
+
+        /// <summary>Adds an input or output to a variable-parameter component, as the canvas's zoomable interface does.</summary>
+        public void Insert(string id, string side)
+        {
+            var c = (IGH_Component)Objects[id];
+            var v = (IGH_VariableParameterComponent)c;
+            var s = side == "output" ? GH_ParameterSide.Output : GH_ParameterSide.Input;
+            var index = (s == GH_ParameterSide.Input ? c.Params.Input : c.Params.Output).Count;
+            if (!v.CanInsertParameter(s, index)) throw new InvalidOperationException($"{id} takes no new {side}");
+            var p = v.CreateParameter(s, index);
+            if (s == GH_ParameterSide.Input) c.Params.RegisterInputParam(p, index); else c.Params.RegisterOutputParam(p, index);
+            v.VariableParameterMaintenance();
+            c.Params.OnParametersChanged();
+            c.ExpireSolution(false);
+        }
+
+        /// <summary>Writes an object to an archive file and reads it into a new instance, as save and open do.</summary>
+        public IGH_DocumentObject Copy(string newId, string id)
+        {
+            var file = Path.Combine(Path.GetTempPath(), "host-copy-" + Guid.NewGuid() + ".ghx");
+            var archive = new GH_Archive();
+            Objects[id].Write(archive.GetRootNode.CreateChunk("Object"));
+            archive.WriteToFile(file, true, false);
+            var read = new GH_Archive();
+            read.ReadFromFile(file);
+            File.Delete(file);
+            var copy = (IGH_DocumentObject)Activator.CreateInstance(Objects[id].GetType());
+            copy.Read(read.RootNode.FindChunk("Object"));
+            Objects[newId] = copy;
+            Document.AddObject(copy, false);
+            return copy;
+        }
+
+        public void Draw(string id)
+        {
+            var args = new GH_PreviewArgs(new Rhino.Display.DisplayPipeline(_out));
+            var obj = (IGH_PreviewObject)Objects[id];
+            obj.DrawViewportWires(args);
+            obj.DrawViewportMeshes(args);
+        }
+
+        public void Print()
+        {
+            foreach (var kv in Objects)
+            {
+                var c = kv.Value as IGH_Component;
+                var a = (IGH_ActiveObject)kv.Value;
+                _out.WriteLine($"[{kv.Key}] {kv.Value.GetType().Name}{(c?.Message != null ? " (" + c.Message + ")" : "")}");
+                foreach (var level in new[] { GH_RuntimeMessageLevel.Error, GH_RuntimeMessageLevel.Warning, GH_RuntimeMessageLevel.Remark })
+                    foreach (var m in a.RuntimeMessages(level)) _out.WriteLine($"  {level}: {m}");
+                var outputs = c != null ? c.Params.Output : new List<IGH_Param> { (IGH_Param)kv.Value };
+                foreach (var p in outputs)
+                {
+                    _out.WriteLine($"  out {p.NickName}:");
+                    foreach (var path in p.VolatileData.Paths)
+                    {
+                        var branch = p.VolatileData.get_Branch(path);
+                        _out.WriteLine($"    {path} ({branch.Count})");
+                        foreach (var item in branch) _out.WriteLine("      " + (item?.ToString() ?? "<null>"));
+                    }
+                }
+            }
+        }
+    }
+}

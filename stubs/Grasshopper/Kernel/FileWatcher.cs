@@ -1,0 +1,36 @@
+// Stand-in for the host SDK's file watcher: calls back when a watched file changes on disk.
+using System;
+using System.IO;
+
+namespace Grasshopper.Kernel
+{
+    [Flags]
+    public enum GH_FileWatcherEvents { Changed = 1, Created = 2, Deleted = 4, Renamed = 8, All = 15 }
+
+    public partial class GH_FileWatcher : IDisposable
+    {
+        public delegate void FileChangedSimple(GH_FileWatcher sender, string filename, WatcherChangeTypes change);
+
+        readonly FileSystemWatcher _watcher;
+        readonly FileChangedSimple _callback;
+
+        GH_FileWatcher(string path, GH_FileWatcherEvents events, FileChangedSimple callback)
+        {
+            _callback = callback;
+            _watcher = new FileSystemWatcher(Path.GetDirectoryName(Path.GetFullPath(path)), Path.GetFileName(path));
+            FileSystemEventHandler handler = (s, e) => _callback(this, e.FullPath, e.ChangeType);
+            if (events.HasFlag(GH_FileWatcherEvents.Changed)) _watcher.Changed += handler;
+            if (events.HasFlag(GH_FileWatcherEvents.Created)) _watcher.Created += handler;
+            if (events.HasFlag(GH_FileWatcherEvents.Deleted)) _watcher.Deleted += handler;
+            if (events.HasFlag(GH_FileWatcherEvents.Renamed)) _watcher.Renamed += (s, e) => _callback(this, e.FullPath, e.ChangeType);
+        }
+
+        public static GH_FileWatcher CreateFileWatcher(string path, GH_FileWatcherEvents events, FileChangedSimple callback) =>
+            new GH_FileWatcher(path, events, callback);
+
+        public bool Active { get => _watcher.EnableRaisingEvents; set => _watcher.EnableRaisingEvents = value; }
+        /// <summary>The host marshals callbacks to its UI thread; the stand-in has none and keeps the setting only.</summary>
+        public bool InvokeOnDefaultThread { get; set; }
+        public void Dispose() => _watcher.Dispose();
+    }
+}
