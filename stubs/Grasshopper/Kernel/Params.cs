@@ -71,11 +71,13 @@ namespace Grasshopper.Kernel
             if (_sources.Contains(source)) return;
             _sources.Add(source);
             source.Recipients.Add(this);
+            m_owner?.Params.OnSourcesChanged(this);
         }
         public void RemoveSource(IGH_Param source)
         {
             _sources.Remove(source);
             source.Recipients.Remove(this);
+            m_owner?.Params.OnSourcesChanged(this);
         }
         public void RemoveAllSources()
         {
