@@ -142,7 +142,7 @@ namespace Host
             target.ExpireSolution(false);
         }
 
-        /// <summary>Clicks a context-menu item; submenu items are written "item > sub item".</summary>
+        /// <summary>Clicks a context-menu item; submenu items are written "item > sub item"; "item > text" types into the item's text box.</summary>
         public void Menu(string id, string path)
         {
             var menu = new ToolStripDropDown();
@@ -151,6 +151,9 @@ namespace Host
             ToolStripMenuItem found = null;
             foreach (var step in path.Split('>').Select(s => s.Trim()))
             {
+                // A step below an item that holds a text box is typed into the box.
+                var box = items.OfType<ToolStripTextBox>().FirstOrDefault();
+                if (box != null) { box.Text = step; return; }
                 found = items.OfType<ToolStripMenuItem>().FirstOrDefault(i => i.Text == step || i.Text.Replace("&", "") == step)
                     ?? throw new ArgumentException("no menu item " + step);
                 items = found.DropDownItems;
@@ -162,6 +165,13 @@ namespace Host
         public void Insert(string id, string side)
         {
             var c = (IGH_Component)Objects[id];
+            if (c is IGH_VarParamComponent old)
+            {
+                // The older generation adds through the canvas's parameter manager.
+                var manager = new Grasshopper.GUI.GH_VariableParameterManager(old, side == "output" ? GH_VarParamSide.Output : GH_VarParamSide.Input);
+                if (!manager.AddParameter()) throw new InvalidOperationException($"{id} takes no new {side}");
+                return;
+            }
             var v = (IGH_VariableParameterComponent)c;
             var s = side == "output" ? GH_ParameterSide.Output : GH_ParameterSide.Input;
             var index = (s == GH_ParameterSide.Input ? c.Params.Input : c.Params.Output).Count;

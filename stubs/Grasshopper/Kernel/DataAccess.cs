@@ -121,7 +121,8 @@ namespace Grasshopper.Kernel
             var branch = Branch(Inputs[index]);
             if (branch == null || branch.Count == 0) return false;
             foreach (IGH_Goo goo in branch)
-                if (Convert(Inputs[index], goo, out T value)) list.Add(value);
+                if (goo == null) list.Add(default(T));
+                else if (Convert(Inputs[index], goo, out T value)) list.Add(value);
             return true;
         }
         public bool GetDataList<T>(string name, List<T> list) => GetDataList(Input(name), list);
