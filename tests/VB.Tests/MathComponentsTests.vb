@@ -229,4 +229,128 @@ Public Class MathComponentsTests
         Assert.Empty(r.Out("r2", 0))
     End Sub
 #End Region
+
+#Region "Sets"
+    <Fact>
+    Public Sub UnionIntersectionDifferences()
+        Dim r = Run("place u Component_SetUnion", "set u.0 1 | 2", "set u.1 2 | 3",
+                    "place i Component_SetIntersection", "set i.0 1 | 2 | 3", "set i.1 2 | 3 | 4", "insert i input", "set i.2 9 | 2 | 3",
+                    "place d Component_SetDifference", "set d.0 1 | 2 | 3", "set d.1 2",
+                    "place x Component_SetSymmetricDifference", "set x.0 1 | 2", "set x.1 2 | 3",
+                    "place m Component_SetTripleMajority", "set m.0 a | b", "set m.1 b | c", "set m.2 c | d | a",
+                    "place io Component_SetIntersection_OBSOLETE", "set io.0 1 | 2 | 3", "set io.1 3 | 2 | 2")
+        Assert.Equal({"1", "2", "3"}, r.Out("u", 0))
+        Assert.Equal({"2", "3"}, r.Out("i", 0))
+        Assert.Equal({"1", "3"}, r.Out("d", 0))
+        Assert.Equal({"1", "3"}, r.Out("x", 0))
+        Assert.Equal({"b", "c", "a"}, r.Out("m", 0))
+        Assert.Equal({"3", "2", "2"}, r.Out("io", 0))
+        ' Numbers from a number output and the same numbers typed as text are one member.
+        r.Do("place k Component_SortList", "set k.0 2 | 1", "wire k.0 u.1", "insert u input", "set u.2 3")
+        Assert.Equal({"1", "2", "3"}, r.Out("u", 0))
+    End Sub
+
+    <Fact>
+    Public Sub SubsetDisjointAndProduct()
+        Dim r = Run("place s Component_IsSubset", "set s.0 1 | 2 | 3", "set s.1 3 | 1",
+                    "place j Component_IsDisjoint", "set j.0 1 | 2", "set j.1 3 | 4",
+                    "place p Component_SetCarthesianProduct", "set p.0 a | b", "set p.1 1 | 2")
+        Assert.Equal({"True"}, r.Out("s", 0))
+        Assert.Equal({"True"}, r.Out("j", 0))
+        Assert.Equal({"{0;0}=a,1", "{0;1}=b,2"}, Branches(r, "p", 0))
+        r.Do("set s.1 4", "set j.1 2", "set p.1 1")
+        Assert.Equal({"False"}, r.Out("s", 0))
+        Assert.Equal({"False"}, r.Out("j", 0))
+        Assert.Contains("A和B必须具有相同的基数", Errors(r, "p"))
+    End Sub
+
+    <Fact>
+    Public Sub MembersSearchReplaceAndConsecutive()
+        Dim r = Run("place n Component_FindNearest", "set n.0 4.2", "set n.1 1 | 5 | 9",
+                    "place k Component_KeyMemberSearch", "set k.0 x | y | z", "set k.1 1 | 2 | 3", "set k.2 y",
+                    "place mi Component_SetMemberIndex", "set mi.0 a | b | a", "set mi.1 a",
+                    "place rc Component_RemoveConsecutive", "set rc.0 a | a | b | b | a", "set rc.1 true",
+                    "place rs Component_ReplaceSetMembers", "set rs.0 a | b | a | c", "set rs.1 a", "set rs.2 X")
+        Assert.Equal({"5"}, r.Out("n", 0))
+        Assert.Equal({"1"}, r.Out("n", 1))
+        Assert.Equal({"2"}, r.Out("k", 0))
+        Assert.Equal({"0", "2"}, r.Out("mi", 0))
+        Assert.Equal({"2"}, r.Out("mi", 1))
+        Assert.Equal({"a", "b"}, r.Out("rc", 0))
+        Assert.Equal({"3"}, r.Out("rc", 1))
+        Assert.Equal({"X", "b", "X", "c"}, r.Out("rs", 0))
+        r.Do("set n.0 abd", "set n.1 abc | xyz", "set k.2 q", "set rc.1 false", "set rs.2 X | Y")
+        Assert.Equal({"abc"}, r.Out("n", 0))
+        Assert.Contains("搜索的键[q]未被找", r.Messages("k", GH_RuntimeMessageLevel.Remark))
+        Assert.Equal({"a", "b", "a"}, r.Out("rc", 0))
+        Assert.Contains("你必须提供等量的F和R项", Warnings(r, "rs"))
+        r.Do("set k.1 1")
+        Assert.Contains("你必须提供等量的键值和值", Warnings(r, "k"))
+    End Sub
+#End Region
+
+#Region "Text"
+    <Fact>
+    Public Sub JoinSplitLengthAndChars()
+        Dim r = Run("place j Component_TextJoin", "set j.0 a | b | c", "set j.1 -",
+                    "place s Component_TextSplit", "set s.0 a,b;c", "set s.1 ,;",
+                    "place l Component_TextLength", "set l.0 hello",
+                    "place ch Component_TextToChars", "set ch.0 Ab",
+                    "place t Component_TextTrim", "set t.0 ""  x  """, "set t.2 false",
+                    "place f Component_Fragment", "set f.0 abcdef", "set f.1 2", "set f.2 3")
+        Assert.Equal({"a-b-c"}, r.Out("j", 0))
+        Assert.Equal({"a", "b", "c"}, r.Out("s", 0))
+        Assert.Equal({"5"}, r.Out("l", 0))
+        Assert.Equal({"A", "b"}, r.Out("ch", 0))
+        Assert.Equal({"65", "98"}, r.Out("ch", 1))
+        Assert.Equal({"cde"}, r.Out("f", 0))
+        r.Do("set f.1 -1")
+        Assert.Contains("起始索引必须等于或大于零", Errors(r, "f"))
+        r.Do("set f.1 9")
+        Assert.Contains("开始索引超出文本结尾", Warnings(r, "f"))
+    End Sub
+
+    <Fact>
+    Public Sub CasingFormatAndConcatenate()
+        Dim r = Run("place c Component_Casing", "set c.0 Straße i", "set c.1 tr-TR",
+                    "place co Component_Casing_OBSOLETE", "set co.0 aB",
+                    "place f Component_FormatText", "set f.0 {0:0.00} and {1}", "place k Component_SortList", "set k.0 3.14159", "wire k.0 f.2", "set f.3 x",
+                    "place fo Component_FormatString_OBSOLETE", "set fo.0 {1}{0}", "set fo.1 a", "set fo.2 b",
+                    "place cc Component_Concatenate", "set cc.0 a", "set cc.1 b", "menu cc 分隔符(&S) > +",
+                    "place c2 Component_Concatenate_OBSOLETE", "set c2.0 a", "set c2.1 b")
+        Assert.Equal({"STRAßE İ"}, r.Out("c", 0))
+        Assert.Equal({"AB"}, r.Out("co", 0))
+        Assert.Equal({"ab"}, r.Out("co", 1))
+        Assert.Equal({"3.14 and x"}, r.Out("f", 0))
+        Assert.Equal({"ba"}, r.Out("fo", 0))
+        Assert.Equal({"a+b"}, r.Out("cc", 0))
+        Assert.Equal({"ab"}, r.Out("c2", 0))
+        r.Do("copy cc2 cc", "set cc2.0 x", "set cc2.1 y", "set f.1 de-DE", "set f.0 {5}")
+        Assert.Equal({"x+y"}, r.Out("cc2", 0))
+        Assert.NotEmpty(Errors(r, "f"))
+    End Sub
+
+    <Fact>
+    Public Sub ReplaceSortMatchAndDistance()
+        Dim r = Run("place rt Component_ReplaceText", "set rt.0 aaaa", "set rt.1 aa", "set rt.2 a",
+                    "place so Component_SortString", "set so.0 b | a | C", "set so.1 2 | 1 | 3",
+                    "place s2 Component_SortString_OBSOLETE", "set s2.0 b | a", "set s2.1 2 | 1",
+                    "place m Component_TextMatch", "set m.0 Hello", "set m.1 H*o", "set m.2 ^h",
+                    "place d Component_TextDistance", "set d.0 kitten", "set d.1 sitting")
+        Assert.Equal({"aa"}, r.Out("rt", 0))
+        Assert.Equal({"a", "b", "C"}, r.Out("so", 0))
+        Assert.Equal({"1", "2", "3"}, r.Out("so", 1))
+        Assert.Equal({"a", "b"}, r.Out("s2", 0))
+        Assert.Equal({"False"}, r.Out("m", 0))
+        Assert.Equal({"3"}, r.Out("d", 0))
+        r.Do("menu rt 递归", "set m.3 false", "set d.1 KITTEN", "set so.1 1")
+        Assert.Equal({"a"}, r.Out("rt", 0))
+        Assert.Equal({"True"}, r.Out("m", 0))
+        Assert.Equal({"6"}, r.Out("d", 0))
+        Assert.Contains("你必须提供相同量的键值和值", Errors(r, "so"))
+        r.Do("copy rt2 rt", "set rt2.0 bbbb", "set rt2.1 bb", "set rt2.2 b", "set d.2 false")
+        Assert.Equal({"b"}, r.Out("rt2", 0))
+        Assert.Equal({"0"}, r.Out("d", 0))
+    End Sub
+#End Region
 End Class

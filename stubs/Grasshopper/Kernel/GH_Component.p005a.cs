@@ -137,6 +137,10 @@ namespace Grasshopper.Kernel
         internal void OnSourcesChanged(IGH_Param p) => ParameterSourcesChanged?.Invoke(this, Args(p, GH_ObjectEventType.Sources));
         internal void OnParameterChanged(IGH_Param p, GH_ObjectEventType type) => ParameterChanged?.Invoke(this, Args(p, type));
 
+        /// <summary>The first nickname made of the given characters that is not in the list of used ones.</summary>
+        public static string InventUniqueNickname(string characters, IList<string> existing) =>
+            InventUniqueNickname(characters, existing.Select(n => (IGH_Param)new Parameters.Param_GenericObject { NickName = n }));
+
         /// <summary>A record of the outputs and their recipients, to reconnect after the outputs change.</summary>
         public partial interface IGH_SyncObject { }
         sealed class SyncObject : IGH_SyncObject

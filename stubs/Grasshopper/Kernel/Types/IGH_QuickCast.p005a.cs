@@ -111,8 +111,11 @@ namespace Grasshopper.Kernel.Types
         }
 
         /// <summary>The type two values are compared in: the wider number type, a point for points and vectors, else text.</summary>
-        static GH_QuickCastType Common(GH_QuickCastType a, GH_QuickCastType b)
+        static GH_QuickCastType Common(IGH_QuickCast x, IGH_QuickCast y)
         {
+            GH_QuickCastType a = x.QC_Type(), b = y.QC_Type();
+            // Text that reads as a number is compared as a number.
+            if ((a == GH_QuickCastType.text || b == GH_QuickCastType.text) && IsNumber(x) && IsNumber(y)) return GH_QuickCastType.num;
             if (a == b) return a;
             bool Numeric(GH_QuickCastType t) => t <= GH_QuickCastType.num || t == GH_QuickCastType.complex;
             if (Numeric(a) && Numeric(b)) return (GH_QuickCastType)Math.Max((int)a, (int)b);
@@ -120,10 +123,16 @@ namespace Grasshopper.Kernel.Types
             return GH_QuickCastType.text;
         }
 
+        static bool IsNumber(IGH_QuickCast x)
+        {
+            var t = x.QC_Type();
+            return t <= GH_QuickCastType.num || (t == GH_QuickCastType.text && GH_Format.ParseDouble(x.QC_Text(), out _));
+        }
+
         internal static int Compare(IGH_QuickCast a, IGH_QuickCast b)
         {
             if (b == null) return 1;
-            switch (Common(a.QC_Type(), b.QC_Type()))
+            switch (Common(a, b))
             {
                 case GH_QuickCastType.@bool: return a.QC_Bool().CompareTo(b.QC_Bool());
                 case GH_QuickCastType.@int: return a.QC_Int().CompareTo(b.QC_Int());
@@ -143,7 +152,7 @@ namespace Grasshopper.Kernel.Types
 
         internal static double Distance(IGH_QuickCast a, IGH_QuickCast b)
         {
-            switch (Common(a.QC_Type(), b.QC_Type()))
+            switch (Common(a, b))
             {
                 case GH_QuickCastType.@bool:
                 case GH_QuickCastType.@int:
