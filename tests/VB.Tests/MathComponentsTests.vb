@@ -353,4 +353,145 @@ Public Class MathComponentsTests
         Assert.Equal({"0"}, r.Out("d", 0))
     End Sub
 #End Region
+
+#Region "Domains"
+    <Fact>
+    Public Sub ConstructDivideAndDeconstructDomains()
+        Dim r = Run("place c Component_ConstructDomain", "set c.0 2", "set c.1 5",
+                    "place d Component_DivideInterval", "set d.0 0 To 10", "set d.1 2",
+                    "place dd Component_DeconstructDomain", "wire c.0 dd.0",
+                    "place inc Component_Includes", "set inc.0 7", "wire c.0 inc.1",
+                    "place f Component_FindDomain", "wire d.0 f.0", "set f.1 7",
+                    "place rm Component_RemapNumbers", "set rm.0 7", "wire c.0 rm.1", "set rm.2 0 To 1",
+                    "place cons Component_MakeConsecutiveDomains", "set cons.0 1 | 2 | 3",
+                    "place b Component_NumericBounds", "set b.0 4 | -1 | 2")
+        Assert.Equal({"2 To 5"}, r.Out("c", 0))
+        Assert.Equal({"0 To 5", "5 To 10"}, r.Out("d", 0))
+        Assert.Equal({"2", "5"}, {r.Out("dd", 0)(0), r.Out("dd", 1)(0)})
+        Assert.Equal({"False", "2"}, {r.Out("inc", 0)(0), r.Out("inc", 1)(0)})
+        Assert.Equal({"1", "1"}, {r.Out("f", 0)(0), r.Out("f", 1)(0)})
+        Assert.Equal({"1.666666667", "1"}, {r.Out("rm", 0)(0), r.Out("rm", 1)(0)})
+        Assert.Equal({"1 To 3", "3 To 6"}, r.Out("cons", 0))
+        Assert.Equal({"-1 To 4"}, r.Out("b", 0))
+        r.Do("set f.1 20", "set cons.1 false", "set f.2 true")
+        Assert.Equal({"-1", "1"}, {r.Out("f", 0)(0), r.Out("f", 1)(0)})
+        Assert.Equal({"1 To 2", "2 To 3"}, r.Out("cons", 0))
+        r.Do("set d.0 ten")
+        Assert.NotEmpty(Errors(r, "d"))
+        Assert.Empty(r.Out("d", 0))
+    End Sub
+
+    <Fact>
+    Public Sub TwoDimensionalDomains()
+        Dim r = Run("place c Component_Construct2DInterval", "set c.0 0 To 2", "set c.1 0 To 4",
+                    "place cn Component_Construct2DInterval_Numeric", "set cn.1 3",
+                    "place dv Component_Divide2DInterval", "wire c.0 dv.0", "set dv.1 2", "set dv.2 1",
+                    "place dc Component_Deconstruct2DInterval", "wire cn.0 dc.0",
+                    "place dn Component_Deconstruct2DInterval_Numeric", "wire c.0 dn.0",
+                    "place b Component_NumericBounds2D", "set b.0 {1,5,0} | {3,-2,0}")
+        Assert.Equal({"0 To 2, 0 To 4"}, r.Out("c", 0))
+        Assert.Equal({"0 To 3, 0 To 1"}, r.Out("cn", 0))
+        Assert.Equal({"0 To 1, 0 To 4", "1 To 2, 0 To 4"}, r.Out("dv", 0))
+        Assert.Equal({"0 To 3", "0 To 1"}, {r.Out("dc", 0)(0), r.Out("dc", 1)(0)})
+        Assert.Equal({"0", "2", "0", "4"}, Enumerable.Range(0, 4).Select(Function(i) r.Out("dn", i)(0)).ToArray())
+        Assert.Equal({"1 To 3, -2 To 5"}, r.Out("b", 0))
+    End Sub
+
+    <Fact>
+    Public Sub ObsoleteRemapsAndUpgrade()
+        Dim r = Run("place o Component_RemapNumbers_OBSOLETE", "set o.0 2 | 4 | 6", "set o.2 0 To 1",
+                    "place o2 Component_RemapNumbers_OBSOLETE_AS_WELL", "set o2.0 5", "set o2.1 0 To 10", "set o2.2 0 To 2")
+        Assert.Equal({"0", "0.5", "1"}, r.Out("o", 0))
+        Assert.Equal({"1"}, r.Out("o2", 0))
+        Dim up = DirectCast(New MathComponents.DomainComponents.RemapNumberUpgrader().Upgrade(r("o2"), r.Host.Document), IGH_Component)
+        r.Host.Objects("o2") = up
+        r.Do("set o2.0 20")
+        Assert.Equal({"4"}, r.Out("o2", 0))
+        Assert.Equal({"2"}, r.Out("o2", 1))
+    End Sub
+#End Region
+
+#Region "Logic, merge and time"
+    <Fact>
+    Public Sub BooleanGates()
+        Dim r = Run("place na Component_NandGate", "set na.0 true", "set na.1 true",
+                    "place no Component_NorGate", "set no.0 false", "set no.1 false",
+                    "place x Component_XnorGate", "set x.0 true", "set x.1 false",
+                    "place v Component_BooleanMajorityVote", "set v.0 true", "set v.1 false", "set v.2 true")
+        Assert.Equal({"False", "True", "False", "True"}, {r.Out("na", 0)(0), r.Out("no", 0)(0), r.Out("x", 0)(0), r.Out("v", 0)(0)})
+        r.Do("set na.1 false", "set no.1 true", "set x.1 true", "set v.2 false")
+        Assert.Equal({"True", "False", "True", "False"}, {r.Out("na", 0)(0), r.Out("no", 0)(0), r.Out("x", 0)(0), r.Out("v", 0)(0)})
+    End Sub
+
+    <Fact>
+    Public Sub MergeAndEntwineTrees()
+        Dim r = Run("place m Component_MergeVariable", "set m.0 a | b", "set m.1 c",
+                    "place m2 Component_Merge2", "set m2.0 a", "set m2.1 b",
+                    "place m3 Component_Merge3", "set m3.2 z",
+                    "place mn Component_MergeN", "insert mn input", "set mn.2 c", "set mn.0 a",
+                    "place e Component_Entwine", "set e.0 a", "set e.2 b | c")
+        Assert.Equal(3, r("m").Params.Input.Count)
+        Assert.Equal({"a", "b", "c"}, r.Out("m", 0))
+        Assert.Equal({"a", "b"}, r.Out("m2", 0))
+        Assert.Equal({"z"}, r.Out("m3", 0))
+        Assert.Equal({"a", "c"}, r.Out("mn", 0))
+        Assert.Equal("2", r("mn").Params.Input(2).NickName)
+        Assert.Equal({"{0;0}=a", "{0;1}=", "{0;2}=b,c"}, Branches(r, "e", 0))
+        r.Do("menu e 摊平输入(&F)")
+        Assert.Equal({"{0;0}=a", "{2;0}=b,c"}, Branches(r, "e", 0))
+        r.Do("copy e2 e", "set e2.1 q")
+        Assert.Equal({"{1;0}=q"}, Branches(r, "e2", 0))
+    End Sub
+
+    <Fact>
+    Public Sub CreateAndDeconstructDates()
+        Dim r = Run("place c Component_CreateDate", "set c.0 2020", "set c.1 2", "set c.2 29", "set c.3 10", "set c.4 30", "set c.5 15",
+                    "place d Component_DeconstructDate", "wire c.0 d.0",
+                    "place t Component_CreateTime", "set t.0 1", "set t.1 30", "set t.2 0",
+                    "place st Component_CreateSmoothTime", "set st.0 0", "set st.1 1.5", "set st.2 0", "set st.3 0",
+                    "place cd Component_CombineDateTime", "wire c.0 cd.0", "wire t.0 cd.1")
+        Assert.Equal({"2020-02-29 10:30:15"}, r.Out("c", 0))
+        Assert.Equal({"2020", "2", "29", "10", "30", "15"}, Enumerable.Range(0, 6).Select(Function(i) r.Out("d", i)(0)).ToArray())
+        Assert.Equal({"01:30:00"}, r.Out("t", 0))
+        Assert.Equal({"01:30:00"}, r.Out("st", 0))
+        Assert.Equal({"2020-02-29 01:30:00"}, r.Out("cd", 0))
+        r.Do("set c.0 2019")
+        Assert.Contains("2019不是一个闰年。", Errors(r, "c"))
+        r.Do("set c.1 4", "set c.2 31")
+        Assert.Contains("4月份没有31天", Errors(r, "c"))
+        r.Do("set c.1 13")
+        Assert.Contains("月份数必须在1到12之间", Errors(r, "c"))
+        r.Do("set t.0 -2")
+        Assert.Contains("时分秒的全局数值必须添加到一个正的时间", Errors(r, "t"))
+    End Sub
+
+    <Fact>
+    Public Sub InterpolateAndRangeOfTimes()
+        Dim r = Run("place a Component_CreateTime", "set a.0 1", "set a.1 0", "set a.2 0",
+                    "place b Component_CreateTime", "set b.0 3", "set b.1 0", "set b.2 0",
+                    "place i Component_InterpolateDate", "wire a.0 i.0", "wire b.0 i.1", "set i.2 0.25",
+                    "place g Component_DateRange", "wire a.0 g.0", "wire b.0 g.1", "set g.2 3",
+                    "place c Component_CreateDate", "set c.0 2020", "set c.1 1", "set c.2 1",
+                    "place n Component_InterpolateDate", "wire c.0 n.0", "wire b.0 n.1", "set n.2 0.5")
+        Assert.Equal({"01:30:00"}, r.Out("i", 0))
+        Assert.Equal({"01:00:00", "02:00:00", "03:00:00"}, r.Out("g", 0))
+        Assert.Contains("插值要求A和B都是纯粹的时间", Errors(r, "n"))
+        r.Do("set g.2 1")
+        Assert.Contains("总数必须至少为2", Errors(r, "g"))
+    End Sub
+
+    <Fact>
+    Public Sub ExoticCalendarsAndCalendarObject()
+        Dim r = Run("place x Component_CreateDateExotic", "set x.0 5780", "set x.1 6", "set x.2 4", "menu x 希伯来历(&H)")
+        Assert.Equal({"2020-02-29"}, r.Out("x", 0))
+        r.Do("copy x2 x", "set x2.0 5780", "set x2.1 6", "set x2.2 4")
+        Assert.Equal({"2020-02-29"}, r.Out("x2", 0))
+        r.Do("menu x 公历(&G)", "set x.1 13")
+        Assert.NotEmpty(Errors(r, "x"))
+        r.Do("place cal CalendarObject")
+        DirectCast(r.Host.Objects("cal"), IGH_InitCodeAware).SetInitCode("2021-03-04")
+        r.Do("copy cal2 cal")
+        Assert.Equal("2021-03-04", DirectCast(r.Host.Objects("cal2"), IGH_Param).VolatileData.AllData(False).Single().ToString())
+    End Sub
+#End Region
 End Class
