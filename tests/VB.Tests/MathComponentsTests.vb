@@ -494,4 +494,70 @@ Public Class MathComponentsTests
         Assert.Equal("2021-03-04", DirectCast(r.Host.Objects("cal2"), IGH_Param).VolatileData.AllData(False).Single().ToString())
     End Sub
 #End Region
+
+#Region "Hidden components, upgrades and init codes"
+    <Fact>
+    Public Sub ObsoleteListComponentsStillRun()
+        Dim r = Run("place s Component_BooleanDataSplit_OBSOLETE", "set s.0 a | b", "set s.1 true",
+                    "place s2 Component_BooleanDataSplit_OBSOLETE_AS_WELL", "set s2.0 a | b", "set s2.1 true | false",
+                    "place ci Component_CullIndex_OBSOLETE", "set ci.0 a | b | c", "set ci.1 0",
+                    "place dup Component_DuplicateData_OBSOLETE", "set dup.0 a | b", "set dup.1 2",
+                    "place nu Component_IsNullOrInvalid_OBSOLETE", "set nu.0 a",
+                    "place l1 Component_ListItem_OBSOLETE", "set l1.0 a | b | c", "set l1.1 1",
+                    "place l2 Component_ListItem_OBSOLETE_ASWELL", "set l2.0 a | b | c", "set l2.1 -1",
+                    "place so Component_SortList_OBSOLETE", "set so.0 2 | 1", "set so.1 b | a",
+                    "place s3 Component_SortList_OBSOLETE2", "set s3.0 2 | 1", "set s3.1 b | a", "insert s3 input", "set s3.2 y | x",
+                    "place w Component_Weave_OBSOLETE", "set w.0 0 | 1", "set w.1 a | b", "set w.2 1", "menu w 插入空值(&I)")
+        Assert.Equal({"a", "b"}, r.Out("s", 1))
+        Assert.Equal({"a", Nothing}, r.Out("s2", 0))
+        Assert.Equal({Nothing, "b"}, r.Out("s2", 1))
+        Assert.Equal({"b", "c"}, r.Out("ci", 0))
+        Assert.Equal({"a", "b", "a", "b"}, r.Out("dup", 0))
+        Assert.Equal({"False"}, r.Out("nu", 0))
+        Assert.Equal({"b"}, r.Out("l1", 0))
+        Assert.Contains("提供的索引太小，无可能的解", Warnings(r, "l2"))
+        Assert.Equal({"a", "b"}, r.Out("so", 1))
+        Assert.Equal({"x", "y"}, r.Out("s3", 2))
+        Assert.Equal({"a", "1", "b", Nothing}, r.Out("w", 0))
+        r.Do("set dup.1 -1", "set l2.2 true")
+        Assert.Contains("Cannot make a negative number of copies.", Warnings(r, "dup"))
+        Assert.Equal({"c"}, r.Out("l2", 0))
+    End Sub
+
+    <Fact>
+    Public Sub UpgradersSwapInTheNewComponents()
+        Dim r = Run("place nu Component_IsNullOrInvalid_OBSOLETE", "set nu.0 a",
+                    "place w Component_Weave_OBSOLETE", "set w.0 0 | 1", "set w.1 a", "set w.2 b",
+                    "place l Component_ListItem_OBSOLETE_ASWELL", "set l.0 a | b", "set l.1 1",
+                    "place s Component_SortList_OBSOLETE", "set s.0 2 | 1", "set s.1 b | a")
+        Dim upgrades As IGH_UpgradeObject() = {New Upgrade_NullInvalidComponent(), New Upgrade_WeaveComponent(), New Upgrader_ListItem(), New Upgrade_SortList()}
+        Dim ids = {"nu", "w", "l", "s"}
+        For i = 0 To ids.Length - 1
+            Assert.Equal(upgrades(i).UpgradeFrom, r(ids(i)).ComponentGuid)
+            Dim swapped = DirectCast(upgrades(i).Upgrade(r(ids(i)), r.Host.Document), IGH_Component)
+            Assert.Equal(upgrades(i).UpgradeTo, swapped.ComponentGuid)
+            r.Host.Objects(ids(i)) = swapped
+        Next
+        r.Do("set nu.0 b")
+        Assert.Equal({"False", "False", ""}, {r.Out("nu", 0)(0), r.Out("nu", 1)(0), r.Out("nu", 2)(0)})
+        Assert.Equal({"a", "b"}, r.Out("w", 0))
+        Assert.Equal({"b"}, r.Out("l", 0))
+        Assert.Equal({"1", "2"}, r.Out("s", 0))
+        Assert.Equal(New Upgrade_SortList().UpgradeTo, New Upgrade_SortList2().UpgradeTo)
+    End Sub
+
+    <Fact>
+    Public Sub InitCodesAndNowMenus()
+        Dim r = Run("place sh Component_ShiftList", "set sh.0 a | b | c",
+                    "place cc Component_Concatenate", "set cc.0 a",
+                    "place t Component_CreateTime", "place c Component_CreateDate")
+        DirectCast(r("sh"), IGH_InitCodeAware).SetInitCode("2")
+        DirectCast(r("cc"), IGH_InitCodeAware).SetInitCode("b")
+        r.Do("menu t 设为当前时间(&S)", "menu c 设为当前日期(&S)")
+        Assert.Equal({"c", "a", "b"}, r.Out("sh", 0))
+        Assert.Equal({"ab"}, r.Out("cc", 0))
+        Assert.Equal(Date.Now.ToString("yyyy-MM-dd"), r.Out("c", 0)(0).Substring(0, 10))
+        Assert.Equal(Date.Now.Hour, Integer.Parse(r.Out("t", 0)(0).Substring(0, 2)))
+    End Sub
+#End Region
 End Class
