@@ -13,6 +13,12 @@ namespace Grasshopper.Kernel
         readonly List<KeyValuePair<int, GH_ScheduleDelegate>> _scheduled = new List<KeyValuePair<int, GH_ScheduleDelegate>>();
 
         public delegate void GH_ScheduleDelegate(GH_Document doc);
+        public delegate void SolutionStartEventHandler(object sender, GH_SolutionEventArgs e);
+        public delegate void SolutionEndEventHandler(object sender, GH_SolutionEventArgs e);
+        public event SolutionStartEventHandler SolutionStart;
+        public event SolutionEndEventHandler SolutionEnd;
+        /// <summary>There is no keyboard to watch here: a solution is never cancelled by Escape.</summary>
+        public static bool IsEscapeKeyDown() => false;
 
         public bool Enabled { get; set; } = true;
         public List<IGH_DocumentObject> Objects => _objects;
@@ -24,13 +30,14 @@ namespace Grasshopper.Kernel
             if (obj.Attributes == null) obj.CreateAttributes();
             if (obj is GH_DocumentObject d) d.m_document = this;
             _objects.Add(obj);
+            (obj as GH_DocumentObject)?.AddedToDocument(this);
             if (update) NewSolution(false);
             return true;
         }
 
         public void RemoveObject(IGH_DocumentObject obj, bool update)
         {
-            _objects.Remove(obj);
+            if (_objects.Remove(obj)) (obj as GH_DocumentObject)?.RemovedFromDocument(this);
             if (update) NewSolution(false);
         }
 
@@ -55,7 +62,9 @@ namespace Grasshopper.Kernel
             if (expireAllObjects)
                 foreach (var a in _objects.OfType<GH_ActiveObject>()) a.Expired = true;
             if (!Enabled) return;
+            SolutionStart?.Invoke(this, new GH_SolutionEventArgs(this));
             foreach (var obj in _objects.ToList()) Solve(obj);
+            SolutionEnd?.Invoke(this, new GH_SolutionEventArgs(this));
             RunScheduled();
         }
 
@@ -69,6 +78,9 @@ namespace Grasshopper.Kernel
             if (a.Locked) return;
             a.CollectData();
             a.ComputeData();
+            var phase = a.RuntimeMessageLevel == GH_RuntimeMessageLevel.Error ? GH_SolutionPhase.Failed : GH_SolutionPhase.Computed;
+            a.Phase = phase;
+            foreach (var p in Outputs(obj).OfType<GH_ActiveObject>()) p.Phase = phase;
         }
 
         /// <summary>Asks for a solution after a delay; the stand-in runs callbacks as soon as the current solution ends.</summary>
@@ -85,6 +97,12 @@ namespace Grasshopper.Kernel
             foreach (var s in due) s.Value(this);
             if (_objects.OfType<GH_ActiveObject>().Any(o => o.Expired)) NewSolution(false);
         }
+    }
+
+    public partial class GH_SolutionEventArgs : EventArgs
+    {
+        public GH_SolutionEventArgs(GH_Document document) { Document = document; }
+        public GH_Document Document { get; }
     }
 
     public enum GH_LibraryLicense { unset, free, opensource, commercial, developer, supplied, other }

@@ -40,10 +40,12 @@ namespace Grasshopper.Kernel
         public GH_InstanceDescription(IGH_InstanceDescription other)
             : this(other.Name, other.NickName, other.Description, other.Category, other.SubCategory) { }
         public string Name { get; set; }
-        public string NickName { get; set; }
+        string _nickName;
+        public string NickName { get => _nickName; set { if (_nickName == value) return; _nickName = value; OnNickNameChanged(); } }
         public string Description { get; set; }
         public string Category { get; set; }
         public string SubCategory { get; set; }
+        protected virtual void OnNickNameChanged() { }
     }
 
     public partial interface IGH_DocumentObject : IGH_InstanceDescription

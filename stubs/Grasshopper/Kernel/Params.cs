@@ -49,7 +49,7 @@ namespace Grasshopper.Kernel
 
         public GH_ParamAccess Access { get; set; }
         public bool Optional { get; set; }
-        public GH_ParamKind Kind => m_owner == null ? GH_ParamKind.floating
+        public virtual GH_ParamKind Kind => m_owner == null ? GH_ParamKind.floating
             : m_owner.Params.Input.Contains(this) ? GH_ParamKind.input : GH_ParamKind.output;
         public Type Type => typeof(T);
         public virtual string TypeName => typeof(T).Name;
@@ -72,11 +72,13 @@ namespace Grasshopper.Kernel
             if (_sources.Contains(source)) return;
             _sources.Add(source);
             source.Recipients.Add(this);
+            m_owner?.Params.OnParamChanged(this, GH_ObjectEventType.Sources);
         }
         public void RemoveSource(IGH_Param source)
         {
-            _sources.Remove(source);
+            if (!_sources.Remove(source)) return;
             source.Recipients.Remove(this);
+            m_owner?.Params.OnParamChanged(this, GH_ObjectEventType.Sources);
         }
         public void RemoveAllSources()
         {
@@ -100,9 +102,8 @@ namespace Grasshopper.Kernel
                 goo = data as T ?? GH_Convert.ToGoo(data) as T;
                 return goo != null;
             }
-            if (typeof(T).IsAbstract || typeof(T).GetConstructor(Type.EmptyTypes) == null) return false;
-            var fresh = (T)Activator.CreateInstance(typeof(T));
-            if (!fresh.CastFrom(data)) return false;
+            var fresh = InstantiateT();
+            if (fresh == null || !fresh.CastFrom(data)) return false;
             goo = fresh;
             return true;
         }
@@ -125,10 +126,15 @@ namespace Grasshopper.Kernel
         public override void CollectData()
         {
             m_data.Clear();
-            if (_sources.Count == 0) { CollectVolatileData_Custom(); OnVolatileDataCollected(); return; }
-            CollectVolatileData_FromSources();
+            if (_sources.Count == 0) CollectVolatileData_Custom(); else CollectVolatileData_FromSources();
+            if (DataMapping == GH_DataMapping.Flatten) m_data.Flatten();
+            if (DataMapping == GH_DataMapping.Graft) m_data.Graft(false);
             OnVolatileDataCollected();
         }
+
+        /// <summary>A fresh item of this parameter's type, for casts; null when the type can't be made.</summary>
+        protected virtual T InstantiateT() =>
+            typeof(T).IsAbstract || typeof(T).GetConstructor(Type.EmptyTypes) == null ? null : (T)Activator.CreateInstance(typeof(T));
 
         protected virtual void CollectVolatileData_Custom() { }
         protected virtual void OnVolatileDataCollected() { }
