@@ -76,6 +76,8 @@ namespace GH_IO.Serialization
         public string Name { get; }
         public int Index { get; }
         public int ItemCount => _items.Count;
+        /// <summary>The items stored without an index, by name.</summary>
+        public IEnumerable<KeyValuePair<string, object>> Items => _items.Where(kv => kv.Key.Item2 == -1).Select(kv => new KeyValuePair<string, object>(kv.Key.Item1, kv.Value));
         public int ChunkCount => _chunks.Count;
         public string ArchiveLocation { get => _location ?? _parent?.ArchiveLocation; set => _location = value; }
 

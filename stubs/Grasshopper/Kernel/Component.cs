@@ -145,6 +145,7 @@ namespace Grasshopper.Kernel
             writer.SetInt32("OutputCount", Params.Output.Count);
             for (int i = 0; i < Params.Input.Count; i++) Params.Input[i].Write(writer.CreateChunk("param_input", i));
             for (int i = 0; i < Params.Output.Count; i++) Params.Output[i].Write(writer.CreateChunk("param_output", i));
+            WriteValues(writer);
             return true;
         }
 
@@ -160,6 +161,7 @@ namespace Grasshopper.Kernel
             }
             for (int i = 0; i < Params.Input.Count; i++) { var c = reader.FindChunk("param_input", i); if (c != null) Params.Input[i].Read(c); }
             for (int i = 0; i < Params.Output.Count; i++) { var c = reader.FindChunk("param_output", i); if (c != null) Params.Output[i].Read(c); }
+            ReadValues(reader);
             return true;
         }
 
@@ -204,44 +206,44 @@ namespace Grasshopper.Kernel
 
             public int AddGenericParameter(string name, string nickname, string description, GH_ParamAccess access) =>
                 Add(new Param_GenericObject(), name, nickname, description, access, new object[0]);
-            public int AddTextParameter(string name, string nickname, string description, GH_ParamAccess access) =>
+            public int AddTextParameter(string name, string nickname, string description, GH_ParamAccess access = GH_ParamAccess.item) =>
                 Add(new Param_String(), name, nickname, description, access, new object[0]);
-            public int AddTextParameter(string name, string nickname, string description, GH_ParamAccess access, string @default) =>
-                Add(new Param_String(), name, nickname, description, access, new object[] { @default });
-            public int AddNumberParameter(string name, string nickname, string description, GH_ParamAccess access) =>
+            public int AddTextParameter(string name, string nickname, string description, GH_ParamAccess access, string defaultValue) =>
+                Add(new Param_String(), name, nickname, description, access, new object[] { defaultValue });
+            public int AddNumberParameter(string name, string nickname, string description, GH_ParamAccess access = GH_ParamAccess.item) =>
                 Add(new Param_Number(), name, nickname, description, access, new object[0]);
-            public int AddNumberParameter(string name, string nickname, string description, GH_ParamAccess access, double @default) =>
-                Add(new Param_Number(), name, nickname, description, access, new object[] { @default });
-            public int AddIntegerParameter(string name, string nickname, string description, GH_ParamAccess access) =>
+            public int AddNumberParameter(string name, string nickname, string description, GH_ParamAccess access, double defaultValue) =>
+                Add(new Param_Number(), name, nickname, description, access, new object[] { defaultValue });
+            public int AddIntegerParameter(string name, string nickname, string description, GH_ParamAccess access = GH_ParamAccess.item) =>
                 Add(new Param_Integer(), name, nickname, description, access, new object[0]);
-            public int AddIntegerParameter(string name, string nickname, string description, GH_ParamAccess access, int @default) =>
-                Add(new Param_Integer(), name, nickname, description, access, new object[] { @default });
+            public int AddIntegerParameter(string name, string nickname, string description, GH_ParamAccess access, int defaultValue) =>
+                Add(new Param_Integer(), name, nickname, description, access, new object[] { defaultValue });
             public int AddBooleanParameter(string name, string nickname, string description, GH_ParamAccess access) =>
                 Add(new Param_Boolean(), name, nickname, description, access, new object[0]);
-            public int AddBooleanParameter(string name, string nickname, string description, GH_ParamAccess access, bool @default) =>
-                Add(new Param_Boolean(), name, nickname, description, access, new object[] { @default });
+            public int AddBooleanParameter(string name, string nickname, string description, GH_ParamAccess access, bool defaultValue) =>
+                Add(new Param_Boolean(), name, nickname, description, access, new object[] { defaultValue });
             public int AddPointParameter(string name, string nickname, string description, GH_ParamAccess access) =>
                 Add(new Param_Point(), name, nickname, description, access, new object[0]);
-            public int AddPointParameter(string name, string nickname, string description, GH_ParamAccess access, Point3d @default) =>
-                Add(new Param_Point(), name, nickname, description, access, new object[] { @default });
+            public int AddPointParameter(string name, string nickname, string description, GH_ParamAccess access, Point3d defaultValue) =>
+                Add(new Param_Point(), name, nickname, description, access, new object[] { defaultValue });
             public int AddVectorParameter(string name, string nickname, string description, GH_ParamAccess access) =>
                 Add(new Param_Vector(), name, nickname, description, access, new object[0]);
-            public int AddVectorParameter(string name, string nickname, string description, GH_ParamAccess access, Vector3d @default) =>
-                Add(new Param_Vector(), name, nickname, description, access, new object[] { @default });
+            public int AddVectorParameter(string name, string nickname, string description, GH_ParamAccess access, Vector3d defaultValue) =>
+                Add(new Param_Vector(), name, nickname, description, access, new object[] { defaultValue });
             public int AddLineParameter(string name, string nickname, string description, GH_ParamAccess access) =>
                 Add(new Param_Line(), name, nickname, description, access, new object[0]);
             public int AddPlaneParameter(string name, string nickname, string description, GH_ParamAccess access) =>
                 Add(new Param_Plane(), name, nickname, description, access, new object[0]);
-            public int AddPlaneParameter(string name, string nickname, string description, GH_ParamAccess access, Plane @default) =>
-                Add(new Param_Plane(), name, nickname, description, access, new object[] { @default });
+            public int AddPlaneParameter(string name, string nickname, string description, GH_ParamAccess access, Plane defaultValue) =>
+                Add(new Param_Plane(), name, nickname, description, access, new object[] { defaultValue });
             public int AddIntervalParameter(string name, string nickname, string description, GH_ParamAccess access) =>
                 Add(new Param_Interval(), name, nickname, description, access, new object[0]);
-            public int AddIntervalParameter(string name, string nickname, string description, GH_ParamAccess access, Interval @default) =>
-                Add(new Param_Interval(), name, nickname, description, access, new object[] { @default });
+            public int AddIntervalParameter(string name, string nickname, string description, GH_ParamAccess access, Interval defaultValue) =>
+                Add(new Param_Interval(), name, nickname, description, access, new object[] { defaultValue });
             public int AddColourParameter(string name, string nickname, string description, GH_ParamAccess access) =>
                 Add(new Param_Colour(), name, nickname, description, access, new object[0]);
-            public int AddColourParameter(string name, string nickname, string description, GH_ParamAccess access, Color @default) =>
-                Add(new Param_Colour(), name, nickname, description, access, new object[] { @default });
+            public int AddColourParameter(string name, string nickname, string description, GH_ParamAccess access, Color defaultValue) =>
+                Add(new Param_Colour(), name, nickname, description, access, new object[] { defaultValue });
 
             public void HideParameter(int index) { if (List[index] is IGH_PreviewObject p) p.Hidden = true; }
         }

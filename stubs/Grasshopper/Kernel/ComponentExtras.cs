@@ -149,3 +149,43 @@ namespace Grasshopper.Kernel
         }
     }
 }
+
+namespace Grasshopper.Kernel
+{
+    /// <summary>The component's table of named settings, kept in its archive; a change calls ValuesChanged.</summary>
+    public abstract partial class GH_Component
+    {
+        readonly Dictionary<string, object> _values = new Dictionary<string, object>();
+        protected virtual void ValuesChanged() { }
+        protected bool GetValue(string name, bool @default) => _values.TryGetValue(name, out var v) ? (bool)v : @default;
+        protected int GetValue(string name, int @default) => _values.TryGetValue(name, out var v) ? (int)v : @default;
+        protected double GetValue(string name, double @default) => _values.TryGetValue(name, out var v) ? (double)v : @default;
+        protected string GetValue(string name, string @default) => _values.TryGetValue(name, out var v) ? (string)v : @default;
+        protected void SetValue(string name, bool value) => Set(name, value);
+        protected void SetValue(string name, int value) => Set(name, value);
+        protected void SetValue(string name, double value) => Set(name, value);
+        protected void SetValue(string name, string value) => Set(name, value);
+        void Set(string name, object value) { _values[name] = value; ValuesChanged(); }
+
+        void WriteValues(GH_IO.Serialization.GH_IWriter writer)
+        {
+            if (_values.Count == 0) return;
+            var chunk = writer.CreateChunk("ValueTable");
+            foreach (var kv in _values)
+                switch (kv.Value)
+                {
+                    case bool b: chunk.SetBoolean(kv.Key, b); break;
+                    case int i: chunk.SetInt32(kv.Key, i); break;
+                    case double d: chunk.SetDouble(kv.Key, d); break;
+                    case string s: chunk.SetString(kv.Key, s); break;
+                }
+        }
+
+        void ReadValues(GH_IO.Serialization.GH_IReader reader)
+        {
+            if (!(reader.FindChunk("ValueTable") is GH_IO.Serialization.GH_Chunk chunk)) return;
+            foreach (var kv in chunk.Items) _values[kv.Key] = kv.Value;
+            ValuesChanged();
+        }
+    }
+}
