@@ -51,7 +51,11 @@ namespace GH_IO
     }
 }
 
-namespace Grasshopper.Kernel.Undo.Actions { }
+namespace Grasshopper.Kernel.Undo.Actions
+{
+    /// <summary>Undo actions are kept by the host's undo server; the stand-in keeps only record names (see RecordUndoEvent).</summary>
+    internal static class UndoActions { }
+}
 
 namespace Grasshopper.Kernel.Types
 {
