@@ -20,6 +20,7 @@ namespace Grasshopper.Kernel.Data
         public int Length => _indices.Length;
         public int this[int i] => _indices[i];
 
+        public GH_Path PrependElement(int index) => new GH_Path(new[] { index }.Concat(_indices).ToArray());
         public GH_Path AppendElement(int index) => new GH_Path(_indices.Concat(new[] { index }).ToArray());
         public GH_Path CullElement() => _indices.Length > 1 ? new GH_Path(_indices.Take(_indices.Length - 1).ToArray()) : new GH_Path(this);
 
@@ -84,6 +85,7 @@ namespace Grasshopper.Kernel.Data
         IList IGH_Structure.get_Branch(GH_Path path) => get_Branch(path);
         IList IGH_Structure.get_Branch(int index) => get_Branch(index);
         public T get_DataItem(GH_Path path, int index) => _data[path][index];
+        public T get_FirstItem(bool skipNulls) => AllData(skipNulls).FirstOrDefault();
         public bool PathExists(GH_Path path) => _data.ContainsKey(path);
         public GH_Path get_Path(int index) => _data.Keys.ElementAt(index);
 
