@@ -88,7 +88,7 @@ namespace Grasshopper.Kernel
         }
 
         /// <summary>Undo records are kept by the document; the stand-in keeps only their names.</summary>
-        public void RecordUndoEvent(string name) => m_document?.UndoNames.Add(name);
+        public Guid RecordUndoEvent(string name) { m_document?.UndoNames.Add(name); return Guid.NewGuid(); }
 
         public virtual bool AppendMenuItems(ToolStripDropDown menu) => true;
 
