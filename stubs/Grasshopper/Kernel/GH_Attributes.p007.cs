@@ -5,10 +5,5 @@ namespace Grasshopper.Kernel
     {
         bool HasInputGrip { get; }
     }
-
-    public abstract partial class GH_Attributes<T>
-    {
-        /// <summary>Floating parameters and component inputs take wires; outputs and components don't.</summary>
-        public virtual bool HasInputGrip => Owner is IGH_Param p && p.Kind != GH_ParamKind.output;
-    }
 }
+
