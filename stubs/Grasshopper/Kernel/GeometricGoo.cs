@@ -174,12 +174,14 @@ namespace Grasshopper.Kernel.Types
             {
                 case GH_Plane g: m_value = g.Value; return true;
                 case Plane p: m_value = p; return true;
-                case Point3d o: m_value = new Plane(o, Vector3d.ZAxis); return true;
+                case Point3d o: m_value = Plane.WorldXY; m_value.Origin = o; return true;
             }
             // Text: an origin, or an origin and a normal ("0,0,0,0,0,1").
             var n = source is string s ? GH_Format.ParseNumbers(s) : null;
             if (n == null || (n.Length != 3 && n.Length != 6)) return false;
-            m_value = new Plane(new Point3d(n[0], n[1], n[2]), n.Length == 6 ? new Vector3d(n[3], n[4], n[5]) : Vector3d.ZAxis);
+            // An origin alone gives the world XY plane moved there.
+            if (n.Length == 3) { m_value = Plane.WorldXY; m_value.Origin = new Point3d(n[0], n[1], n[2]); }
+            else m_value = new Plane(new Point3d(n[0], n[1], n[2]), new Vector3d(n[3], n[4], n[5]));
             return true;
         }
         public override bool Write(GH_IWriter writer)
