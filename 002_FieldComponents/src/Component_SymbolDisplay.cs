@@ -159,7 +159,7 @@ namespace FieldComponents
                 // sense.
                 args.Display.DrawPoints(
                     kvp.Value,
-                    primDisplay.Style,
+                    (PointStyle)primDisplay.Style,
                     primDisplay.EdgeColour,
                     primDisplay.FillColour,
                     primDisplay.PrimaryRadius,
