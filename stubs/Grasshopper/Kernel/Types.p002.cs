@@ -55,7 +55,7 @@ namespace Grasshopper.Kernel.Types
             var n = source is GH_String s ? GH_Format.ParseNumbers(s.Value) : source is string t ? GH_Format.ParseNumbers(t) : null;
             if (n == null || n.Length != 6) return base.CastFrom(source);
             var a = new Point3d(n[0], n[1], n[2]);
-            m_value = new Rectangle3d(new Plane(a, Vector3d.ZAxis), a, new Point3d(n[3], n[4], n[5]));
+            m_value = new Rectangle3d(new Plane(a, Vector3d.XAxis, Vector3d.YAxis), a, new Point3d(n[3], n[4], n[5]));
             return true;
         }
     }
