@@ -134,6 +134,9 @@ namespace CSharp.Tests
             Assert.Equal(new[] { 9, 4, 9 }, new[] { mesh.Vertices.Count, mesh.Faces.Count, mesh.VertexColors.Count });
             Assert.Equal(Color.FromArgb(200, 175, 0).ToArgb(), mesh.VertexColors[4].ToArgb());
             Assert.NotEqual(mesh.VertexColors[4].ToArgb(), mesh.VertexColors[0].ToArgb());
+            // A vertex on the charge can't be evaluated and takes the lowest colour.
+            run.Do("set f.P 0,0,0");
+            Assert.Equal(Color.Black.ToArgb(), Item<GH_Mesh>(run, "s").Value.VertexColors[4].ToArgb());
             // A section wider than tall gets more cells across.
             run.Do("set s.S 0,0,0,4,1,0", "set s.N 100");
             Assert.Equal(new[] { 21 * 6 }, new[] { Item<GH_Mesh>(run, "s").Value.Vertices.Count });
