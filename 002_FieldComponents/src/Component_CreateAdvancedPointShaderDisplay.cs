@@ -45,56 +45,56 @@ namespace FieldComponents
               nickname: "X",
               description: "符号样式",
               access: GH_ParamAccess.item,
-              @default: 11);
+              defaultValue: 11);
 
             pManager.AddNumberParameter(
               name: "主尺寸",
               nickname: "S1",
               description: "符号尺寸",
               access: GH_ParamAccess.item,
-              @default: 20.0);
+              defaultValue: 20.0);
 
             pManager.AddNumberParameter(
               name: "次尺寸",
               nickname: "S2",
               description: "替代尺寸或偏移(取决于样式)。",
               access: GH_ParamAccess.item,
-              @default: 10.0);
+              defaultValue: 10.0);
 
             pManager.AddAngleParameter(
               name: "旋转",
               nickname: "R",
               description: "旋转角度",
               access: GH_ParamAccess.item,
-              @default: 0.0);
+              defaultValue: 0.0);
 
             pManager.AddColourParameter(
               name: "填充",
               nickname: "Cf",
               description: "填充色",
               access: GH_ParamAccess.item,
-              @default: System.Drawing.Color.YellowGreen);
+              defaultValue: System.Drawing.Color.YellowGreen);
 
             pManager.AddColourParameter(
               name: "边",
               nickname: "Ce",
               description: "边色彩",
               access: GH_ParamAccess.item,
-              @default: System.Drawing.Color.DarkGreen);
+              defaultValue: System.Drawing.Color.DarkGreen);
 
             pManager.AddNumberParameter(
               name: "宽度",
               nickname: "W",
               description: "边宽",
               access: GH_ParamAccess.item,
-              @default: 2.0);
+              defaultValue: 2.0);
 
             pManager.AddBooleanParameter(
               name: "调整",
               nickname: "A",
               description: "基于视图调整外观尺寸",
               access: GH_ParamAccess.item,
-              @default: false);
+              defaultValue: false);
 
             // Input 0 shares its style presets with the simple symbol component, so both offer the
             // same choice of values.

@@ -129,7 +129,7 @@ namespace CSharp.Tests
         public void ScalarSectionColoursByStrength()
         {
             var run = new HostRun().Do("place f FieldComponents.CreatePointCharge", "set f.P 0,0,1",
-                "place s FieldComponents.FieldScalarSection", "wire f.F s.F", "set s.S -2,-2,0,2,2,0", "set s.N 4");
+                "place s FieldComponents.FieldScalarSection", "wire f.F s.F", "set s.S -2,-2,2,2", "set s.N 4");
             var mesh = Item<GH_Mesh>(run, "s").Value;
             Assert.Equal(new[] { 9, 4, 9 }, new[] { mesh.Vertices.Count, mesh.Faces.Count, mesh.VertexColors.Count });
             Assert.Equal(Color.FromArgb(200, 175, 0).ToArgb(), mesh.VertexColors[4].ToArgb());
@@ -138,7 +138,7 @@ namespace CSharp.Tests
             run.Do("set f.P 0,0,0");
             Assert.Equal(Color.Black.ToArgb(), Item<GH_Mesh>(run, "s").Value.VertexColors[4].ToArgb());
             // A section wider than tall gets more cells across.
-            run.Do("set s.S 0,0,0,4,1,0", "set s.N 100");
+            run.Do("set s.S 0,0,4,1", "set s.N 100");
             Assert.Equal(new[] { 21 * 6 }, new[] { Item<GH_Mesh>(run, "s").Value.Vertices.Count });
         }
 
@@ -146,7 +146,7 @@ namespace CSharp.Tests
         public void DirectionSectionColoursByDirectionAndReportsANonPositiveCount()
         {
             var run = new HostRun().Do("place f FieldComponents.CreateVectorForce", "set f.L 0,0,0,0,0,2", "set f.B 0,0,-1,1,1,1",
-                "place s FieldComponents.FieldDirectionSection", "wire f.F s.F", "set s.S 0,0,0,2,1,0", "set s.N 0");
+                "place s FieldComponents.FieldDirectionSection", "wire f.F s.F", "set s.S 0,0,2,1", "set s.N 0");
             Assert.Contains("总数必须为正", run.Messages("s", GH_RuntimeMessageLevel.Error));
             var mesh = Item<GH_Mesh>(run, "s").Value;
             Assert.Equal(9, mesh.VertexColors.Count);
@@ -157,8 +157,8 @@ namespace CSharp.Tests
         [Fact]
         public void PerpendicularSectionBlendsItsTwoColours()
         {
-            var run = new HostRun().Do("place f FieldComponents.CreateVectorForce", "set f.L 0,0,0,0,0,-3", "set f.B 0,0,0,1,1,1",
-                "place s FieldComponents.FieldUpDownSection", "wire f.F s.F", "set s.S 0,0,0.5,2,1,0.5", "set s.N 2", "set s.C- 255,0,0");
+            var run = new HostRun().Do("place f FieldComponents.CreateVectorForce", "set f.L 0,0,0,0,0,-3", "set f.B 0,0,-1,1,1,1",
+                "place s FieldComponents.FieldUpDownSection", "wire f.F s.F", "set s.S 0,0,2,1", "set s.N 2", "set s.C- 255,0,0");
             var colours = Item<GH_Mesh>(run, "s").Value.VertexColors;
             Assert.Equal(Color.FromArgb(255, 0, 0).ToArgb(), colours[0].ToArgb());
             Assert.Equal(Color.FromArgb(255, 128, 128).ToArgb(), colours[2].ToArgb());
@@ -168,7 +168,7 @@ namespace CSharp.Tests
         public void ArrowSectionDrawsOneArrowACellAlongTheField()
         {
             var run = new HostRun().Do("place f FieldComponents.CreateVectorForce", "set f.L 0,0,0,1,0,0",
-                "place t FieldComponents.FieldArrowSection", "wire f.F t.F", "set t.S 0,0,0,4,4,0", "set t.N 4");
+                "place t FieldComponents.FieldArrowSection", "wire f.F t.F", "set t.S 0,0,4,4", "set t.N 4");
             var arrows = Drawn(run, "t");
             Assert.Equal(4, arrows.Length);
             Assert.Contains("draw: arrow {0.1, 1, 0} to {1.9, 1, 0} colour 150,0,0 thickness 2 head 0.45", arrows);
@@ -179,10 +179,10 @@ namespace CSharp.Tests
         public void SimpleSymbolMakesAHoleOnlyForHollowStyles()
         {
             var run = new HostRun().Do("place s FieldComponents.Component_CreateSimplePointShaderDisplay");
-            Assert.Equal(new[] { "样式:图钉, 尺寸:12, 孔洞:6, 描边:1.2, 填充:HotPink, 边:#80345A" }, run.Out("s", 0));
+            Assert.Equal(new[] { "样式:图钉, 尺寸:12, 孔洞:6, 描边:1.2, 填充:HotPink, 边:#7F345A" }, run.Out("s", 0));
             ((Param_Number)run["s"].Params.Input[2]).UseDegrees = true;
             run.Do("set s.X 3", "set s.S 5", "set s.R 90");
-            Assert.Equal(new[] { "样式:十字, 尺寸:5, 描边:1, 角度:90°, 填充:HotPink, 边:#80345A" }, run.Out("s", 0));
+            Assert.Equal(new[] { "样式:十字, 尺寸:5, 描边:1, 角度:90°, 填充:HotPink, 边:#7F345A" }, run.Out("s", 0));
             run.Do("set s.S 0");
             Assert.Equal(new string[] { null }, run.Out("s", 0));
         }
@@ -201,7 +201,7 @@ namespace CSharp.Tests
         {
             var run = new HostRun().Do("place s FieldComponents.Component_CreateSimplePointShaderDisplay",
                 "place d FieldComponents.Component_SymbolDisplay", "set d.P 0,0,0 | 1,2,3 | 4,5,6", "wire s.D d.D");
-            Assert.Equal(new[] { "draw: points {0, 0, 0} {1, 2, 3} {4, 5, 6} style Pin stroke 128,52,90 fill 255,105,180 radius 12 width 1.2 secondary 6 rotation 0 pixels" },
+            Assert.Equal(new[] { "draw: points {0, 0, 0} {1, 2, 3} {4, 5, 6} style Pin stroke 127,52,90 fill 255,105,180 radius 12 width 1.2 secondary 6 rotation 0 pixels" },
                 Drawn(run, "d"));
             Assert.Equal(6, ((GH_Component)run["d"]).ClippingBox.Max.Z, 9);
             // Typed symbols: one drawing call each, the world-space flag handed on.

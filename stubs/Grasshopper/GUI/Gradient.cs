@@ -22,7 +22,7 @@ namespace Grasshopper.GUI.Gradient
         public Color ColourAt(double t)
         {
             if (_grips.Count == 0) return Color.Black;
-            if (t <= _grips[0].Key) return _grips[0].Value;
+            if (!(t > _grips[0].Key)) return _grips[0].Value; // NaN too
             if (t >= _grips[_grips.Count - 1].Key) return _grips[_grips.Count - 1].Value;
             int i = _grips.FindIndex(g => g.Key > t);
             var a = _grips[i - 1]; var b = _grips[i];
