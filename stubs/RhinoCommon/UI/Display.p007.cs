@@ -39,8 +39,6 @@ namespace Rhino.Display
         public void DrawArrow(Line line, Color color) => Record($"arrow {line.From} to {line.To} colour {C(color)}");
         public void DrawArrow(Line line, Color color, double screenSize, double relativeSize) =>
             Record($"arrow {line.From} to {line.To} colour {C(color)} head screen {screenSize} relative {relativeSize}");
-        public void DrawLineArrow(Line line, Color color, int thickness, double arrowSize) =>
-            Record($"line arrow {line.From} to {line.To} colour {C(color)} thickness {thickness} head {arrowSize}");
         public void DrawCircle(Circle circle, Color color, int thickness) =>
             Record($"circle at {circle.Center} radius {circle.Radius} colour {C(color)} thickness {thickness}");
     }
