@@ -53,6 +53,16 @@ Public Class VectorComponentsTests
   End Sub
 
   <Fact>
+  Public Sub PointsArePulledToTheClosestGeometry()
+    Dim r = New HostRun().Do("place xy Component_XYPlane", "set xy.O 0,0,1", "place pt Component_ConstructPoint", "set pt.X 9",
+                             "place c Component_PullPoint", "set c.P 1,2,5", "wire xy.P c.G", "wire pt.Pt c.G")
+    Assert.Equal({"{1, 2, 1}"}, r.Out("c", 0))
+    Assert.Equal({"4"}, r.Out("c", 1))
+    r.Do("place o Component_PullPoint_OBSOLETE", "set o.P 1,2,5", "wire xy.P o.G", "wire pt.Pt o.G", "set o.C false")
+    Assert.Equal({"{1, 2, 1}", "{9, 0, 0}"}, r.Out("o", 0))
+  End Sub
+
+  <Fact>
   Public Sub PolarCylindricalOrientedAndBarycentricPoints()
     Assert.Equal({"{11, 2, 3}"}, Run("Component_PointOriented", "P=10,0,0", "U=1", "V=2", "W=3").Out("c", 0))
     Assert.Equal({"{0, 2, 1}"}, Run("Component_PointCylindrical", "A=1.5707963267949", "R=2", "E=1").Out("c", 0).Select(AddressOf Round).ToArray())
