@@ -153,7 +153,14 @@ namespace Host
             {
                 // A step below an item that holds a text box is typed into the box.
                 var box = items.OfType<ToolStripTextBox>().FirstOrDefault();
-                if (box != null) { box.Text = step; return; }
+                if (box != null)
+                {
+                    box.Text = step;
+                    // Typing ends with Enter: the box raises its key event as a keyboard would.
+                    typeof(ToolStripControlHost).GetMethod("OnKeyDown", BindingFlags.Instance | BindingFlags.NonPublic)
+                        .Invoke(box, new object[] { new KeyEventArgs(Keys.Enter) });
+                    return;
+                }
                 found = items.OfType<ToolStripMenuItem>().FirstOrDefault(i => i.Text == step || i.Text.Replace("&", "") == step)
                     ?? throw new ArgumentException("no menu item " + step);
                 items = found.DropDownItems;

@@ -266,7 +266,8 @@ Public Class MathComponentsTests
 
     <Fact>
     Public Sub MembersSearchReplaceAndConsecutive()
-        Dim r = Run("place n Component_FindNearest", "set n.0 4.2", "set n.1 1 | 5 | 9",
+        Dim r = Run("place ks Component_SortList", "set ks.0 9 | 1 | 5", "place kd Component_SortList", "set kd.0 4.2",
+                    "place n Component_FindNearest", "wire kd.0 n.0", "wire ks.0 n.1",
                     "place k Component_KeyMemberSearch", "set k.0 x | y | z", "set k.1 1 | 2 | 3", "set k.2 y",
                     "place mi Component_SetMemberIndex", "set mi.0 a | b | a", "set mi.1 a",
                     "place rc Component_RemoveConsecutive", "set rc.0 a | a | b | b | a", "set rc.1 true",
@@ -279,8 +280,8 @@ Public Class MathComponentsTests
         Assert.Equal({"a", "b"}, r.Out("rc", 0))
         Assert.Equal({"3"}, r.Out("rc", 1))
         Assert.Equal({"X", "b", "X", "c"}, r.Out("rs", 0))
-        r.Do("set n.0 abd", "set n.1 abc | xyz", "set k.2 q", "set rc.1 false", "set rs.2 X | Y")
-        Assert.Equal({"abc"}, r.Out("n", 0))
+        r.Do("place n2 Component_FindNearest", "set n2.0 abd", "set n2.1 xyz | abc", "set k.2 q", "set rc.1 false", "set rs.2 X | Y")
+        Assert.Equal({"abc"}, r.Out("n2", 0))
         Assert.Contains("搜索的键[q]未被找", r.Messages("k", GH_RuntimeMessageLevel.Remark))
         Assert.Equal({"a", "b", "a"}, r.Out("rc", 0))
         Assert.Contains("你必须提供等量的F和R项", Warnings(r, "rs"))
@@ -553,6 +554,8 @@ Public Class MathComponentsTests
                     "place t Component_CreateTime", "place c Component_CreateDate")
         DirectCast(r("sh"), IGH_InitCodeAware).SetInitCode("2")
         DirectCast(r("cc"), IGH_InitCodeAware).SetInitCode("b")
+        r("sh").ExpireSolution(False)
+        r("cc").ExpireSolution(False)
         r.Do("menu t 设为当前时间(&S)", "menu c 设为当前日期(&S)")
         Assert.Equal({"c", "a", "b"}, r.Out("sh", 0))
         Assert.Equal({"ab"}, r.Out("cc", 0))

@@ -1,33 +1,7 @@
-// Stand-in for the host SDK's GUI pieces used from component code: the menu text box, HTML help
-// tables, the shared canvas and the prudery setting.
+// Stand-in for the host SDK's GUI pieces used from component code: HTML help tables and the
+// prudery setting.
 using System;
 using System.Text;
-using System.Windows.Forms;
-
-namespace Grasshopper.GUI
-{
-    /// <summary>A text box in a context menu; each edit of its text calls the key handler.</summary>
-    public partial class GH_MenuTextBox : ToolStripTextBox
-    {
-        public delegate void KeyDownEventHandler(GH_MenuTextBox sender, KeyEventArgs e);
-        public delegate void TextChangedEventHandler(GH_MenuTextBox sender, string text);
-
-        public GH_MenuTextBox(ToolStripDropDown menu, string text, bool lockOnFocus)
-        {
-            Text = text ?? string.Empty;
-            menu.Items.Add(this);
-        }
-
-        internal void Hook(KeyDownEventHandler keyDown, TextChangedEventHandler textChanged)
-        {
-            base.TextChanged += (s, e) =>
-            {
-                keyDown?.Invoke(this, new KeyEventArgs(Keys.None));
-                textChanged?.Invoke(this, Text);
-            };
-        }
-    }
-}
 
 namespace Grasshopper.GUI.HTML
 {
@@ -52,23 +26,9 @@ namespace Grasshopper.GUI.HTML
     }
 }
 
-namespace Grasshopper.GUI.Canvas
-{
-    /// <summary>The canvas; there is none here, so Instances.ActiveCanvas stays null.</summary>
-    public partial class GH_Canvas
-    {
-        public void ScheduleRegen(int delay) { }
-    }
-}
-
 namespace Grasshopper
 {
     public enum GH_PruderyFilter { None, Low, Medium, High, Extreme }
-
-    public static partial class Instances
-    {
-        public static GUI.Canvas.GH_Canvas ActiveCanvas => null;
-    }
 
     public static partial class CentralSettings
     {
@@ -79,20 +39,6 @@ namespace Grasshopper
         {
             get => _prudery;
             set { if (_prudery == value) return; _prudery = value; PruderyLevelChanged?.Invoke(); }
-        }
-    }
-}
-
-namespace Grasshopper.Kernel
-{
-    public abstract partial class GH_DocumentObject
-    {
-        public static GUI.GH_MenuTextBox Menu_AppendTextItem(ToolStripDropDown menu, string text,
-            GUI.GH_MenuTextBox.KeyDownEventHandler keydown, GUI.GH_MenuTextBox.TextChangedEventHandler textchanged, bool lockOnFocus)
-        {
-            var box = new GUI.GH_MenuTextBox(menu, text, lockOnFocus);
-            box.Hook(keydown, textchanged);
-            return box;
         }
     }
 }

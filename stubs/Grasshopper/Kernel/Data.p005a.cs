@@ -1,8 +1,7 @@
 // Stand-in for the host SDK's data trees: branch and path access by method name (as Visual Basic
-// callers write it) and path prepending.
+// callers write it).
 using System.Collections;
 using System.Collections.Generic;
-using System.Linq;
 
 namespace Grasshopper.Kernel.Data
 {
@@ -20,10 +19,5 @@ namespace Grasshopper.Kernel.Data
         public GH_Path Path(int index) => get_Path(index);
         IList IGH_Structure.Branch(int index) => get_Branch(index);
         IList IGH_Structure.Branch(GH_Path path) => get_Branch(path);
-    }
-
-    public partial class GH_Path
-    {
-        public GH_Path PrependElement(int index) => new GH_Path(new[] { index }.Concat(_indices).ToArray());
     }
 }

@@ -31,28 +31,6 @@ namespace Grasshopper.Kernel
         }
     }
 
-    public static partial class GH_StringMatcher
-    {
-        /// <summary>The number of single-character inserts, deletes and substitutions that turn one text into the other.</summary>
-        public static int LevenshteinDistance(string a, string b)
-        {
-            a = a ?? ""; b = b ?? "";
-            var row = new int[b.Length + 1];
-            for (int j = 0; j <= b.Length; j++) row[j] = j;
-            for (int i = 1; i <= a.Length; i++)
-            {
-                int diag = row[0]; row[0] = i;
-                for (int j = 1; j <= b.Length; j++)
-                {
-                    int up = row[j];
-                    row[j] = Math.Min(Math.Min(row[j] + 1, row[j - 1] + 1), diag + (a[i - 1] == b[j - 1] ? 0 : 1));
-                    diag = up;
-                }
-            }
-            return row[b.Length];
-        }
-    }
-
     public static partial class GH_MathUtil
     {
         /// <summary>Wraps an index into 0..count-1 (negative indices count from the end).</summary>

@@ -2,6 +2,7 @@
 using System;
 using System.Globalization;
 using GH_IO.Serialization;
+using Rhino.Geometry;
 
 namespace Grasshopper.Kernel.Types
 {
@@ -52,8 +53,13 @@ namespace Grasshopper.Kernel.Types
         }
     }
 
-    public partial class GH_ComplexNumber : GH_Goo<Complex>
+    public partial class GH_ComplexNumber : GH_Goo<Complex>, IGH_QuickCast
     {
+        public GH_QuickCastType QC_Type => GH_QuickCastType._complex;
+        public override double QC_Num() => m_value.Real;
+        public override Complex QC_Complex() => m_value;
+        public override Vector3d QC_Vec() => new Vector3d(m_value.Real, m_value.Imaginary, 0);
+
         public GH_ComplexNumber() { }
         public GH_ComplexNumber(Complex c) : base(c) { }
         public override bool IsValid => m_value.IsValid;
