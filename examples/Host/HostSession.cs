@@ -94,6 +94,7 @@ namespace Host
                 case "menu": Menu(Arg(1), Arg(2)); break;
                 case "copy": Copy(Arg(1), Arg(2)); break;
                 case "insert": Insert(Arg(1), Arg(2)); break;
+                case "open": Open(Arg(1)); break;
                 case "draw": Draw(Arg(1)); return;
                 default: throw new ArgumentException("unknown command " + words[0]);
             }
@@ -142,11 +143,11 @@ namespace Host
             target.ExpireSolution(false);
         }
 
-        /// <summary>Clicks a context-menu item; submenu items are written "item > sub item".</summary>
+        /// <summary>Clicks a context-menu item of an object or of a component's input ("id.input"); submenu items are written "item > sub item".</summary>
         public void Menu(string id, string path)
         {
             var menu = new ToolStripDropDown();
-            Objects[id].AppendMenuItems(menu);
+            (Objects.TryGetValue(id, out var obj) ? obj : Param(id, false)).AppendMenuItems(menu);
             ToolStripItemCollection items = menu.Items;
             ToolStripMenuItem found = null;
             foreach (var step in path.Split('>').Select(s => s.Trim()))
@@ -156,6 +157,15 @@ namespace Host
                 items = found.DropDownItems;
             }
             found.PerformClick();
+        }
+
+        /// <summary>Double-clicks an object on the canvas; a dialog it opens answers with the "answer" text.</summary>
+        public void Open(string id)
+        {
+            var a = Objects[id].Attributes;
+            var e = new Grasshopper.GUI.GH_CanvasMouseEvent(a.Pivot, MouseButtons.Left);
+            if (a is GH_Attributes<IGH_Component> c) c.RespondToMouseDoubleClick(null, e);
+            else if (a is GH_Attributes<IGH_Param> p) p.RespondToMouseDoubleClick(null, e);
         }
 
         /// <summary>Adds an input or output to a variable-parameter component, as the canvas's zoomable interface does.</summary>

@@ -764,13 +764,13 @@ Namespace OperatorComponents
 
                     Select Case item.QC_Type
                         ' Booleans count as integers and are read through QC_Int.
-                        Case GH_QuickCastType._bool, GH_QuickCastType._int
+                        Case GH_QuickCastType.bool, GH_QuickCastType.int
                             integers = True
-                        Case GH_QuickCastType._num
+                        Case GH_QuickCastType.num
                             numbers = True
                         ' Points and vectors share one flag and are read through QC_Vec, so a list
                         ' of points yields difference vectors.
-                        Case GH_QuickCastType._pt, GH_QuickCastType._vec
+                        Case GH_QuickCastType.pt, GH_QuickCastType.vec
                             vectors = True
                         Case Else
                             AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "偏差只能计算整数、数值、点和向量")
