@@ -1,4 +1,4 @@
-// Stand-in for the host SDK: plural type names and number copies.
+// Stand-in for the host SDK: plural type names, number copies and order, HTML help.
 namespace Grasshopper.Kernel
 {
     public static partial class GH_Convert
@@ -16,8 +16,9 @@ namespace Grasshopper.Kernel
 
 namespace Grasshopper.Kernel.Types
 {
-    public partial class GH_Number
+    public partial class GH_Number : System.IComparable
     {
+        public int CompareTo(object other) => other is GH_Number n ? m_value.CompareTo(n.m_value) : 1;
         public GH_Number DuplicateNumber() => new GH_Number(m_value);
     }
 }

@@ -128,6 +128,7 @@ namespace Grasshopper.Kernel.Types
                 case float f: m_value = f; return true;
                 case int i: m_value = i; return true;
                 case long l: m_value = l; return true;
+                case byte y: m_value = y; return true;
                 case bool b: m_value = b ? 1 : 0; return true;
                 case string s:
                     if (GH_Format.ParseDouble(s, out var v)) { m_value = v; return true; }

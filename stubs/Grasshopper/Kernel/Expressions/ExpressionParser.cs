@@ -131,8 +131,7 @@ namespace Grasshopper.Kernel.Expressions
 
         GH_Variant Lookup(string name)
         {
-            if (_variables.TryGetValue(name, out var v))
-                return v.Type == GH_VariantType.Unset ? throw new InvalidOperationException($"Variable '{name}' has no value") : v;
+            if (_variables.TryGetValue(name, out var v)) return v;
             if (_useConstants)
                 switch (name.ToLowerInvariant())
                 {
@@ -210,24 +209,24 @@ namespace Grasshopper.Kernel.Expressions
             Func<GH_Variant> Or()
             {
                 var a = Xor();
-                while (Accept("or", "||")) { var l = a; var r = Xor(); a = () => new GH_Variant(l()._Bool | r()._Bool); }
+                while (Accept("or", "||")) { var l = a; var r = Xor(); a = () => Ops.Logic(l(), r(), (x, y) => x | y); }
                 return a;
             }
             Func<GH_Variant> Xor()
             {
                 var a = And();
-                while (Accept("xor")) { var l = a; var r = And(); a = () => new GH_Variant(l()._Bool ^ r()._Bool); }
+                while (Accept("xor")) { var l = a; var r = And(); a = () => Ops.Logic(l(), r(), (x, y) => x ^ y); }
                 return a;
             }
             Func<GH_Variant> And()
             {
                 var a = Not();
-                while (Accept("and", "&&")) { var l = a; var r = Not(); a = () => new GH_Variant(l()._Bool & r()._Bool); }
+                while (Accept("and", "&&")) { var l = a; var r = Not(); a = () => Ops.Logic(l(), r(), (x, y) => x & y); }
                 return a;
             }
             Func<GH_Variant> Not()
             {
-                if (Accept("not", "!")) { var a = Not(); return () => new GH_Variant(!a()._Bool); }
+                if (Accept("not", "!")) { var a = Not(); return () => Ops.Logic(a(), new GH_Variant(true), (x, y) => !x); }
                 return Compare();
             }
             Func<GH_Variant> Compare()
@@ -236,7 +235,7 @@ namespace Grasshopper.Kernel.Expressions
                 string op = Peek;
                 if (!Accept("=", "==", "!=", "<>", "<", ">", "<=", ">=")) return a;
                 var b = Sum();
-                return () => new GH_Variant(Ops.Compare(op, a(), b()));
+                return () => { var x = a(); var y = b(); return Ops.AnyUnset(x, y) ? Ops.Unset : new GH_Variant(Ops.Compare(op, x, y)); };
             }
             Func<GH_Variant> Sum()
             {
@@ -288,7 +287,7 @@ namespace Grasshopper.Kernel.Expressions
                     if (!Accept("(")) { var owner = _owner; return () => owner.Lookup(t); }
                     if (!Functions.TryGetValue(t, out var fn)) throw new FormatException($"Unknown function '{t}'");
                     var args = Arguments(")");
-                    return () => fn(args.Select(a => a()).ToArray());
+                    return () => { var v = args.Select(a => a()).ToArray(); return Ops.AnyUnset(v) ? Ops.Unset : fn(v); };
                 }
                 throw new FormatException($"Unexpected '{t}'");
             }
@@ -335,10 +334,16 @@ namespace Grasshopper.Kernel.Expressions
     /// <summary>Arithmetic and comparison of variants: integers stay integers while they fit, complex and points where either side is one.</summary>
     static class Ops
     {
+        internal static GH_Variant Logic(GH_Variant a, GH_Variant b, Func<bool, bool, bool> f) => AnyUnset(a, b) ? Unset : new GH_Variant(f(a._Bool, b._Bool));
         internal static double Modulus(Complex c) => Math.Sqrt(c.Real * c.Real + c.Imaginary * c.Imaginary);
 
+        internal static readonly GH_Variant Unset = new GH_Variant();
+        internal static bool AnyUnset(params GH_Variant[] v) => v.Any(x => x.Type == GH_VariantType.Unset);
+
+        /// <summary>A value without a value (an unset variable) makes the result unset too.</summary>
         internal static GH_Variant Binary(string op, GH_Variant a, GH_Variant b)
         {
+            if (AnyUnset(a, b)) return Unset;
             if (a.Type == GH_VariantType.String || b.Type == GH_VariantType.String)
             {
                 if (op == "+") return new GH_Variant(a._String + b._String);
