@@ -41,6 +41,10 @@ namespace Grasshopper.Kernel
                 Add(new Param_Culture(), name, nickname, description, access, new object[0]);
             public int AddCultureParameter(string name, string nickname, string description, GH_ParamAccess access, CultureInfo defaultValue) =>
                 Add(new Param_Culture(), name, nickname, description, access, new object[] { defaultValue });
+            public int AddCurveParameter(string name, string nickname, string description, GH_ParamAccess access) =>
+                Add(new Param_Curve(), name, nickname, description, access, new object[0]);
+            public int AddGeometryParameter(string name, string nickname, string description, GH_ParamAccess access) =>
+                Add(new Param_Geometry(), name, nickname, description, access, new object[0]);
         }
     }
 }
