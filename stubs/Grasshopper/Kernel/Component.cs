@@ -89,7 +89,6 @@ namespace Grasshopper.Kernel
         public string Message { get; set; }
         public bool Hidden { get; set; }
         public virtual bool IsPreviewCapable => true;
-        public virtual BoundingBox ClippingBox => BoundingBox.Empty;
 
         protected abstract void RegisterInputParams(GH_InputParamManager pManager);
         protected abstract void RegisterOutputParams(GH_OutputParamManager pManager);
@@ -106,8 +105,6 @@ namespace Grasshopper.Kernel
             return true;
         }
 
-        public virtual void DrawViewportWires(IGH_PreviewArgs args) { }
-        public virtual void DrawViewportMeshes(IGH_PreviewArgs args) { }
 
         public override void ClearData()
         {

@@ -28,6 +28,34 @@ namespace Grasshopper.Kernel
             return new GH_ObjectWrapper(data);
         }
 
+        /// <summary>Screen shapes snap to whole pixels.</summary>
+        public static System.Drawing.Rectangle ToRectangle(System.Drawing.RectangleF rectangle) => System.Drawing.Rectangle.Round(rectangle);
+        public static System.Drawing.Point ToPoint(System.Drawing.PointF point) => System.Drawing.Point.Round(point);
+
+        /// <summary>Primary: a curve itself; secondary: what casts to a curve (lines, circles, arcs, polylines, rectangles, text).</summary>
+        public static bool ToCurve(object data, ref Rhino.Geometry.Curve destination, GH_Conversion conversion)
+        {
+            data = data is IGH_Goo g && !(data is GH_Curve) ? g.ScriptVariable() : data;
+            if (data is GH_Curve gc) data = gc.Value;
+            if (data is Rhino.Geometry.Curve c ? conversion == GH_Conversion.Secondary : conversion == GH_Conversion.Primary) return false;
+            var curve = GH_Curve.ToCurve(data);
+            if (curve == null) return false;
+            destination = curve;
+            return true;
+        }
+
+        /// <summary>The freeform geometry of a value: itself, a point object for a point, or a curve for curve-like values.</summary>
+        public static Rhino.Geometry.GeometryBase ToGeometryBase(object data)
+        {
+            if (data is IGH_Goo g) data = g.ScriptVariable();
+            switch (data)
+            {
+                case Rhino.Geometry.GeometryBase geometry: return geometry;
+                case Rhino.Geometry.Point3d p: return new Rhino.Geometry.Point(p);
+            }
+            return GH_Curve.ToCurve(data as string == null ? data : null);
+        }
+
         static Type ValueType(Type goo)
         {
             for (var t = goo; t != null; t = t.BaseType)
