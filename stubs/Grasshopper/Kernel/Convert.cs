@@ -17,13 +17,14 @@ namespace Grasshopper.Kernel
             if (_gooTypes == null)
                 _gooTypes = AppDomain.CurrentDomain.GetAssemblies().Where(a => a.GetName().Name == "Grasshopper")
                     .SelectMany(a => a.GetTypes())
-                    .Where(t => !t.IsAbstract && t.GetConstructor(Type.EmptyTypes) != null && ValueType(t) != null).ToArray();
+                    .Where(t => !t.IsAbstract && t.GetConstructor(Type.EmptyTypes) != null && ValueType(t) != null).OrderBy(t => t.Name).ToArray();
             for (var t = data.GetType(); t != null; t = t.BaseType)
             {
-                var match = _gooTypes.FirstOrDefault(g => ValueType(g) == t);
-                if (match == null) continue;
-                var result = (IGH_Goo)Activator.CreateInstance(match);
-                if (result.CastFrom(data)) return result;
+                foreach (var match in _gooTypes.Where(g => ValueType(g) == t))
+                {
+                    var result = (IGH_Goo)Activator.CreateInstance(match);
+                    if (result.CastFrom(data)) return result;
+                }
             }
             return new GH_ObjectWrapper(data);
         }
@@ -54,6 +55,17 @@ namespace Grasshopper.Kernel
                 case Rhino.Geometry.Point3d p: return new Rhino.Geometry.Point(p);
             }
             return GH_Curve.ToCurve(data as string == null ? data : null);
+        }
+
+        /// <summary>Text as geometry: a point "x,y,z", else a curve (a line or a polyline); null when neither reads.</summary>
+        internal static IGH_GeometricGoo TextToGeometry(object data)
+        {
+            if (data is GH_String s) data = s.Value;
+            if (!(data is string)) return null;
+            var point = new GH_Point();
+            if (point.CastFrom(data)) return point;
+            var curve = new GH_Curve();
+            return curve.CastFrom(data) ? curve : null;
         }
 
         static Type ValueType(Type goo)

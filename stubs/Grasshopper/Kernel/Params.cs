@@ -100,6 +100,7 @@ namespace Grasshopper.Kernel
             if (typeof(T) == typeof(IGH_Goo) || typeof(T) == typeof(IGH_GeometricGoo))
             {
                 goo = data as T ?? GH_Convert.ToGoo(data) as T;
+                if (goo == null && typeof(T) == typeof(IGH_GeometricGoo)) goo = GH_Convert.TextToGeometry(data) as T;
                 return goo != null;
             }
             var fresh = InstantiateT();
