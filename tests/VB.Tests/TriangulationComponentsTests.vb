@@ -96,4 +96,40 @@ Public Class TriangulationComponentsTests
         ' (-5,5) lies outside the box -7..7 x -2..2, so only one point forms the second generation.
         Assert.Single(run.Out("s", 1))
     End Sub
+    <Fact>
+    Public Sub DelaunayMeshesTheSquareAroundItsCentre()
+        Dim run = Place("Component_Delaunay", "d", "set d.P " & SquareAndCentre)
+        Dim mesh = CType(run("d").Params.Output(0).VolatileData.AllData(True).Single(), GH_Mesh).Value
+        Assert.Equal(4, mesh.Faces.Count)
+        Assert.Equal(5, mesh.Vertices.Count)
+        ' Every face uses the centre, and every face normal points up the plane's Z.
+        Assert.All(Enumerable.Range(0, 4), Sub(i) Assert.Contains(4, {mesh.Faces(i).A, mesh.Faces(i).B, mesh.Faces(i).C}))
+        Assert.Equal(1.0, mesh.Normals(4).Z, 6)
+
+        run.Do("set d.P 0,0,0 | 1,0,0")
+        Assert.Contains("用于三角剖分的点不够。你至少需要3个。", run.Messages("d", GH_RuntimeMessageLevel.Error))
+        ' Points in a row give no triangles.
+        run.Do("set d.P 0,0,0 | 1,0,0 | 2,0,0")
+        Assert.Contains("三角剖分导致一个空网格的产生", run.Messages("d", GH_RuntimeMessageLevel.Warning))
+    End Sub
+
+    <Fact>
+    Public Sub SmoothMeshPullsVerticesTowardsTheirNeighbours()
+        Dim run = Place("Component_Delaunay", "d", "set d.P 0,0,0 | 1,0,0 | 1,1,0 | 0,1,0 | 0.5,0.5,1",
+                        "place m " & Ns & "Component_SmoothMesh", "wire d.M m.M")
+        Dim Smoothed = Function() CType(run("m").Params.Output(0).VolatileData.AllData(True).Single(), GH_Mesh).Value.Vertices
+        ' Naked corners stay; the peak moves half way to the average of the corners.
+        Assert.Equal(0.5, Smoothed()(4).Z, 5)
+        Assert.Equal(0.0, Smoothed()(0).X, 5)
+        ' With naked vertices free, a corner moves half way to its neighbours' average.
+        ' (The component edits the mesh it gets, so each case feeds a new one.)
+        run.Do("set m.N false", "set d.P 0,0,0 | 1,0,0 | 1,1,0 | 0,1,0 | 0.5,0.5,2")
+        Assert.Equal(0.25, Smoothed()(0).X, 5)
+        ' A displacement limit caps the move; a bad iteration count or limit is reported and replaced.
+        run.Do("set m.L 0.1", "set d.P 0,0,0 | 1,0,0 | 1,1,0 | 0,1,0 | 0.5,0.5,3")
+        Assert.Equal(2.9, Smoothed()(4).Z, 5)
+        run.Do("set m.I 0", "set m.L -1")
+        Assert.Contains("迭代数必须至少为1", run.Messages("m", GH_RuntimeMessageLevel.Warning))
+        Assert.Contains("限制必须为省略或大于零", run.Messages("m", GH_RuntimeMessageLevel.Warning))
+    End Sub
 End Class

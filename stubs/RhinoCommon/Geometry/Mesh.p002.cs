@@ -5,7 +5,7 @@ namespace Rhino.Geometry
 {
     public partial class Mesh
     {
-        public Mesh() { Vertices = new Collections.MeshVertexList(); Faces = new Collections.MeshFaceList(); VertexColors = new Collections.MeshVertexColorList(this); }
+        public Mesh() { Vertices = new Collections.MeshVertexList { Owner = this }; Faces = new Collections.MeshFaceList(); VertexColors = new Collections.MeshVertexColorList(this); }
         public Collections.MeshVertexList Vertices { get; }
         public Collections.MeshFaceList Faces { get; }
         public Collections.MeshVertexColorList VertexColors { get; }
