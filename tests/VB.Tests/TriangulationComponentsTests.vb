@@ -132,4 +132,40 @@ Public Class TriangulationComponentsTests
         Assert.Contains("迭代数必须至少为1", run.Messages("m", GH_RuntimeMessageLevel.Warning))
         Assert.Contains("限制必须为省略或大于零", run.Messages("m", GH_RuntimeMessageLevel.Warning))
     End Sub
+    <Fact>
+    Public Sub PlanarVoronoiSplitsTwoPointsHalfWay()
+        Dim run = Place("Component_PlanarVoronoi", "v", "set v.P 0,0,0 | 2,0,0", "set v.Pl 0,0,0")
+        Dim cells = Corners(run, "v", 0)
+        Assert.Equal(2, cells.Count)
+        Assert.Equal({"-2,-2", "1,-2", "1,2", "-2,2", "-2,-2"}, cells(0))
+        Assert.Equal({"1,-2", "4,-2", "4,2", "1,2", "1,-2"}, cells(1))
+        ' The brute-force toggle shows on the component and survives a copy.
+        run.Do("menu v 暴力(B)", "copy w v")
+        Assert.Equal("暴力(&B)", run("w").Message)
+        Assert.Equal(cells(1), Corners(run, "v", 0)(1))
+        ' A radius rounds the corners into arcs.
+        run.Do("set v.R 0.5")
+        Assert.IsType(Of PolyCurve)(CType(run("v").Params.Output(0).VolatileData.AllData(True).First(), GH_Curve).Value)
+        ' Coincident points can't be mapped to a plane of their own.
+        run.Do("place u " & Ns & "Component_PlanarVoronoi", "set u.P 1,1,1 | 1,1,1")
+        Assert.Contains("无法为这些点拟合平面。", run.Messages("u", GH_RuntimeMessageLevel.Warning))
+    End Sub
+
+    <Fact>
+    Public Sub ObsoletePlanarVoronoiSplitsInsideTheBoxAroundThePoints()
+        Dim run = Place("Component_PlanarVoronoi_OBSOLETE", "o", "set o.P 0,0,0 | 2,0,0")
+        Assert.Equal({"1,-2", "4,-2", "4,2", "1,2", "1,-2"}, Corners(run, "o", 0)(1))
+        run.Do("set o.R 0")
+        Assert.Contains("半径太小。", run.Messages("o", GH_RuntimeMessageLevel.Warning))
+    End Sub
+
+    <Fact>
+    Public Sub QuadTreeLeavesHoldTheirPoints()
+        Dim run = Place("Component_QuadTree", "q", "set q.P 0,0,0 | 1,0,0 | 3,3,0 | 0.5,0.2,0", "set q.G 2")
+        ' The square 0..3 splits once, its lower-left quarter once more.
+        Assert.Equal(7, run.Out("q", 0).Length)
+        Assert.Equal({"{0, 0, 0}", "{0.5, 0.2, 0}", "{1, 0, 0}", "{3, 3, 0}"}, run.Out("q", 1))
+        Dim leaf = CType(CType(run("q").Params.Output(0).VolatileData.AllData(True).First(), GH_Curve).Value, PolylineCurve)
+        Assert.Equal(New Point3d(0.75, 0.75, 0), leaf.Point(2))
+    End Sub
 End Class

@@ -1,4 +1,4 @@
-// Stand-in for the host SDK: Voronoi cells as rounded curves and as Breps of their planar facets.
+// Stand-in for the host SDK: Voronoi cells as rounded curves.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -31,19 +31,6 @@ namespace Grasshopper.Kernel.Geometry.Voronoi
                 var next = tp[(i + 1) % k].a; if (tp[i].b.DistanceTo(next) > 1e-12) pc.Append(new LineCurve(tp[i].b, next));
             }
             return pc;
-        }
-    }
-
-    public partial class Cell3
-    {
-        // one planar face per facet, joined
-        public Brep ToBrep()
-        {
-            var loops = Facets.Select(f => (Curve)new PolylineCurve(f.Points.Concat(new[] { f.Points[0] }))).ToList();
-            var faces = Brep.CreatePlanarBreps(loops, 1e-6);
-            if (faces == null || faces.Length == 0) return null;
-            var joined = Brep.JoinBreps(faces, 1e-6);
-            return joined == null || joined.Length == 0 ? null : joined[0];
         }
     }
 }
