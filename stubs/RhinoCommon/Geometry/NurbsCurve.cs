@@ -124,7 +124,7 @@ namespace Rhino.Geometry
         static double Binomial(int n, int k) { double r = 1; for (int i = 1; i <= k; i++) r = r * (n - k + i) / i; return r; }
 
         // Boehm knot insertion up to multiplicity p
-        void InsertKnot(double u, int times)
+        internal void InsertKnot(double u, int times)
         {
             var U = FullKnots().ToList(); var H = Homogeneous().ToList(); int p = Degree;
             for (int s = 0; s < times; s++)
