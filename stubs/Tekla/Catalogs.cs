@@ -1,4 +1,4 @@
-// Stand-in for the structural CAD program's API: catalogs (profiles, materials, shapes) read from Tekla.Structures.Model.Catalog.txt, plus catalog items.
+// Stand-in for the structural CAD program's API: catalogs (profiles, materials, shapes, components) read from Tekla.Structures.Model.Catalog.txt, plus catalog items.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -17,6 +17,7 @@ namespace Tekla.Structures.Catalogs
         internal static readonly Dictionary<string, double[]> Profiles = new Dictionary<string, double[]>(StringComparer.OrdinalIgnoreCase);
         internal static readonly List<string> Materials = new List<string>();
         internal static readonly List<ShapeItem> Shapes = new List<ShapeItem>();
+        internal static readonly List<ComponentItem> Components = new List<ComponentItem>();
 
         static CatalogData()
         {
@@ -26,6 +27,8 @@ namespace Tekla.Structures.Catalogs
             {
                 if (f.Length == 4 && f[0] == "PROFILE") Profiles[f[1]] = new[] { double.Parse(f[2], CultureInfo.InvariantCulture), double.Parse(f[3], CultureInfo.InvariantCulture) };
                 else if (f.Length == 2 && f[0] == "MATERIAL") Materials.Add(f[1]);
+                else if (f.Length >= 4 && f[0] == "COMPONENT")
+                    Components.Add(new ComponentItem { Name = f[1], Number = int.Parse(f[2], CultureInfo.InvariantCulture), Type = (ComponentItem.ComponentTypeEnum)Enum.Parse(typeof(ComponentItem.ComponentTypeEnum), f[3]), UIName = string.Join(" ", f.Skip(4)) });
             }
         }
         internal static double[] ProfileSize(string name) => name != null && Profiles.TryGetValue(name, out var s) ? s : null;
@@ -36,6 +39,16 @@ namespace Tekla.Structures.Catalogs
     {
         public bool GetConnectionStatus() => true;
         public ShapeItemEnumerator GetShapeItems() { lock (CatalogData.Sync) return new ShapeItemEnumerator(CatalogData.Shapes.ToList()); }
+        public ComponentItemEnumerator GetComponentItems() => new ComponentItemEnumerator(CatalogData.Components.ToList());
+    }
+
+    public partial class ComponentItemEnumerator
+    {
+        readonly IList<ComponentItem> _items;
+        int _i = -1;
+        internal ComponentItemEnumerator(IList<ComponentItem> items) { _items = items; }
+        public ComponentItem Current => _items[_i];
+        public bool MoveNext() => ++_i < _items.Count;
     }
 
     public partial class ShapeItemEnumerator

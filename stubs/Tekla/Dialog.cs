@@ -34,6 +34,13 @@ namespace Tekla.Structures.Dialog.UIControls
         List<string> MaterialList { get; } = Catalogs.CatalogData.Materials.ToList();
     }
 
+    public partial class ProfileCatalog : UserControl
+    {
+        public string SelectedProfile { get; set; } = "";
+        public event EventHandler SelectClicked;
+        public event EventHandler SelectionDone;
+    }
+
     public partial class ShapeCatalog : UserControl
     {
         public string SelectedShape { get; set; } = "";

@@ -20,7 +20,8 @@ namespace Tekla.Structures.Model
         internal static TransformationPlane CurrentPlane = new TransformationPlane();
         internal static readonly string Path = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "StandInModel");
 
-        public bool GetConnectionStatus() => true;
+        // The model is open unless the environment says it is absent (STANDIN_MODEL=absent).
+        public bool GetConnectionStatus() => Environment.GetEnvironmentVariable("STANDIN_MODEL") != "absent";
         public bool CommitChanges() => true;
         public ModelInfo GetInfo() => new ModelInfo { ModelName = "StandInModel", ModelPath = Path };
         public ModelObjectSelector GetModelObjectSelector() => new ModelObjectSelector();

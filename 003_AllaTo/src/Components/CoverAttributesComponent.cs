@@ -6,7 +6,7 @@ using Grasshopper.Kernel;
 using AllaTo.Properties;
 using AllaTo.Tools;
 using AllaTo.Types;
-using Tekla.Structures.Model.Reinforcement;
+using static Tekla.Structures.Model.Reinforcement;
 
 namespace AllaTo.Components
 {

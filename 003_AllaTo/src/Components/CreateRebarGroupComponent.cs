@@ -10,7 +10,7 @@ using AllaTo.Properties;
 using AllaTo.Tools;
 using Tekla.Structures.Geometry3d;
 using Tekla.Structures.Model;
-using Tekla.Structures.Model.Reinforcement;
+using static Tekla.Structures.Model.Reinforcement;
 
 namespace AllaTo.Components
 {

@@ -9,7 +9,7 @@ using Grasshopper.Kernel.Parameters;
 using Rhino.Geometry;
 using Tekla.Structures.Geometry3d;
 using Tekla.Structures.Model;
-using Plane = Tekla.Structures.Geometry3d.Plane;
+//using Plane = Tekla.Structures.Geometry3d.Plane;
 using Point = Tekla.Structures.Geometry3d.Point;
 using Vector = Tekla.Structures.Geometry3d.Vector;
 

@@ -1,7 +1,7 @@
 using System.IO;
 using System.Xml;
 using System.Xml.Serialization;
-using Grasshopper.Instances;
+using static Grasshopper.Instances;
 using AllaTo.Types;
 using Tekla.Structures.Model;
 using Tekla.Structures;

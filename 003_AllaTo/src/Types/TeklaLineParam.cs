@@ -10,6 +10,7 @@ using Grasshopper.Kernel.Types;
 using Grasshopper.GUI.Canvas;
 using GH_IO.Serialization;
 using System.Globalization;
+using Point = Tekla.Structures.Geometry3d.Point;
 
 namespace AllaTo.Types
 {

@@ -52,7 +52,7 @@ namespace Grasshopper.Kernel
     {
         public GH_SolutionPhase Phase { get; set; } = GH_SolutionPhase.Blank;
         /// <summary>Expires the objects that take data from this one, not this one.</summary>
-        protected void ExpireDownStreamObjects()
+        protected virtual void ExpireDownStreamObjects()
         {
             var doc = OnPingDocument();
             var outputs = this is IGH_Component c ? c.Params.Output : this is IGH_Param p ? new List<IGH_Param> { p } : new List<IGH_Param>();

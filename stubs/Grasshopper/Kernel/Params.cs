@@ -102,6 +102,7 @@ namespace Grasshopper.Kernel
                 goo = data as T ?? GH_Convert.ToGoo(data) as T;
                 return goo != null;
             }
+            if ((goo = PreferredCast(data)) != null) return true;
             var fresh = InstantiateT();
             if (fresh == null || !fresh.CastFrom(data)) return false;
             goo = fresh;
