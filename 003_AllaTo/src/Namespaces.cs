@@ -3,6 +3,4 @@ namespace AllaTo.Goos { internal static class NamespaceMarker { } }
 namespace AllaTo.Structs { internal static class NamespaceMarker { } }
 namespace AllaTo.Data { internal static class NamespaceMarker { } }
 namespace AllaTo.Forms { internal static class NamespaceMarker { } }
-namespace AllaTo.Model { internal static class NamespaceMarker { } }
-namespace AllaTo.Model.Drawing { internal static class NamespaceMarker { } }
 namespace AllaTo.Extensions { internal static class NamespaceMarker { } }

@@ -117,7 +117,7 @@ namespace Tekla.Structures.Model
 
     public partial class PolyBeam : Part
     {
-        public enum PolyBeamTypeEnum { BEAM }
+        public enum PolyBeamTypeEnum { BEAM, COLUMN, PANEL, PAD_FOOTING }
         public PolyBeamTypeEnum Type { get; set; }
         public Contour Contour { get; set; } = new Contour();
         public PolyBeam() { }

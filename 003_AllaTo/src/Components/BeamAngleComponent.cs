@@ -3,6 +3,7 @@ using AllaTo.Tools;
 using AllaTo.Types;
 using Rhino.Geometry;
 using System;
+using System.Linq;
 
 namespace AllaTo.Components
 {

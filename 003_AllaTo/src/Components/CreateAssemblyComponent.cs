@@ -151,7 +151,7 @@ namespace AllaTo.Components
                 try
                 {
                     userAttributesCollection = udaInputString
-                        .Select(u => Attributes.Parse(u, true))
+                        .Select(u => Tools.Attributes.Parse(u, true))
                         .ToList();
                 }
                 catch (Exception e)

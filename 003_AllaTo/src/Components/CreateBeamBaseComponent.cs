@@ -155,7 +155,7 @@ namespace AllaTo.Components
 
       var polyBeamInput = new PolyBeamSolverInput
       {
-        Type = _beamType,
+        Type = (PolyBeam.PolyBeamTypeEnum)_beamType,
         PointsCollection = polyBeamPlaneInput?.Values.ToList()
       };
 

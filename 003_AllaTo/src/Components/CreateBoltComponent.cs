@@ -63,7 +63,7 @@ namespace AllaTo.Components
                 {
                     foreach (var boltAttributes in attributesList)
                     {
-                        attributes.Add(Attributes.Parse(boltAttributes, false));
+                        attributes.Add(Tools.Attributes.Parse(boltAttributes, false));
                     }
                 }
                 catch (Exception e)

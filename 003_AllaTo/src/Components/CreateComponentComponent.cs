@@ -12,6 +12,7 @@ using System.Linq;
 using Tekla.Structures.Catalogs;
 using Tekla.Structures.Geometry3d;
 using Tekla.Structures.Model;
+using Grasshopper; using Point = Tekla.Structures.Geometry3d.Point;
 
 
 namespace AllaTo.Components
@@ -385,7 +386,7 @@ namespace AllaTo.Components
                 {
                     foreach (string attributeString in attributeStrings)
                     {
-                        attributes.Add(Attributes.Parse(attributeString, true));
+                        attributes.Add(Tools.Attributes.Parse(attributeString, true));
                     }
                 } catch(Exception e)
                 {

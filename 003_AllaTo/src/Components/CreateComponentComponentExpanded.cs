@@ -92,7 +92,7 @@ namespace AllaTo.Components
                 {
                     // Any attribute string that fails to parse aborts the whole solve with an
                     // error rather than dropping that one entry.
-                    attrStrings.ForEach(a => attributes.Add(Attributes.Parse(a, throwException: true)));
+                    attrStrings.ForEach(a => attributes.Add(Tools.Attributes.Parse(a, throwException: true)));
                 }
                 catch (Exception ex)
                 {

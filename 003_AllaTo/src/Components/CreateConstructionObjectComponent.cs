@@ -8,7 +8,7 @@ using Tekla.Structures.Model;
 using AllaTo.Tools;
 using AllaTo.Types;
 using AllaTo.Catalog;
-using AllaTo.Model;
+//using AllaTo.Model;
 using Rhino.Geometry;
 using Grasshopper.Kernel.Parameters;
 using Tekla.Structures.Geometry3d;

@@ -11,6 +11,7 @@ using AllaTo.Tools;
 using Tekla.Structures.Geometry3d;
 using Tekla.Structures.Model;
 using static Tekla.Structures.Model.Reinforcement;
+using Point = Tekla.Structures.Geometry3d.Point;
 
 namespace AllaTo.Components
 {
@@ -46,7 +47,7 @@ namespace AllaTo.Components
             if (!DA.GetDataTree(ParamInfos.RebarGroupShapePolygon.Name, out GH_Structure<IGH_GeometricGoo> shapeTree) || shapeTree.DataCount == 0)
                 solverInputs.EmptyInputs = true;
 
-            var goosGroupedPolygons = GeometryRhino2Tekla.GetPolygons(shapeTree, maxControlPointCount: MaxControlPointCount);
+            var goosGroupedPolygons = GeometryRhino2Tekla.GetPolygons(shapeTree, maxVertexCount: MaxControlPointCount);
 
             if (shapeTree.DataCount > 0)
             {
@@ -205,7 +206,7 @@ namespace AllaTo.Components
 
             // Each solver input gets the same start and end points, one pair per range branch; an
             // empty branch gives null for both.
-            foreach (var solverInput in solverInputs)
+            foreach (IBaseRebarGroupSolverInput solverInput in solverInputs)
             {
                 solverInput.StartPoints = rangePointBranches.Select(g => g.FirstOrDefault()).ToList();
                 solverInput.EndPoints = rangePointBranches.Select(g => g.LastOrDefault()).ToList();

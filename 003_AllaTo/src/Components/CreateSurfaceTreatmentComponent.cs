@@ -118,7 +118,7 @@ namespace AllaTo.Components
                     // One bad string fails the whole list; the error is reported and the inputs
                     // are flagged bad instead of applying only part of the UDAs.
                     userAttributesCollection = udaInputString
-                        .Select(u => Attributes.Parse(u, true))
+                        .Select(u => Tools.Attributes.Parse(u, true))
                         .ToList();
                 }
                 catch (Exception e)

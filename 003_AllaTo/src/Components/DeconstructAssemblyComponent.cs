@@ -52,7 +52,7 @@ namespace AllaTo.Components
         {
             var hashtable = new Hashtable();
             obj.GetAllUserProperties(ref hashtable);
-            return Attributes.Parse(hashtable);
+            return Tools.Attributes.Parse(hashtable);
         }
         protected override void SolveInstance(IGH_DataAccess DA, IList<ModelObject> objects)
         {

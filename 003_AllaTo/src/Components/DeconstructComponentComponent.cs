@@ -17,6 +17,7 @@ using Tekla.Structures.Model;
 using Attributes = AllaTo.Tools.Attributes;
 using InputItem = Tekla.Structures.Model.InputItem;
 using Point = Tekla.Structures.Geometry3d.Point;
+using ControlPoint = Tekla.Structures.Model.ControlPoint;
 
 namespace AllaTo.Components
 {
@@ -89,7 +90,7 @@ namespace AllaTo.Components
                 var hashtable = new Hashtable();
                 c.GetAllUserProperties(ref hashtable);
 
-                var a = Attributes.Parse(hashtable);
+                var a = Tools.Attributes.Parse(hashtable);
 
                 // Children and component information
                 var children = new List<ModelObject>();

@@ -65,7 +65,7 @@ namespace AllaTo.Components
             System.Collections.Hashtable ht = new System.Collections.Hashtable();
             // Hashtable is filled by reference with all user-defined attributes of the object.
             obj.GetAllUserProperties(ref ht);
-            return Attributes.Parse(ht);
+            return Tools.Attributes.Parse(ht);
         }
 
         protected void SolvePartAttributes(IGH_DataAccess DA, IList<ModelObject> objects)

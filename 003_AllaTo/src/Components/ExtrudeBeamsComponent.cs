@@ -29,7 +29,7 @@ namespace AllaTo.Components
             base.RegisterInputParams(pManager);
 
             pManager.AddParameter(new EnumParam<BeamExtruderSolverInput.FittingTypeEnum>(ParamInfos.FittingType, GH_ParamAccess.item,
-                (int)BeamExtruderSolverInput.FittingTypeEnum.FollowTrajectory));
+                (int)BeamExtruderSolverInput.FittingTypeEnum.ByBeamAxis));
             pManager[pManager.ParamCount - 1].Optional = true;
         }
 
@@ -70,7 +70,7 @@ namespace AllaTo.Components
             {
                 Points = points.Select(p => GeometryHelper.GetTeklaPoint(p)).ToList(),
                 FittingType = ghFittingType.ObjectToEnumValue<BeamExtruderSolverInput.FittingTypeEnum>()
-                    ?? BeamExtruderSolverInput.FittingTypeEnum.FollowTrajectory
+                    ?? BeamExtruderSolverInput.FittingTypeEnum.ByBeamAxis
             };
 
             SetPartSolverInputAttributes(DA, beamExtruderSolverInput);

@@ -34,7 +34,7 @@ namespace AllaTo.Components
                 // every object so that values from one object never carry over to the next.
                 obj.GetAllUserProperties(ref properties);
 
-                var attributes = Attributes.Parse(properties);
+                var attributes = Tools.Attributes.Parse(properties);
 
                 // One Attributes entry is added per input object, so the output list lines up
                 // index by index with the objects.
@@ -72,7 +72,7 @@ namespace AllaTo.Components
 
             // An empty or whitespace-only input becomes a single null/null entry, so each of the
             // three lists still gets one item and the outputs stay aligned.
-            var udaAttributes = !string.IsNullOrWhiteSpace(inputString) ? Attributes.Parse(inputString) : new Attributes { { null, null } };
+            var udaAttributes = !string.IsNullOrWhiteSpace(inputString) ? Tools.Attributes.Parse(inputString) : new Attributes { { null, null } };
 
             // All three lists come from the same sequence, so item i in each list refers to the
             // same attribute.

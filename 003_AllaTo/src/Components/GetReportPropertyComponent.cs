@@ -20,7 +20,7 @@ namespace AllaTo.Components
             this.RegisterModelObjectInputParam(pManager, ParamInfos.TeklaModelObject);
             pManager.AddTextParameter(ParamInfos.ReportPropertyName.Name, ParamInfos.ReportPropertyName.NickName, ParamInfos.ReportPropertyName.Description, GH_ParamAccess.item);
             pManager.AddParameter(new EnumParam<AttributesReader.AttributeTypeEnum>(ParamInfos.ReportPropertyType,
-                GH_ParamAccess.item, AttributesReader.AttributeTypeEnum.Auto));
+                GH_ParamAccess.item, AttributesReader.AttributeTypeEnum.auto));
             pManager[pManager.ParamCount - 1].Optional = true;
         }
 
@@ -44,7 +44,7 @@ namespace AllaTo.Components
             IConvertible propertyType = null;
             DA.GetData(ParamInfos.ReportPropertyType.Name, ref propertyType);
             // An unset or unrecognised type falls back to Auto.
-            AttributesReader.AttributeTypeEnum type = propertyType.ObjectToEnumValue<AttributesReader.AttributeTypeEnum>() ?? AttributeTypeEnum.Auto;
+            AttributesReader.AttributeTypeEnum type = propertyType.ObjectToEnumValue<AttributesReader.AttributeTypeEnum>() ?? AttributeTypeEnum.auto;
 
             List<object> values = new List<object>();
 

@@ -160,7 +160,7 @@ namespace AllaTo.Components
             {
                 try
                 {
-                    attr.UDAs = Attributes.Parse(uda, true);
+                    attr.UDAs = Tools.Attributes.Parse(uda, true);
                 }
                 catch (Exception e)
                 {

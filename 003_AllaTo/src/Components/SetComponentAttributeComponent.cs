@@ -58,7 +58,7 @@ namespace AllaTo.Components
                 {
                     // One string holds all attributes for one component; each list item is meant
                     // for a separate component.
-                    attributesObj = Attributes.Parse(attributes, false);
+                    attributesObj = Tools.Attributes.Parse(attributes, false);
                 }
                 attributesObjList.Add(attributesObj);
             }

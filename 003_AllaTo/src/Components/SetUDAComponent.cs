@@ -50,7 +50,7 @@ namespace AllaTo.Components
         // Blank strings keep their slot as null so the later sets stay aligned with their objects.
         if (!string.IsNullOrWhiteSpace(udaString))
         {
-          udaCollection = Attributes.Parse(udaString, false);          
+          udaCollection = Tools.Attributes.Parse(udaString, false);          
         }
         udaCollections.Add(udaCollection);
         

@@ -256,7 +256,7 @@ namespace AllaTo.Components
             pManager.AddPointParameter(ParamInfos.Point.Name, ParamInfos.Point.NickName, ParamInfos.Point.Description, GH_ParamAccess.tree);
             pManager[pManager.ParamCount - 1].Optional = true;
 
-            pManager.AddParameter(new EnumParam<PointType>(ParamInfos.PointType, GH_ParamAccess.item, PointType.Flat));
+            pManager.AddParameter(new EnumParam<PointType>(ParamInfos.PointType, GH_ParamAccess.item, PointType.ControlPoint));
             pManager[pManager.ParamCount - 1].Optional = true;
 
             base.RegisterInputParams(pManager);

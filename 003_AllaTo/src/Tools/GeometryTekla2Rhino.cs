@@ -9,6 +9,7 @@ using Tekla.Structures.Geometry3d;
 using Tekla.Structures;
 using TS = Tekla.Structures.Model;
 using Tekla.Structures.Model.UI;
+using Brep = Rhino.Geometry.Brep;
 
 namespace AllaTo.Tools
 {

@@ -4,6 +4,7 @@ using Tekla.Structures.Model;
 using Grasshopper.Kernel.Types;
 using Rhino.Geometry;
 using Tekla.Structures.Geometry3d;
+using Point = Tekla.Structures.Geometry3d.Point; using Plane = Rhino.Geometry.Plane;
 
 namespace AllaTo.Types
 {

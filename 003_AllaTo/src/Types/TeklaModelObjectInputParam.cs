@@ -9,6 +9,7 @@ using Grasshopper.Kernel.Types;
 using AllaTo;
 using Tekla.Structures.Model;
 using Tekla.Structures.Model.UI;
+using Tekla.Structures;
 
 namespace AllaTo.Types
 {

@@ -12,6 +12,7 @@ using System.Linq;
 using Tekla.Structures.Model;
 using Tekla.Structures.Model.UI;
 using Point = Tekla.Structures.Geometry3d.Point;
+using ControlPoint = Tekla.Structures.Model.ControlPoint;
 
 namespace AllaTo.Types
 {

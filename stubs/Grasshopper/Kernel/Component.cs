@@ -102,9 +102,10 @@ namespace Grasshopper.Kernel
         protected virtual void AppendAdditionalComponentMenuItems(ToolStripDropDown menu) { }
         public override bool AppendMenuItems(ToolStripDropDown menu)
         {
-            AppendAdditionalComponentMenuItems(menu);
+            AppendAdditionalMenuItems(menu);
             return true;
         }
+        public override void AppendAdditionalMenuItems(ToolStripDropDown menu) => AppendAdditionalComponentMenuItems(menu);
 
         public virtual void DrawViewportWires(IGH_PreviewArgs args) { }
         public virtual void DrawViewportMeshes(IGH_PreviewArgs args) { }

@@ -9,7 +9,7 @@ namespace Grasshopper.Kernel
     public enum GH_GetterResult { success, cancel, accept }
     public enum GH_SolutionPhase { Blank, Collecting, Collected, Computing, Computed, Failed }
     public enum GH_ParamWireDisplay { @default, faint, hidden }
-    public enum GH_ObjectEventType { NickName, NickNameAccepted, Icon, IconDisplayMode, Sources, Layout, Options, Preview, Enabled, PersistentData, DataMatching, Custom }
+    public enum GH_ObjectEventType { NickName, NickNameAccepted, Icon, IconDisplayMode, Sources, Layout, Options, Preview, PreviewExposure, Enabled, PersistentData, DataMatching, Custom }
 
     /// <summary>An object that takes the text typed after its name when it is placed.</summary>
     public partial interface IGH_InitCodeAware { void SetInitCode(string code); }

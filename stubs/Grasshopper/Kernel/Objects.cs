@@ -92,7 +92,8 @@ namespace Grasshopper.Kernel
         /// <summary>Undo records are kept by the document; the stand-in keeps only their names.</summary>
         public Guid RecordUndoEvent(string name) { m_document?.UndoNames.Add(name); return Guid.NewGuid(); }
 
-        public virtual bool AppendMenuItems(ToolStripDropDown menu) => true;
+        public virtual bool AppendMenuItems(ToolStripDropDown menu) { AppendAdditionalMenuItems(menu); return true; }
+        public virtual void AppendAdditionalMenuItems(ToolStripDropDown menu) { }
 
         public virtual bool Write(GH_IWriter writer)
         {

@@ -30,7 +30,7 @@ namespace Grasshopper.Kernel
             AppendAdditionalMenuItems(menu);
             return true;
         }
-        public virtual void AppendAdditionalMenuItems(ToolStripDropDown menu)
+        public override void AppendAdditionalMenuItems(ToolStripDropDown menu)
         {
             if (Kind == GH_ParamKind.output) return;
             Menu_AppendWireDisplay(menu);

@@ -14,7 +14,7 @@ namespace AllaTo
     /// <summary>
     /// Extension forms of the part's conversions and helpers, as the files call them.
     /// </summary>
-    internal static class Extensions
+    internal static class ExtensionForms
     {
         public static Point3d GetRhinoPoint(this Point point) => GeometryHelper.GetRhinoPoint(point);
         public static Vector3d GetRhinoVector(this Point point) => GeometryHelper.GetRhinoVector(point);
