@@ -91,28 +91,6 @@ namespace Grasshopper.Kernel.Types
         public void AddItem(IGH_QuickCast item) { if (!IsDefined(item)) _items.Add(item); }
     }
 
-    public static partial class GH_StringMatcher
-    {
-        /// <summary>The number of single-character edits that turn one text into the other.</summary>
-        public static int LevenshteinDistance(string a, string b)
-        {
-            a = a ?? ""; b = b ?? "";
-            var d = new int[b.Length + 1];
-            for (int j = 0; j <= b.Length; j++) d[j] = j;
-            for (int i = 1; i <= a.Length; i++)
-            {
-                int prev = d[0]; d[0] = i;
-                for (int j = 1; j <= b.Length; j++)
-                {
-                    int t = d[j];
-                    d[j] = Math.Min(Math.Min(d[j] + 1, d[j - 1] + 1), prev + (a[i - 1] == b[j - 1] ? 0 : 1));
-                    prev = t;
-                }
-            }
-            return d[b.Length];
-        }
-    }
-
     /// <summary>A quick-cast goo reads its value as every kind it can become; the rest throw.</summary>
     public abstract partial class GH_Goo<T>
     {
@@ -177,5 +155,31 @@ namespace Grasshopper.Kernel.Types
         public GH_QuickCastType QC_Type => GH_QuickCastType._interval;
         public override double QC_Num() => m_value.Length;
         public override Interval QC_Interval() => m_value;
+    }
+}
+
+// The text distance is the kernel's own utility (Grasshopper.Kernel), which the quick casts use.
+namespace Grasshopper.Kernel
+{
+    public static partial class GH_StringMatcher
+    {
+        /// <summary>The number of single-character edits that turn one text into the other.</summary>
+        public static int LevenshteinDistance(string a, string b)
+        {
+            a = a ?? ""; b = b ?? "";
+            var d = new int[b.Length + 1];
+            for (int j = 0; j <= b.Length; j++) d[j] = j;
+            for (int i = 1; i <= a.Length; i++)
+            {
+                int prev = d[0]; d[0] = i;
+                for (int j = 1; j <= b.Length; j++)
+                {
+                    int t = d[j];
+                    d[j] = Math.Min(Math.Min(d[j] + 1, d[j - 1] + 1), prev + (a[i - 1] == b[j - 1] ? 0 : 1));
+                    prev = t;
+                }
+            }
+            return d[b.Length];
+        }
     }
 }
