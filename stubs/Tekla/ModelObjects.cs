@@ -542,7 +542,7 @@ namespace Tekla.Structures.Model
 
     public abstract partial class Reinforcement : ModelObject
     {
-        public enum RebarOffsetTypeEnum { }
+        public enum RebarOffsetTypeEnum { OFFSET_TYPE_COVER_THICKNESS, OFFSET_TYPE_LEG_LENGTH }
         public ModelObject Father { get; set; }
         internal override ModelObject FatherObject => Father;
         public ArrayList OnPlaneOffsets { get; set; } = new ArrayList();

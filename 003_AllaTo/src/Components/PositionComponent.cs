@@ -146,7 +146,7 @@ namespace AllaTo.Components
                 pManager[i].Optional = true;
             }
 
-            ((PositionComponentAttributes)this.m_attributes).CurrentPosition = PositionComponentAttributes.Position.Center | PositionComponentAttributes.Position.Bottom;
+            CreateAttributes(); ((PositionComponentAttributes)this.m_attributes).CurrentPosition = PositionComponentAttributes.Position.Center | PositionComponentAttributes.Position.Bottom;
         }
 
         /// <summary>
