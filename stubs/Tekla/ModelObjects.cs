@@ -117,7 +117,7 @@ namespace Tekla.Structures.Model
 
     public partial class PolyBeam : Part
     {
-        public enum PolyBeamTypeEnum { BEAM }
+        public enum PolyBeamTypeEnum { BEAM, COLUMN, PANEL, PAD_FOOTING }
         public PolyBeamTypeEnum Type { get; set; }
         public Contour Contour { get; set; } = new Contour();
         public PolyBeam() { }
@@ -542,7 +542,7 @@ namespace Tekla.Structures.Model
 
     public abstract partial class Reinforcement : ModelObject
     {
-        public enum RebarOffsetTypeEnum { }
+        public enum RebarOffsetTypeEnum { OFFSET_TYPE_COVER_THICKNESS, OFFSET_TYPE_LEG_LENGTH }
         public ModelObject Father { get; set; }
         internal override ModelObject FatherObject => Father;
         public ArrayList OnPlaneOffsets { get; set; } = new ArrayList();

@@ -103,6 +103,7 @@ namespace Grasshopper.Kernel
                 if (goo == null && typeof(T) == typeof(IGH_GeometricGoo)) goo = GH_Convert.TextToGeometry(data) as T;
                 return goo != null;
             }
+            if ((goo = PreferredCast(data)) != null) return true;
             var fresh = InstantiateT();
             if (fresh == null || !fresh.CastFrom(data)) return false;
             goo = fresh;
