@@ -19,8 +19,10 @@ namespace Grasshopper.Kernel.Types
             if (m_value == null) return "Null Curve";
             var kind = m_value is LineCurve ? "Line" : m_value is PolylineCurve ? "Polyline" : m_value is ArcCurve a ? (a.IsCompleteCircle ? "Circle" : "Arc")
                 : m_value is PolyCurve ? "PolyCurve" : "Nurbs";
-            return $"{kind} Curve (L:{GH_Format.FormatDouble(m_value.GetLength())}) {m_value.PointAtStart} to {m_value.PointAtEnd}";
+            return $"{kind} Curve (L:{GH_Format.FormatDouble(m_value.GetLength())}) {Pt(m_value.PointAtStart)} to {Pt(m_value.PointAtEnd)}";
         }
+        // rounding noise (like the sine of a full turn) shows as zero
+        static string Pt(Point3d p) => GooText.Xyz(Math.Round(p.X, 10) + 0.0, Math.Round(p.Y, 10) + 0.0, Math.Round(p.Z, 10) + 0.0);
         public override BoundingBox Boundingbox => Freeform.Box(m_value);
         public override IGH_GeometricGoo DuplicateGeometry() => new GH_Curve(this);
         public override BoundingBox GetBoundingBox(Transform xform) => Freeform.Box(Freeform.Moved(m_value, xform));
