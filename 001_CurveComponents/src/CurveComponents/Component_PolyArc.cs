@@ -1,3 +1,4 @@
+using Rhino;
 using Grasshopper.Kernel;
 using System.Collections.Generic;
 using Rhino.Geometry;

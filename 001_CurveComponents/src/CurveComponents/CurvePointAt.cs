@@ -1,3 +1,4 @@
+using Grasshopper;
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -57,7 +58,7 @@ namespace CurveComponents
         {
             if (e.Button == MouseButtons.Left)
             {
-                var grip_location = Point.Round(e.CanvasLocation);
+                var grip_location = System.Drawing.Point.Round(e.CanvasLocation);
                 if (_grip.Contains(grip_location))
                 {
                     // A press sets the drag state only; autosave and undo wait for an actual move.

@@ -433,7 +433,7 @@ namespace CurveComponents.Offset
 
             var i = index;
 
-            if (edge.Node1.Type == NodeType.Normal)
+            if (edge.Node1.Type == NodeType.Offset)
             {
                 i++;
                 if (i >= Count)
