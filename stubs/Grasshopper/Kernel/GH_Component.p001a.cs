@@ -22,11 +22,6 @@ namespace Grasshopper.Kernel
 
     public partial interface IGH_Param { GH_SolutionPhase Phase { get; set; } }
 
-    public static partial class GH_Convert
-    {
-        public static Rectangle ToRectangle(RectangleF rectangle) => Rectangle.Round(rectangle);
-    }
-
     public abstract partial class GH_Attributes<T>
     {
         /// <summary>Wires are drawn by the canvas; without one there is nothing to draw.</summary>
