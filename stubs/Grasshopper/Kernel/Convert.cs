@@ -45,7 +45,7 @@ namespace Grasshopper.Kernel
             return true;
         }
 
-        /// <summary>The freeform geometry of a value: itself, a point object for a point, or a curve for curve-like values.</summary>
+        /// <summary>The freeform geometry of a value: itself, a point object for a point, a Brep for a box, or a curve for curve-like values.</summary>
         public static Rhino.Geometry.GeometryBase ToGeometryBase(object data)
         {
             if (data is IGH_Goo g) data = g.ScriptVariable();
@@ -53,6 +53,7 @@ namespace Grasshopper.Kernel
             {
                 case Rhino.Geometry.GeometryBase geometry: return geometry;
                 case Rhino.Geometry.Point3d p: return new Rhino.Geometry.Point(p);
+                case Rhino.Geometry.Box b: return Rhino.Geometry.Brep.CreateFromBox(b);
             }
             return GH_Curve.ToCurve(data as string == null ? data : null);
         }

@@ -1,10 +1,13 @@
 // Stand-in for the host SDK's preview and baking of geometric data: what goo draws and bakes, and a
 // component's default drawing of its outputs.
+using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
 using Grasshopper.Kernel.Types;
+using Rhino;
 using Rhino.Display;
+using Rhino.DocObjects;
 using Rhino.Geometry;
 
 namespace Grasshopper.Kernel
@@ -37,7 +40,13 @@ namespace Grasshopper.Kernel
     }
 
     /// <summary>A component previews the drawable items of its outputs, in the selection colours when selected.</summary>
-    public abstract partial class GH_Component
+    public partial interface IGH_BakeAwareObject
+    {
+        void BakeGeometry(RhinoDoc doc, List<Guid> obj_ids);
+        void BakeGeometry(RhinoDoc doc, ObjectAttributes att, List<Guid> obj_ids);
+    }
+
+    public abstract partial class GH_Component : IGH_BakeAwareObject
     {
         IEnumerable<IGH_PreviewData> PreviewItems() =>
             Hidden ? Enumerable.Empty<IGH_PreviewData>() : Params.Output.SelectMany(p => p.VolatileData.AllData(true)).OfType<IGH_PreviewData>();
@@ -63,6 +72,14 @@ namespace Grasshopper.Kernel
         {
             var meshes = new GH_PreviewMeshArgs(args.Viewport, args.Display, IsSelected ? args.ShadeMaterial_Selected : args.ShadeMaterial);
             foreach (var item in PreviewItems()) item.DrawViewportMeshes(meshes);
+        }
+
+        /// <summary>Adds the bakeable items of the outputs to the document.</summary>
+        public virtual void BakeGeometry(RhinoDoc doc, List<Guid> obj_ids) => BakeGeometry(doc, null, obj_ids);
+        public virtual void BakeGeometry(RhinoDoc doc, ObjectAttributes att, List<Guid> obj_ids)
+        {
+            foreach (var item in Params.Output.SelectMany(p => p.VolatileData.AllData(true)).OfType<IGH_BakeAwareData>())
+                if (item.BakeGeometry(doc, att, out var id)) obj_ids.Add(id);
         }
     }
 }

@@ -45,6 +45,12 @@ namespace Grasshopper.Kernel
                 Add(new Param_Curve(), name, nickname, description, access, new object[0]);
             public int AddGeometryParameter(string name, string nickname, string description, GH_ParamAccess access) =>
                 Add(new Param_Geometry(), name, nickname, description, access, new object[0]);
+            public int AddSurfaceParameter(string name, string nickname, string description, GH_ParamAccess access) =>
+                Add(new Param_Surface(), name, nickname, description, access, new object[0]);
+            public int AddBrepParameter(string name, string nickname, string description, GH_ParamAccess access) =>
+                Add(new Param_Brep(), name, nickname, description, access, new object[0]);
+            public int AddMeshParameter(string name, string nickname, string description, GH_ParamAccess access) =>
+                Add(new Param_Mesh(), name, nickname, description, access, new object[0]);
         }
     }
 }
