@@ -132,7 +132,9 @@ namespace Grasshopper.Kernel
                 return;
             }
             BeforeSolveInstance();
-            new GH_DataAccess(this).Run(SolveInstance);
+            // As in the host, an exception thrown by a solution becomes an error message of the component.
+            try { new GH_DataAccess(this).Run(SolveInstance); }
+            catch (Exception e) { AddRuntimeMessage(GH_RuntimeMessageLevel.Error, e.Message); }
             AfterSolveInstance();
         }
 
