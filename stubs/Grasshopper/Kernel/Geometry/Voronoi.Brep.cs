@@ -6,14 +6,13 @@ namespace Grasshopper.Kernel.Geometry.Voronoi
 {
     public partial class Cell3
     {
-        // one planar face per facet, joined
+        // one planar face per facet; facets that meet share their edges, so a whole cell is a closed solid
         public Brep ToBrep()
         {
-            var loops = Facets.Select(f => (Curve)new PolylineCurve(f.Points.Concat(new[] { f.Points[0] }))).ToList();
-            var faces = Brep.CreatePlanarBreps(loops, 1e-6);
-            if (faces == null || faces.Length == 0) return null;
-            var joined = Brep.JoinBreps(faces, 1e-6);
-            return joined == null || joined.Length == 0 ? null : joined[0];
+            var b = new Brep();
+            foreach (var f in Facets)
+                foreach (var face in Brep.CreatePlanarBreps(new PolylineCurve(f.Points.Concat(new[] { f.Points[0] })), 1e-6) ?? new Brep[0]) b.Append(face);
+            return b.Faces.Count == 0 ? null : b;
         }
     }
 }
