@@ -168,4 +168,117 @@ Public Class TriangulationComponentsTests
         Dim leaf = CType(CType(run("q").Params.Output(0).VolatileData.AllData(True).First(), GH_Curve).Value, PolylineCurve)
         Assert.Equal(New Point3d(0.75, 0.75, 0), leaf.Point(2))
     End Sub
+
+    Private Shared Function Geo(Of T)(run As HostRun, id As String, output As Integer, Optional index As Integer = 0) As T
+        Return CType(run(id).Params.Output(output).VolatileData.AllData(True).ElementAt(index), Object)
+    End Function
+
+    <Fact>
+    Public Sub VolumeVoronoiGivesClosedCellsAndFlagsThoseOnTheBox()
+        Dim run = Place("Component_VolumeVoronoi", "v", "set v.P 0,0,0 | 2,0,0 | -2,0,0 | 0,2,0 | 0,-2,0 | 0,0,2 | 0,0,-2")
+        Assert.All(run.Out("v", 0), Sub(s) Assert.Equal("Closed Brep", s))
+        ' The middle cell is the cube -1..1, inside the box -2..2 around the points; the others touch the box.
+        Assert.Equal({"False", "True", "True", "True", "True", "True", "True"}, run.Out("v", 1))
+        Dim box = Geo(Of GH_Brep)(run, "v", 0).Boundingbox
+        Assert.Equal(New Point3d(-1, -1, -1), box.Min)
+        Assert.Equal(New Point3d(1, 1, 1), box.Max)
+        run.Do("set v.P 0,0,0 | 0,0,0 | 2,2,2")
+        Assert.Contains("两个重合点被忽略", run.Messages("v", GH_RuntimeMessageLevel.Warning))
+    End Sub
+
+    <Fact>
+    Public Sub VoronoiCellIsTheBoxCornerNearestTheSeed()
+        Dim run = Place("Component_VoronoiCell", "c", "set c.P 0,0,0", "set c.N 2,0,0 | 0,2,0 | 0,0,2")
+        Dim cell = Geo(Of GH_Brep)(run, "c", 0).Value
+        Assert.True(cell.IsSolid)
+        Assert.Equal(6, cell.Faces.Count)
+        Assert.Equal(New Point3d(1, 1, 1), cell.GetBoundingBox(True).Max)
+        run.Do("set c.N 0,0,0")
+        Assert.Contains("在索引0处找到重合点。", run.Messages("c", GH_RuntimeMessageLevel.Warning))
+        Assert.Contains("必须至少提供一个有效的相邻", run.Messages("c", GH_RuntimeMessageLevel.Error))
+    End Sub
+
+    <Fact>
+    Public Sub FitSphereFindsTheUnitSphere()
+        Dim run = Place("Component_FitSphere", "f", "set f.P 1,0,0 | -1,0,0 | 0,1,0 | 0,0,1 | 0,0,-1")
+        Assert.Equal({"{0, 0, 0}"}, run.Out("f", 0))
+        Assert.Equal({"1"}, run.Out("f", 1))
+        Assert.Equal(1.0, Geo(Of GH_Surface)(run, "f", 2).Value.Faces(0).PointAt(0.3, 0.2).DistanceTo(Point3d.Origin), 9)
+        run.Do("set f.P 1,0,0 | 0,1,0")
+        Assert.Contains("用于拟合球体的点不足，你最少需要3个。", run.Messages("f", GH_RuntimeMessageLevel.Error))
+        run.Do("set f.P 1,0,0 | 0,1,0 | 0,0,1")
+        Assert.Contains("球体无法被拟合", run.Messages("f", GH_RuntimeMessageLevel.Error))
+    End Sub
+
+    <Fact>
+    Public Sub FacetDomeCutsTangentPlanesByTheirNeighbours()
+        Dim run = Place("Component_FacetDome", "d", "set d.P 0,0,1 | 1,0,0 | -1,0,0 | 0,1,0 | 0,-1,0")
+        ' The top facet is the square on z = 1 that the four side planes x, y = -1, 1 leave.
+        Dim top = Geo(Of GH_Curve)(run, "d", 0).Value
+        Assert.Equal(8.0, top.GetLength(), 6)
+        Assert.Equal(New Point3d(1, 1, 1), top.GetBoundingBox(True).Max)
+        ' A radius rounds the facets.
+        run.Do("set d.R 0.2")
+        Assert.IsType(Of PolyCurve)(Geo(Of GH_Curve)(run, "d", 0).Value)
+        run.Do("set d.P 0,0,1 | 1,0,0 | -1,0,0")
+        Assert.Contains("用于图案的点不足。你至少需要四个。", run.Messages("d", GH_RuntimeMessageLevel.Error))
+    End Sub
+
+    <Fact>
+    Public Sub ProjectPointHitsTheNearestSurfaceOrMesh()
+        Dim run = Place("Component_Delaunay", "d", "set d.P " & SquareAndCentre,
+                        "place f " & Ns & "Component_FitSphere", "set f.P 1,0,5 | -1,0,5 | 0,1,5 | 0,0,6 | 0,0,4",
+                        "place p " & Ns & "Component_ProjectPoint", "set p.P 0.25,0.5,10", "wire f.S p.G", "wire d.M p.G")
+        ' Straight down onto the unit sphere around 0,0,5 first.
+        Assert.Equal({"0"}, run.Out("p", 1))
+        Assert.Equal(5 + Math.Sqrt(0.6875), Geo(Of GH_Point)(run, "p", 0).Value.Z, 6)
+        ' From below the sphere, the mesh is hit.
+        run.Do("set p.P 0.25,0.5,3")
+        Assert.Equal({"{0.25, 0.5, 0}"}, run.Out("p", 0))
+        Assert.Equal({"1"}, run.Out("p", 1))
+        run.Do("wire f.C p.G")
+        Assert.Contains("类型为Point的几何体不被支持", run.Messages("p", GH_RuntimeMessageLevel.Warning))
+        run.Do("set p.D 0,0,0")
+        Assert.Contains("投影方向向量不能为零长度", run.Messages("p", GH_RuntimeMessageLevel.Error))
+    End Sub
+
+    <Fact>
+    Public Sub IsovistStopsEachRayAtTheFirstObstacle()
+        Dim run = Place("Component_Isovist", "i", "set i.P 0,0,0", "set i.N 4", "set i.R 10",
+                        "set i.O 3,-1,0,3,1,0 | {5,-5,0} {5,5,0} {-5,5,0} {-5,-5,0} {5,-5,0}")
+        Assert.Equal({"3", "5", "5", "5"}, run.Out("i", 1))
+        Assert.Equal({"0", "1", "1", "1"}, run.Out("i", 2))
+        run.Do("set i.N 0")
+        Assert.Contains("样本数必须大于0", run.Messages("i", GH_RuntimeMessageLevel.Error))
+        run.Do("set i.N 4", "set i.R 0")
+        Assert.Contains("样本半径必须大于0", run.Messages("i", GH_RuntimeMessageLevel.Error))
+    End Sub
+
+    <Fact>
+    Public Sub IsovistRayHitsBreps()
+        Dim run = Place("Component_VolumeVoronoi", "v", "set v.P 0,0,0 | 2,0,0 | 0,2,0 | 0,0,2",
+                        "place r " & Ns & "Component_IsovistRay", "set r.S 1,1,5,1,1,-5", "wire v.C r.O")
+        ' Down through the box 0..2: the cell of 0,0,2 is met first, on the box top.
+        Assert.Equal({"{1, 1, 2}"}, run.Out("r", 0))
+        Assert.Equal({"3"}, run.Out("r", 1))
+        Assert.Equal({"3"}, run.Out("r", 2))
+        run.Do("set r.R 2")
+        Assert.Equal({"-1"}, run.Out("r", 2))
+        run.Do("place p " & Ns & "Component_FitSphere", "set p.P 1,0,0 | -1,0,0 | 0,1,0 | 0,0,1 | 0,0,-1", "wire p.C r.O")
+        Assert.Contains("索引为4处的障碍属于未知类型。", run.Messages("r", GH_RuntimeMessageLevel.Error))
+    End Sub
+
+    <Fact>
+    Public Sub ObsoleteIsovistsFlagHitsOnCurves()
+        Dim run = Place("Component_Isovist_OBSOLETE", "i", "set i.P 0,0,0", "set i.N 2", "set i.R 10", "set i.O 3,-1,0,3,1,0",
+                        "place r " & Ns & "Component_IsovistRay_OBSOLETE", "set r.S 0,0,0,1,0,0", "set r.R 2", "set r.O 3,-1,0,3,1,0")
+        Assert.Equal({"3", "10"}, run.Out("i", 1))
+        Assert.Equal({"True", "False"}, run.Out("i", 2))
+        Assert.Equal({"False"}, run.Out("r", 2))
+        run.Do("set r.R 10")
+        Assert.Equal({"3"}, run.Out("r", 1))
+        Assert.Equal({"True"}, run.Out("r", 2))
+        run.Do("set r.R 0")
+        Assert.Contains("样本半径必须大于0", run.Messages("r", GH_RuntimeMessageLevel.Error))
+    End Sub
 End Class
