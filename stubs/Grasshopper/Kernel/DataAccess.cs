@@ -94,6 +94,8 @@ namespace Grasshopper.Kernel
         {
             result = default(T);
             if (goo == null) return false;
+            // geometry is handed out as a copy, so that a component may edit what it gets
+            if (goo is IGH_GeometricGoo geometry) goo = geometry.DuplicateGeometry();
             if (goo is T t) { result = t; return true; }
             if (goo.CastTo(out result)) return true;
             if (typeof(IGH_Goo).IsAssignableFrom(typeof(T)) && !typeof(T).IsAbstract && typeof(T).GetConstructor(Type.EmptyTypes) != null)

@@ -1,4 +1,4 @@
-// Stand-in for the host SDK: the members the curve components call beyond the core (angle tolerance, null counts,
+// Stand-in for the host SDK: the members the curve components call beyond the core (angle tolerance, bake, null counts,
 // solution phase and branch paths through the interfaces, trimming trees, wires by parameter display, point style).
 using System;
 using System.Collections.Generic;
@@ -13,6 +13,14 @@ namespace Grasshopper.Kernel
     {
         // the angle tolerance of the (stand-in) document, one degree in radians
         public static double DocumentAngleTolerance() => Math.PI / 180.0;
+
+        /// <summary>Adds the geometry of every output item to the document, with the given attributes.</summary>
+        public virtual void BakeGeometry(Rhino.RhinoDoc doc, Rhino.DocObjects.ObjectAttributes att, List<Guid> obj_ids)
+        {
+            foreach (var p in Params.Output)
+                foreach (var goo in p.VolatileData.AllData(true))
+                    if (GH_Convert.ToGeometryBase(goo) is Rhino.Geometry.GeometryBase g) obj_ids.Add(doc.Objects.Add(g, att));
+        }
     }
 
     public static partial class GH_DataAccessUtil
