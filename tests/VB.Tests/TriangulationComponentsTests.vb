@@ -176,7 +176,7 @@ Public Class TriangulationComponentsTests
     <Fact>
     Public Sub VolumeVoronoiGivesClosedCellsAndFlagsThoseOnTheBox()
         Dim run = Place("Component_VolumeVoronoi", "v", "set v.P 0,0,0 | 2,0,0 | -2,0,0 | 0,2,0 | 0,-2,0 | 0,0,2 | 0,0,-2")
-        Assert.All(run.Out("v", 0), Sub(s) Assert.Equal("Closed Brep", s))
+        Assert.All(run.Out("v", 0), Sub(s) Assert.Equal("Closed Brep (F:6 E:12)", s))
         ' The middle cell is the cube -1..1, inside the box -2..2 around the points; the others touch the box.
         Assert.Equal({"False", "True", "True", "True", "True", "True", "True"}, run.Out("v", 1))
         Dim box = Geo(Of GH_Brep)(run, "v", 0).Boundingbox

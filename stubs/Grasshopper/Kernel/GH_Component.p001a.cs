@@ -13,14 +13,6 @@ namespace Grasshopper.Kernel
     {
         // the angle tolerance of the (stand-in) document, one degree in radians
         public static double DocumentAngleTolerance() => Math.PI / 180.0;
-
-        /// <summary>Adds the geometry of every output item to the document, with the given attributes.</summary>
-        public virtual void BakeGeometry(Rhino.RhinoDoc doc, Rhino.DocObjects.ObjectAttributes att, List<Guid> obj_ids)
-        {
-            foreach (var p in Params.Output)
-                foreach (var goo in p.VolatileData.AllData(true))
-                    if (GH_Convert.ToGeometryBase(goo) is Rhino.Geometry.GeometryBase g) obj_ids.Add(doc.Objects.Add(g, att));
-        }
     }
 
     public static partial class GH_DataAccessUtil

@@ -87,6 +87,7 @@ namespace Grasshopper.Kernel.Types
                 case Brep b: return b;
                 case Surface s: return s.ToBrep();
                 case Box x: return Brep.CreateFromBox(x);
+                case Sphere sp: return sp.IsValid ? sp.ToNurbsSurface().ToBrep() : null;
                 case BoundingBox bb: return bb.IsValid ? Brep.CreateFromBox(bb) : null;
                 case Rectangle3d r: return r.IsValid ? Brep.CreateFromSurface(new PlaneSurface(r.Plane, r.X, r.Y)) : null;
                 case string text:
