@@ -1,4 +1,4 @@
-// Stand-in for the host SDK: the members the curve components call beyond the core (angle tolerance, null counts,
+// Stand-in for the host SDK: the members the curve components call beyond the core (angle tolerance, bake, null counts,
 // solution phase and branch paths through the interfaces, trimming trees, wires by parameter display, point style).
 using System;
 using System.Collections.Generic;
