@@ -1,6 +1,8 @@
 using System;
 using Grasshopper.Kernel;
 using Rhino.Geometry;
+using Rhino;
+using Grasshopper.Kernel.Types;
 
 namespace LinearXForms
 {

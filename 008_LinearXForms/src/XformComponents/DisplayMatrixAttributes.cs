@@ -3,6 +3,7 @@ using System.Drawing;
 using System.Windows.Forms;
 
 using Grasshopper.GUI.Canvas;
+using Grasshopper.GUI;
 using Grasshopper.Kernel;
 using Grasshopper.Kernel.Attributes;
 using Grasshopper.Kernel.Types;
