@@ -99,7 +99,9 @@ namespace Grasshopper.Kernel
             if (data is T t) { goo = t; return true; }
             if (typeof(T) == typeof(IGH_Goo) || typeof(T) == typeof(IGH_GeometricGoo))
             {
-                goo = data as T ?? GH_Convert.ToGoo(data) as T;
+                // text that reads as a point gives a point, as a panel wired to a geometry input does
+                var point = new GH_Point();
+                goo = data as T ?? (data is GH_String && point.CastFrom(data) ? point as T : null) ?? GH_Convert.ToGoo(data) as T;
                 return goo != null;
             }
             var fresh = InstantiateT();
