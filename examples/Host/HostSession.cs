@@ -94,6 +94,7 @@ namespace Host
                 case "menu": Menu(Arg(1), Arg(2)); break;
                 case "copy": Copy(Arg(1), Arg(2)); break;
                 case "insert": Insert(Arg(1), Arg(2)); break;
+                case "open": Open(Arg(1)); break;
                 case "draw": Draw(Arg(1)); return;
                 default: throw new ArgumentException("unknown command " + words[0]);
             }
@@ -142,15 +143,25 @@ namespace Host
             target.ExpireSolution(false);
         }
 
-        /// <summary>Clicks a context-menu item; submenu items are written "item > sub item".</summary>
+        /// <summary>Clicks a context-menu item of an object or of a component's input ("id.input"); submenu items are written "item > sub item"; "item > text" types into the item's text box.</summary>
         public void Menu(string id, string path)
         {
             var menu = new ToolStripDropDown();
-            Objects[id].AppendMenuItems(menu);
+            (Objects.TryGetValue(id, out var obj) ? obj : Param(id, false)).AppendMenuItems(menu);
             ToolStripItemCollection items = menu.Items;
             ToolStripMenuItem found = null;
             foreach (var step in path.Split('>').Select(s => s.Trim()))
             {
+                // A step below an item that holds a text box is typed into the box.
+                var box = items.OfType<ToolStripTextBox>().FirstOrDefault();
+                if (box != null)
+                {
+                    box.Text = step;
+                    // Typing ends with Enter: the box raises its key event as a keyboard would.
+                    typeof(ToolStripControlHost).GetMethod("OnKeyDown", BindingFlags.Instance | BindingFlags.NonPublic)
+                        .Invoke(box, new object[] { new KeyEventArgs(Keys.Enter) });
+                    return;
+                }
                 found = items.OfType<ToolStripMenuItem>().FirstOrDefault(i => i.Text == step || i.Text.Replace("&", "") == step)
                     ?? throw new ArgumentException("no menu item " + step);
                 items = found.DropDownItems;
@@ -158,10 +169,26 @@ namespace Host
             found.PerformClick();
         }
 
+        /// <summary>Double-clicks an object on the canvas; a dialog it opens answers with the "answer" text.</summary>
+        public void Open(string id)
+        {
+            var a = Objects[id].Attributes;
+            var e = new Grasshopper.GUI.GH_CanvasMouseEvent(a.Pivot, MouseButtons.Left);
+            if (a is GH_Attributes<IGH_Component> c) c.RespondToMouseDoubleClick(null, e);
+            else if (a is GH_Attributes<IGH_Param> p) p.RespondToMouseDoubleClick(null, e);
+        }
+
         /// <summary>Adds an input or output to a variable-parameter component, as the canvas's zoomable interface does.</summary>
         public void Insert(string id, string side)
         {
             var c = (IGH_Component)Objects[id];
+            if (c is IGH_VarParamComponent old)
+            {
+                // The older generation adds through the canvas's parameter manager.
+                var manager = new Grasshopper.GUI.GH_VariableParameterManager(old, side == "output" ? GH_VarParamSide.Output : GH_VarParamSide.Input);
+                if (!manager.AddParameter()) throw new InvalidOperationException($"{id} takes no new {side}");
+                return;
+            }
             var v = (IGH_VariableParameterComponent)c;
             var s = side == "output" ? GH_ParameterSide.Output : GH_ParameterSide.Input;
             var index = (s == GH_ParameterSide.Input ? c.Params.Input : c.Params.Output).Count;

@@ -89,7 +89,6 @@ namespace Grasshopper.Kernel
         public string Message { get; set; }
         public bool Hidden { get; set; }
         public virtual bool IsPreviewCapable => true;
-        public virtual BoundingBox ClippingBox => BoundingBox.Empty;
 
         protected abstract void RegisterInputParams(GH_InputParamManager pManager);
         protected abstract void RegisterOutputParams(GH_OutputParamManager pManager);
@@ -102,12 +101,11 @@ namespace Grasshopper.Kernel
         protected virtual void AppendAdditionalComponentMenuItems(ToolStripDropDown menu) { }
         public override bool AppendMenuItems(ToolStripDropDown menu)
         {
-            AppendAdditionalComponentMenuItems(menu);
+            AppendAdditionalMenuItems(menu);
             return true;
         }
+        public override void AppendAdditionalMenuItems(ToolStripDropDown menu) => AppendAdditionalComponentMenuItems(menu);
 
-        public virtual void DrawViewportWires(IGH_PreviewArgs args) { }
-        public virtual void DrawViewportMeshes(IGH_PreviewArgs args) { }
 
         public override void ClearData()
         {

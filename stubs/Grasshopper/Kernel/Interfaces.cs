@@ -9,7 +9,7 @@ namespace Grasshopper.Kernel
     public enum GH_GetterResult { success, cancel, accept }
     public enum GH_SolutionPhase { Blank, Collecting, Collected, Computing, Computed, Failed }
     public enum GH_ParamWireDisplay { @default, faint, hidden }
-    public enum GH_ObjectEventType { NickName, NickNameAccepted, Icon, IconDisplayMode, Sources, Layout, Options, Preview, Enabled, PersistentData, DataMatching, Custom }
+    public enum GH_ObjectEventType { NickName, NickNameAccepted, Icon, IconDisplayMode, Sources, Layout, Options, Preview, PreviewExposure, Enabled, PersistentData, DataMatching, Custom }
 
     /// <summary>An object that takes the text typed after its name when it is placed.</summary>
     public partial interface IGH_InitCodeAware { void SetInitCode(string code); }
@@ -31,16 +31,27 @@ namespace Grasshopper.Kernel
 
     public static partial class GH_UpgradeUtil
     {
-        /// <summary>Places a new component of the given class where the old one was and moves its wires over.</summary>
+        /// <summary>Places a new component of the given class where the old one was; it takes over the old
+        /// component's parameters (with their wires and settings), so it keeps only the parameters the old one had.</summary>
         public static IGH_Component SwapComponents(IGH_Component oldComponent, Guid newId)
         {
             var fresh = Instances.ComponentServer.EmitObject(newId) as IGH_Component;
             if (fresh == null) return null;
-            MigrateInputParameters(oldComponent, fresh, Enumerable.Range(0, Math.Min(oldComponent.Params.Input.Count, fresh.Params.Input.Count)).ToArray());
-            MigrateOutputParameters(oldComponent, fresh);
+            fresh.Params.Input.Clear();
+            fresh.Params.Output.Clear();
+            foreach (var p in oldComponent.Params.Input) fresh.Params.RegisterInputParam(p);
+            foreach (var p in oldComponent.Params.Output) fresh.Params.RegisterOutputParam(p);
+            oldComponent.Params.Input.Clear();
+            oldComponent.Params.Output.Clear();
             return SwapComponents(oldComponent, fresh, false) ? fresh : null;
         }
-        public static bool SwapComponents(IGH_Component oldComponent, IGH_Component newComponent) => SwapComponents(oldComponent, newComponent, false);
+        /// <summary>Puts the new component in the old one's place and moves the wires over, input by input and output by output.</summary>
+        public static bool SwapComponents(IGH_Component oldComponent, IGH_Component newComponent)
+        {
+            MigrateInputParameters(oldComponent, newComponent, Enumerable.Range(0, Math.Min(oldComponent.Params.Input.Count, newComponent.Params.Input.Count)).ToArray());
+            MigrateOutputParameters(oldComponent, newComponent);
+            return SwapComponents(oldComponent, newComponent, false);
+        }
         /// <summary>Puts the new component in the old one's place in its document (keeping its id when asked).</summary>
         public static bool SwapComponents(IGH_Component oldComponent, IGH_Component newComponent, bool keepInstanceGuid)
         {

@@ -99,11 +99,11 @@ namespace Grasshopper.Kernel
             if (data is T t) { goo = t; return true; }
             if (typeof(T) == typeof(IGH_Goo) || typeof(T) == typeof(IGH_GeometricGoo))
             {
-                // text that reads as a point gives a point, as a panel wired to a geometry input does
-                var point = new GH_Point();
-                goo = data as T ?? (data is GH_String && point.CastFrom(data) ? point as T : null) ?? GH_Convert.ToGoo(data) as T;
+                goo = data as T ?? GH_Convert.ToGoo(data) as T;
+                if (goo == null && typeof(T) == typeof(IGH_GeometricGoo)) goo = GH_Convert.TextToGeometry(data) as T;
                 return goo != null;
             }
+            if ((goo = PreferredCast(data)) != null) return true;
             var fresh = InstantiateT();
             if (fresh == null || !fresh.CastFrom(data)) return false;
             goo = fresh;
