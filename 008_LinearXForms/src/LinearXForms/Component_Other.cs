@@ -10,7 +10,7 @@ namespace LinearXForms
   {
     /// <summary>
     /// The point of the emitter closest to the given point: the point itself, the closest point on
-    /// a line or plane; for other geometry the centre of its box.
+    /// a line, plane, curve, surface, brep or mesh; for other geometry the centre of its box.
     /// </summary>
     private static Point3d FindRepelPoint(IGH_GeometricGoo emitter, Point3d point)
     {
@@ -19,6 +19,10 @@ namespace LinearXForms
         case Point3d p: return p;
         case Line l: return l.ClosestPoint(point, true);
         case Plane pl: return pl.ClosestPoint(point);
+        case Curve c: return c.ClosestPoint(point, out double t) ? c.PointAt(t) : c.PointAtStart;
+        case Surface s: return s.ClosestPoint(point);
+        case Brep b: return b.ClosestPoint(point);
+        case Mesh m: return m.ClosestPoint(point);
       }
       return emitter.Boundingbox.Center;
     }
