@@ -236,7 +236,7 @@ namespace XformComponents
         /// </summary>
         public bool SolveAll()
         {
-            while (!EverythingKnown)
+            for (var pass = 0; pass < 9 && !EverythingKnown; pass++)
             {
                 if (!AnglesKnown)
                 {
