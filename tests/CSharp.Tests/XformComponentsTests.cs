@@ -1,0 +1,123 @@
+using System;
+using System.Globalization;
+using System.Linq;
+using Grasshopper.Kernel;
+using Xunit;
+
+namespace CSharp.Tests
+{
+    public class XformComponentsTests
+    {
+        /// <summary>Places one component and gives it "nick=text" inputs; "nick<x,y,z" wires in a point made by a move.</summary>
+        static HostRun Run(string cls, params string[] inputs) =>
+            new HostRun().Do(new[] { "place c " + cls }.Concat(inputs.SelectMany(i => i.Contains("<")
+                ? new[] { "place p Component_Move", "set p.G " + i.Split('<')[1], "set p.T 0,0,0", "wire p.G c." + i.Split('<')[0] }
+                : new[] { "set c." + i.Replace("=", " ") })).ToArray());
+
+        static double[] Xyz(string text) =>
+            text.Trim('{', '}').Split(',').Select(s => double.Parse(s, CultureInfo.InvariantCulture)).ToArray();
+
+        static void Near(string expected, string actual)
+        {
+            double[] e = Xyz(expected), a = Xyz(actual);
+            Assert.True(e.Zip(a, (x, y) => Math.Abs(x - y)).All(d => d < 1e-9), $"expected {expected}, got {actual}");
+        }
+
+        [Theory]
+        [InlineData("Component_Move", "{2,2,3}", "Translation", "G=1,2,3", "T=1,0,0")]
+        [InlineData("Component_Mirror", "{1,2,-3}", "Scale", "G=1,2,3", "P=0,0,0")]
+        [InlineData("Component_Rotate", "{0,1,0}", "Rotation", "G=1,0,0")]
+        [InlineData("Component_Rotate3D", "{0,0,1}", "Rotation", "G=1,0,0", "X=0,-1,0")]
+        [InlineData("Component_RotateAxis", "{1,0,1}", "Rotation", "G=1,1,0")]
+        [InlineData("Component_RotateVector", "{0,-2,0}", "Generic", "G=2,0,0", "T=0,-1,0")]
+        [InlineData("Component_Scale", "{2,2,2}", "Scale", "G=1,1,1", "F=2")]
+        [InlineData("Component_ScaleNU", "{2,3,4}", "Scale", "G=1,1,1", "X=2", "Y=3", "Z=4")]
+        [InlineData("Component_Orient", "{1,0,5}", "Orientation", "G=1,0,0", "B=0,0,5")]
+        [InlineData("Component_OrientDir", "{5,0,2}", "Compound (Scale, Rotation, Translation)", "G=0,0,1", "pB=5,0,0", "dB=0,0,2")]
+        [InlineData("Component_Project", "{1,2,0}", "Projection", "G<1,2,3", "P=0,0,0")]
+        [InlineData("Component_ProjectAlong", "{-2,2,0}", "Compound (Projection, Rotation, Scale)", "G<1,2,3", "D=-1,0,-1")]
+        [InlineData("Component_ShearAngle", "{0.7071067811865476,0,0.7071067811865476}", "Generic", "G=0,0,1", "Ax=0", "Ay=0.7853981633974483")]
+        [InlineData("Component_ShearVector", "{1,0,1}", "Generic", "G=0,0,1", "T=1,0,1")]
+        [InlineData("Component_CameraObscura", "{-2,-4,-6}", "Generic", "G=1,2,3", "F=2")]
+        [InlineData("Component_BoxMapping", "{2,2,2}", "Compound (Scale, Orientation)", "G=1,1,1", "S=0,0,0,2,2,2", "T=0,0,0,4,4,4")]
+        [InlineData("Component_MoveOntoPlane", "{1,1,0}", "Translation", "G=1,1,5")]
+        [InlineData("Component_MoveAwayFrom", "{0,0,7}", "Translation", "G=0,0,2", "E=0,0,0", "D=5")]
+        public void TransformComponentsMoveAPointAndGiveTheirTransform(string cls, string point, string xform, params string[] inputs)
+        {
+            var run = Run(cls, inputs);
+            Assert.Empty(run.Messages("c", GH_RuntimeMessageLevel.Error));
+            Near(point, run.Out("c", 0).Single());
+            Assert.Equal(xform, run.Out("c", 1).Single());
+        }
+
+        [Fact]
+        public void CompoundInverseSplitAndApplyWorkOnTransforms()
+        {
+            var run = new HostRun().Do("place m1 Component_Move", "set m1.G 0,0,0", "set m1.T 1,0,0", "place m2 Component_Move", "set m2.G 0,0,0",
+                "set m2.T 1,0,0", "place cm Component_CompoundTransforms", "wire m1.X cm.T", "wire m2.X cm.T",
+                "place ap Component_ApplyTransform", "set ap.G 0,0,0", "wire cm.X ap.T", "place sp Component_SplitTransforms", "wire cm.X sp.T",
+                "place iv Component_InverseTransform", "wire m1.X iv.T", "place a2 Component_ApplyTransform", "set a2.G 2,0,0", "wire iv.T a2.T");
+            Assert.Equal("Compound (Translation, Translation)", run.Out("cm", 0).Single());
+            Near("{2,0,0}", run.Out("ap", 0).Single());
+            Assert.Equal(new[] { "Translation", "Translation" }, run.Out("sp", 0));
+            Near("{1,0,0}", run.Out("a2", 0).Single());
+        }
+
+        [Fact]
+        public void ArraysCopyAlongTheirSteps()
+        {
+            var run = Run("Component_ArrayLinear", "G=0,0,0", "D=0,0,1", "N=3");
+            Assert.Equal(new[] { "{0, 0, 0}", "{0, 0, 1}", "{0, 0, 2}" }, run.Out("c", 0));
+            var polar = Run("Component_ArrayPolar", "G=1,0,0", "N=4").Out("c", 0);
+            foreach (var (e, a) in new[] { "{1,0,0}", "{0,1,0}", "{-1,0,0}", "{0,-1,0}" }.Zip(polar, (e, a) => (e, a))) Near(e, a);
+            Assert.Equal(6, Run("Component_ArrayRectangular", "G=0,0,0", "X=3", "Y=2").Out("c", 0).Length);
+            Assert.Equal(8, Run("Component_ArrayBox", "G=0,0,0", "X=2", "Y=2", "Z=2").Out("c", 0).Length);
+            Assert.Equal(3, Run("Component_ArrayCurve", "G=0,0,0", "C=0,0,0,10,0,0", "N=3").Out("c", 0).Length);
+            var ks = Run("Component_Kaleidoscope", "G=1,0.5,0", "S=4").Out("c", 0);
+            Assert.Equal(4, ks.Length);
+            Near("{1,0.5,0}", ks[0]);
+        }
+
+        [Fact]
+        public void MorphsMoveLineEndsByTheirFormulas()
+        {
+            Assert.EndsWith("{1, 0, 0} to {0, 1, 10}", Run("Twist", "G=1,0,0,1,0,10", "X=0,0,0,0,0,10").Out("c", 0).Single());
+            Assert.EndsWith("{1, 0, 0} to {2, 0, 10}", Run("Taper", "G=1,0,0,1,0,10", "X=0,0,0,0,0,10", "R0=1", "R1=2").Out("c", 0).Single());
+        }
+
+        [Fact]
+        public void TriangleSolversAndCentres()
+        {
+            var rt = Run("RightTriangleTrig", "P=3", "Q=4");
+            Assert.Equal("5", rt.Out("c", 4).Single());
+            Assert.Equal(Math.Atan2(4, 3), double.Parse(rt.Out("c", 0).Single(), CultureInfo.InvariantCulture), 9);
+            var tt = Run("TriangleTrig", "A=3", "B=4", "C=5");
+            Assert.Equal(Math.PI / 2, double.Parse(tt.Out("c", 2).Single(), CultureInfo.InvariantCulture), 9);
+            var corners = new[] { "A=0,0,0", "B=3,0,0", "C=0,3,0" };
+            Near("{1,1,0}", Run("TriangleCentroid", corners).Out("c", 0).Single());
+            corners = new[] { "A=0,0,0", "B=4,0,0", "C=1,3,0" };
+            Near("{2,1,0}", Run("TriangleCircumcentre", corners).Out("c", 0).Single());
+            Near("{1,1,0}", Run("TriangleOrthocentre", corners).Out("c", 0).Single());
+        }
+
+        [Fact]
+        public void RejectedInputsGiveTheirMessages()
+        {
+            Assert.Contains("R边长大于P和Q的和，这不是一个有效的三角形。", Run("RightTriangleTrig", "P=1", "Q=1", "R=5").Messages("c", GH_RuntimeMessageLevel.Error));
+            // P longer than the hypotenuse: the solver stops with what it knows.
+            Assert.Null(Run("RightTriangleTrig", "P=5", "R=3").Out("c", 0).Single());
+            Assert.Contains("分段数必须大于0", Run("Component_Kaleidoscope", "G=1,0,0", "S=0").Messages("c", GH_RuntimeMessageLevel.Error));
+            Assert.Contains("自向量零长度", Run("Component_RotateVector", "G=1,0,0", "F=0,0,0").Messages("c", GH_RuntimeMessageLevel.Error));
+            Assert.Contains("来源方盒不能是退化的", Run("Component_BoxMapping", "G=1,1,1", "S=0,0,0,2,2,0", "T=0,0,0,4,4,4").Messages("c", GH_RuntimeMessageLevel.Error));
+        }
+
+        [Fact]
+        public void SanityCheckRescalesFarGeometryAndLeavesNearGeometry()
+        {
+            var run = Run("Component_SanityCheck", "G=1e7,0,0 | 1e7,100000,0");
+            Near("{0,-0.5,0}", run.Out("c", 0)[0]);
+            Near("{1e7,0,0}", run.Out("c", 1)[0]);
+            Assert.Contains("几何体被认为已经是理智的", Run("Component_SanityCheck", "G=1,2,3").Messages("c", GH_RuntimeMessageLevel.Remark));
+        }
+    }
+}
