@@ -119,5 +119,18 @@ namespace CSharp.Tests
             Near("{1e7,0,0}", run.Out("c", 1)[0]);
             Assert.Contains("几何体被认为已经是理智的", Run("Component_SanityCheck", "G=1,2,3").Messages("c", GH_RuntimeMessageLevel.Remark));
         }
+
+        [Fact]
+        public void MenusChangeSettingsThatCopiesKeep()
+        {
+            var run = Run("Component_RandomVariableTypes", "N=3").Do("menu c 点", "copy c2 c");
+            Assert.Equal("点", run["c"].Message);
+            Assert.Equal(XformComponents.Component_RandomVariableTypes.RandomType.Point, ((XformComponents.Component_RandomVariableTypes)run["c2"]).Type);
+            run.Do("set c.L0 0,0,0", "set c.L1 1,1,1");
+            Assert.Equal(3, run.Out("c", 0).Count(p => p.StartsWith("{")));
+            run.Do("place m Component_Move", "set m.G 0,0,0", "set m.T 1,2,3", "place t TransformMatrix", "wire m.X t", "menu t 5 小数位", "copy t2 t");
+            Assert.Equal(5, ((XformComponents.TransformMatrix)run.Host.Objects["t2"]).Digits);
+            Assert.Equal(3.0, ((XformComponents.TransformMatrix)run.Host.Objects["t"]).DisplayTransform.M23);
+        }
     }
 }
