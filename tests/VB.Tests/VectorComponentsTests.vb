@@ -293,6 +293,133 @@ Public Class VectorComponentsTests
     Assert.Contains("arrow {1, 1, 1} to {1, 1, 6} colour 0,0,255 thickness 3 head 1", r.Log.ToString())
   End Sub
 
+  <Fact>
+  Public Sub CurvesAreDividedByCountLengthDistanceAndDeviation()
+    Dim r = Run("Component_DivideCurve", "C=0,0,0,10,0,0", "N=5")
+    Assert.Equal({"{0, 0, 0}", "{2, 0, 0}", "{4, 0, 0}", "{6, 0, 0}", "{8, 0, 0}", "{10, 0, 0}"}, r.Out("c", 0))
+    Assert.Equal({"{1, 0, 0}"}, r.Out("c", 1).Distinct())
+    ' Kinks: the polyline's corner joins the single division's two ends.
+    Assert.Equal({"{0, 0, 0}", "{1, 0, 0}", "{1, 1, 0}"}, r.Do("set c.C {0,0,0} {1,0,0} {1,1,0}", "set c.N 1", "set c.K true").Out("c", 0))
+    Assert.Contains("此分隔数必须至少为0。", r.Do("set c.N -1").Messages("c", GH_RuntimeMessageLevel.Warning))
+    Assert.Equal({"0", "3", "6", "9"}, Run("Component_DivideCurveLength", "C=0,0,0,10,0,0", "L=3").Out("c", 2))
+    Assert.Contains("分隔长度太短,已终止操作", Run("Component_DivideCurveLength", "C=0,0,0,10,0,0", "L=0").Messages("c", Err))
+    Assert.Equal({"{0, 0, 0}", "{4, 0, 0}", "{8, 0, 0}"}, Run("Component_DivideCurveDistance", "C=0,0,0,10,0,0", "D=4").Out("c", 0))
+    Assert.Contains("分隔距离太短", Run("Component_DivideCurveDistance", "C=0,0,0,10,0,0", "D=0").Messages("c", Err))
+    ' Each chord is measured against the whole curve, so a half chord of a line is 5 from its far end.
+    r = Run("Component_DivideCurveDeviation", "C=0,0,0,10,0,0", "N=2")
+    Assert.Equal({"0", "5", "10"}, r.Out("c", 2))
+    Assert.Equal({"5", "5"}, r.Out("c", 3))
+    Assert.Contains("Count must be larger than one", r.Do("set c.N 1").Messages("c", Err))
+  End Sub
+
+  <Fact>
+  Public Sub CurveFramesAtAParameterAndAtDivisions()
+    Dim f = Pl(Run("Component_CurveFrame", "C={0,0,0} {1,1,0} {2,0,0}", "t=0.5"))
+    Assert.Equal(New Point3d(0.5, 0.5, 0), f.Origin)
+    Same(New Vector3d(1, 1, 0) / Math.Sqrt(2), f.XAxis)
+    f = Pl(Run("Component_CurveFrameHorizontal", "C=0,0,0,10,0,10", "t=0"))
+    Same(Vector3d.ZAxis, f.ZAxis)
+    Same(Vector3d.XAxis, f.XAxis)
+    Dim r = Run("Component_CurvePerpFrame", "C=0,0,0,10,0,0", "t=5")
+    Assert.Equal(New Point3d(5, 0, 0), Pl(r).Origin)
+    Same(Vector3d.XAxis, Pl(r).ZAxis)
+    Assert.Contains("参数不在曲线区间内，结果可能在意料之外。", r.Do("set c.t 20").Messages("c", GH_RuntimeMessageLevel.Warning))
+    Assert.Equal({"0", "5", "10"}, Run("Component_CurveFrames", "C=0,0,0,10,0,0", "N=2").Out("c", 1))
+    Assert.Equal({"0", "7.071067812", "14.14213562"}, Run("Component_CurveFramesHorizontal", "C=0,0,0,10,0,10", "N=2").Out("c", 1))
+    r = Run("Component_CurvePerpFrames", "C=0,0,0,10,0,0", "N=2")
+    Assert.Equal({"O:{0, 0, 0} Z:{1, 0, 0}", "O:{5, 0, 0} Z:{1, 0, 0}", "O:{10, 0, 0} Z:{1, 0, 0}"}, r.Out("c", 0))
+    Assert.Equal({"O:{5, 0, 0} Z:{1, 0, 0}"}, r.Do("set c.N 2", "set c.A false").Out("c", 0).Skip(1).Take(1))
+    Assert.Contains("O:{10, 0, 0} Z:{1, 0, 0}", Run("Component_CurvePerpendicular_OBSOLETE", "C=0,0,0,10,0,0", "N=2").Out("c", 0))
+  End Sub
+
+  <Fact>
+  Public Sub SurfacesAreDividedIntoPointsAndFrames()
+    ' A surface typed as a rectangle: 4 by 2 on the world XY plane.
+    Dim r = Run("Component_DivideSurface", "S=4,2", "U=2", "V=1")
+    Assert.Equal({"{4, 0, 0}", "{4, 2, 0}"}, r.Out("c", 0).Skip(4))
+    Assert.Equal(3, r("c").Params.Output(0).VolatileData.PathCount)
+    Assert.Equal({"{0, 0, 1}"}, r.Out("c", 1).Distinct())
+    Assert.Equal({"{2, 0, 0}", "{2, 2, 0}"}, Run("Component_DivideSurface_OBSOLETE", "S=4,2", "U=2", "V=1").Out("c", 0).Skip(2).Take(2))
+    Assert.Equal("O:{2, 2, 0} Z:{0, 0, 1}", Run("Component_SurfaceFrames", "S=4,2", "U=2", "V=1").Out("c", 0)(3))
+    Assert.Equal({"{0, 0, 0}", "{0, 2, 0}", "{2, 0, 0}"}, Run("Component_SurfaceFrames_OBSOLETE", "S=4,2", "U=2", "V=1").Out("c", 1).Take(3))
+    ' A rectangle wired from a grid is a surface too.
+    r = Run("Component_RectangularGrid", "Sx=3", "Sy=1", "Ex=1", "Ey=1").Do("place d Component_DivideSurface", "wire c.0 d.S", "set d.U 1", "set d.V 1")
+    Assert.Contains("{3, 1, 0}", r.Out("d", 0))
+  End Sub
+
+  <Fact>
+  Public Sub HexagonalTriangularAndRadialGrids()
+    Dim r = Run("Component_HexagonalGrid", "Ex=2", "Ey=1")
+    Assert.Equal({"{0, 0, 0}", "{1.5, 0.8660254038, 0}"}, r.Out("c", 1))
+    Assert.Equal("Polyline Curve (L:6) {1, 0, 0} to {1, 0, 0}", r.Out("c", 0)(0))
+    Assert.Contains("栅格尺度不能小于。", r.Do("set c.Ex 0").Messages("c", Err))
+    r = Run("Component_TriangularGrid", "Ex=2", "Ey=1")
+    Assert.Equal({"{0.5, 0.2886751346, 0}", "{1, 0.5773502692, 0}"}, r.Out("c", 1))
+    Assert.Contains("无效的栅格平面", r.Do("set c.P 0,0,0,0,0,0").Messages("c", Err))
+    r = Run("Component_RadialGrid", "Er=1", "Ep=3")
+    Assert.Equal({"{0, 1, 0}", "{0.8660254038, -0.5, 0}", "{-0.8660254038, -0.5, 0}"}, r.Out("c", 1).Skip(3))
+    Assert.Contains("栅格极向尺度不能小于3。", r.Do("set c.Ep 2").Messages("c", Err))
+    r = Run("Component_RadialGrid_OBSOLETE", "Er=1", "Ep=3")
+    Assert.Equal(3, r.Out("c", 1).Length)
+    Assert.Contains("栅格径向尺度不能小于1。", r.Do("set c.Er 0").Messages("c", Err))
+  End Sub
+
+  <Fact>
+  Public Sub ObsoleteGridsGivePolylineCells()
+    Dim r = Run("Component_RectangularGrid_OBSOLETE", "Ex=1", "Ey=1")
+    Assert.Equal({"Polyline Curve (L:6) {0, 0, 0} to {0, 0, 0}"}, r.Out("c", 0))
+    Assert.Equal({"{0, 0, 0}", "{0, 2, 0}", "{1, 0, 0}", "{1, 2, 0}"}, r.Out("c", 1))
+    Assert.Contains("栅格尺度不能小于。", Run("Component_SquareGrid_OBSOLETE", "Ex=0").Messages("c", Err))
+    r = Run("Component_PointGridRectangular_OBSOLETE", "X=1", "Y=1")
+    Assert.Equal(9, r.Out("c", 0).Length)
+    Assert.Equal("O:{0.5, 0.5, 0} Z:{0, 0, 1}", r.Out("c", 2)(3))
+    r = Run("Component_PointGridHexagonal_OBSOLETE", "R=1")
+    Assert.Equal(6, r.Out("c", 0).Length)
+    Assert.Equal({"Polyline Curve (L:6) {1, 0, 0} to {1, 0, 0}"}, r.Out("c", 1))
+  End Sub
+
+  <Fact>
+  Public Sub PointsAndNumbersByTheMask()
+    Assert.Equal({"1", "2", "3", "4", "5", "6"}, Run("Component_PointsToNumbers", "P=1,2,3 | 4,5,6").Out("c", 0))
+    Dim r = Run("Component_NumbersToPoints", "N=1 | 2 | 3 | 4 | 5 | 6")
+    Assert.Equal({"{1, 2, 3}", "{4, 5, 6}"}, r.Out("c", 0))
+    Assert.Contains("数值的数量必须是3的倍数。", r.Do("set c.N 1 | 2 | 3 | 4").Messages("c", Err))
+    Assert.Equal({"{2, 0, 1}"}, r.Do("set c.M zx").Out("c", 0).Take(1))
+    Assert.Equal({"3", "1"}, Run("Component_PointsToNumbers", "P=1,2,3", "M=zx").Out("c", 0))
+  End Sub
+
+  <Fact>
+  Public Sub PointsAreSortedAlongACurveAndPulledToFreeformGeometry()
+    Dim r = Run("Component_SortPointsAlongCurve", "P=5,1,0 | 1,1,0 | 9,-1,0", "C=0,0,0,10,0,0")
+    Assert.Equal({"{1, 1, 0}", "{5, 1, 0}", "{9, -1, 0}"}, r.Out("c", 0))
+    Assert.Equal({"1", "0", "2"}, r.Out("c", 1))
+    Assert.Equal({"{3, 0, 0}", "4"}, Run("Component_PullPoint", "P=3,4,0", "G=0,0,0,10,0,0").Outs())
+    r = Run("Component_PullPoint", "P=1,1,5")
+    DirectCast(r("c").Params.Input(1), GH_PersistentParam(Of IGH_GeometricGoo)).SetPersistentData(New GH_Surface(New PlaneSurface(Plane.WorldXY, New Interval(0, 4), New Interval(0, 2))))
+    r("c").ExpireSolution(False)
+    Assert.Equal({"{1, 1, 0}", "5"}, r.Do("set c.P 1,1,5").Outs())
+  End Sub
+
+  <Fact>
+  Public Sub PlaneSliceRegionIsBoundedByThePlanes()
+    Dim r = Run("Component_PlaneSliceRegion", "B=1,0,0,1,0,0 | -1,0,0,1,0,0 | 0,1,0,0,1,0 | 0,-2,0,0,1,0")
+    Assert.Equal({"Polyline Curve (L:10) {1, -2, 0} to {1, -2, 0}"}, r.Out("c", 0))
+    Assert.Contains("创建平面区域需要至少3个有效交集", r.Do("set c.B 1,0,0,1,0,0 | 0,1,0,0,1,0").Messages("c", Err))
+  End Sub
+
+  <Fact>
+  Public Sub DotDisplayDrawsAndBakesSphereMeshes()
+    Dim r = Run("Component_DotDisplay", "P=0,0,0 | 1,0,0", "C=255,0,0", "S=0.5").Do("menu c 懒惰(L)", "copy d c")
+    Assert.Equal("贪婪", r("d").Message)
+    r.Do("set d.P 0,0,0 | 1,0,0", "draw d")
+    ' Two spheres of 61 by 31 vertices each, built in the solution.
+    Assert.Contains("draw: false-colour mesh of 3782 vertices, 3782 colours", r.Log.ToString())
+    Dim ids As New List(Of Guid)
+    DirectCast(r("d"), GH_Component).BakeGeometry(Rhino.RhinoDoc.ActiveDoc, Nothing, ids)
+    Assert.Equal(1, ids.Count)
+    Assert.Contains("尺寸必须大于零。", r.Do("set c.S -1").Messages("c", Err))
+  End Sub
+
   Private Shared Function Round(s As String) As String
     Return Text.RegularExpressions.Regex.Replace(s, "-?\d+(\.\d+)?E-1\d", "0")
   End Function
