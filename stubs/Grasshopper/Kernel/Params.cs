@@ -127,6 +127,8 @@ namespace Grasshopper.Kernel
         /// <summary>Takes data from the sources, or from the persistent data where there are none.</summary>
         public override void CollectData()
         {
+            // a component's output holds what its component set
+            if (m_owner != null && Kind == GH_ParamKind.output) return;
             m_data.Clear();
             if (_sources.Count == 0) CollectVolatileData_Custom(); else CollectVolatileData_FromSources();
             if (DataMapping == GH_DataMapping.Flatten) m_data.Flatten();
