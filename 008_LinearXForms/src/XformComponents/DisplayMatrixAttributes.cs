@@ -204,7 +204,7 @@ namespace XformComponents
       {
         var box = GH_Convert.ToRectangle(Bounds);
         var capsule = GH_Capsule.CreateCapsule(box, GH_Palette.Normal, 0, 0);
-        capsule.AddInputGrip(this.InputGrip);
+        capsule.AddInputGrip(this.InputGrip.Y);
         capsule.Render(graphics, Selected, Owner.Locked, false);
         capsule.Dispose();
 
