@@ -132,5 +132,70 @@ namespace CSharp.Tests
             Assert.Equal(5, ((XformComponents.TransformMatrix)run.Host.Objects["t2"]).Digits);
             Assert.Equal(3.0, ((XformComponents.TransformMatrix)run.Host.Objects["t"]).DisplayTransform.M23);
         }
+
+        /// <summary>Adds a floating host parameter to the canvas, then runs the script lines.</summary>
+        static HostRun Floating(HostRun run, string id, IGH_Param param, params string[] lines)
+        {
+            run.Host.Objects[id] = param;
+            run.Host.Document.AddObject(param, false);
+            return run.Do(lines);
+        }
+
+        [Fact]
+        public void TwistedBoxesFromCornersAndSurfacesAndTheBoxMorphIntoThem()
+        {
+            var run = Run("Component_CreateTwistedBox", "A=0,0,0", "B=2,0,0", "C=2,2,0", "D=0,2,0", "E=0,0,2", "F=2,0,2", "G=2,2,4", "H=0,2,2")
+                .Do("place bm Component_BoxMorph", "set bm.G 0.5,0.5,0.5", "set bm.R 0,0,0,1,1,1", "wire c.B bm.T", "place t Parameter_TwistedBox", "wire c.B t", "draw t");
+            Near("{1,1,1.25}", run.Out("bm", 0).Single());
+            Assert.Equal(12, run.Log.ToString().Split('\n').Count(l => l.StartsWith("draw: line ")));
+            Assert.Contains("无法从退化的方盒进行变形", run.Do("set bm.R 0,0,0,1,1,0").Messages("bm", GH_RuntimeMessageLevel.Error));
+            Assert.Contains("{4, 2, 3}", Run("Component_CreateSurfaceBox", "S=0,0,4,2", "D=0 To 4, 0 To 2", "H=3").Out("c", 0).Single());
+            Assert.EndsWith("{4, 0, 1}; {4, 2, 1}; {0, 2, 1})", Run("Component_Create2SurfaceBox", "Sa=0,0,4,2", "Da=0 To 4, 0 To 2",
+                "Sb=0,0,1 4,0,1 4,2,1 0,2,1", "Db=0 To 1, 0 To 1").Out("c", 0).Single());
+        }
+
+        [Fact]
+        public void ControlPointDeformMovesMatchingControlPointsOfCurvesSurfacesAndMeshes()
+        {
+            Assert.EndsWith("{0, 0, 0} to {4, 0, 1}", Run("Component_ControlPointDeform", "G=0,0,0,4,0,0", "P=4,0,0", "M=0,0,1").Out("c", 0).Single());
+            var run = Floating(Run("Component_ControlPointDeform", "P=4,2,0", "M=0,0,1"), "s", new Grasshopper.Kernel.Parameters.Param_Surface(), "set s 0,0,4,2", "wire s c.G");
+            var srf = ((Grasshopper.Kernel.Types.GH_Brep)run["c"].Params.Output[0].VolatileData.AllData(true).Single()).Value.Faces[0];
+            Assert.Equal(1, srf.PointAt(4, 2).Z, 9);
+            run = Floating(Floating(Run("Component_ControlPointDeform", "P=1,1,1", "M=0,0,1"), "b", new Grasshopper.Kernel.Parameters.Param_Brep(), "set b 0,0,0,1,1,1"),
+                "m", new Grasshopper.Kernel.Parameters.Param_Mesh(), "wire b m", "wire m c.G");
+            var mesh = ((Grasshopper.Kernel.Types.GH_Mesh)run["c"].Params.Output[0].VolatileData.AllData(true).Single()).Value;
+            Assert.Equal(2, mesh.Vertices.Max(v => v.Z));
+            Assert.Contains("有不止一张面的Breps不能通过控制点来畸变。", run.Do("place c2 Component_ControlPointDeform", "wire b c2.G", "set c2.P 1,1,1", "set c2.M 0,0,1").Messages("c2", GH_RuntimeMessageLevel.Error));
+            Assert.Contains("你必须提供等量的点与运动向量", Run("Component_ControlPointDeform", "G=1,1,1", "P=1,1,1", "M=0,0,1|0,0,2").Messages("c", GH_RuntimeMessageLevel.Error));
+            Assert.Contains("类型为Point的几何体不能由控制点来畸变", Run("Component_ControlPointDeform", "G=1,1,1", "P=1,1,1", "M=0,0,1").Messages("c", GH_RuntimeMessageLevel.Error));
+        }
+
+        [Fact]
+        public void SurfaceMirrorsAndMorphsCarryPointsOntoSurfaces()
+        {
+            Near("{1,1,-3}", Run("Component_MirrorSurface", "G=1,1,3", "S=0,0,4,2").Out("c", 0).Single());
+            Near("{5,1,-1}", Run("Component_MirrorSurface", "G=5,1,1", "S=0,0,4,2").Out("c", 0).Single());
+            Near("{3,1,-1}", Run("Component_MirrorSurface", "G=5,1,1", "S=0,0,4,2", "F=false").Out("c", 0).Single());
+            var old = Run("Component_MirrorSurface_OBSOLETE", "P=1,1,3", "S=0,0,4,2", "F=false");
+            Near("{1,1,-3}", old.Out("c", 0).Single());
+            Assert.Equal("6", old.Out("c", 1).Single());
+            var uvw = new[] { "G=0.5,0.5,0.5", "R=0,0,0,1,1,1", "S=0,0,4,2", "U=0 To 4", "V=0 To 2", "W=0 To 1" };
+            Near("{2,1,0.5}", Run("Component_MorphToSurfaceSpace", uvw).Out("c", 0).Single());
+            Assert.Contains("曲面空间U尺度不能为0", Run("Component_MorphToSurfaceSpace", uvw.Concat(new[] { "U=1 To 1" }).ToArray()).Messages("c", GH_RuntimeMessageLevel.Error));
+            var splop = Run("Splop", "G=1,1,0", "S=0,0,4,2", "uv=2,1,0");
+            Near("{3,2,0}", splop.Out("c", 0).Single());
+            Near("{1,2,0}", splop.Do("menu c.A Degrees", "set c.A 90", "copy c2 c").Out("c", 0).Single());
+            Assert.Equal(6, ((IGH_Component)splop.Host.Objects["c2"]).Params.Input.Count);
+            Near("{4,2,1}", Run("Sporph", "G=0.5,0.5,0", "S0=0,0,4,2", "P0=0,0,0", "S1=0,0,1 8,0,1 8,4,1 0,4,1", "P1=0,0,0").Out("c", 0).Single());
+        }
+
+        [Fact]
+        public void MatrixDisplayKeepsItsDigitsThroughACopy()
+        {
+            var run = new HostRun().Do("place m Component_ConstructMatrix", "set m.R 2", "set m.C 2", "set m.V 1|2|3|4", "place d DisplayMatrix", "wire m.M d",
+                "menu d 5 小数位", "copy d2 d");
+            Assert.Equal(5, ((XformComponents.DisplayMatrix)run.Host.Objects["d2"]).Digits);
+            Assert.Equal(3.0, ((XformComponents.DisplayMatrix)run.Host.Objects["d"]).CurrentMatrix[1, 0]);
+        }
     }
 }

@@ -90,7 +90,8 @@ namespace Rhino.Geometry
         public int JoinNakedEdges(double tolerance) => 0;
         public Brep CapPlanarHoles(double tolerance) => null;
         public static Brep[] CreateFilletEdges(Brep brep, IEnumerable<int> edgeIndices, IEnumerable<double> startRadii, IEnumerable<double> endRadii, BlendType blendType, RailType railType, double tolerance) => new Brep[0];
-        public static Brep CopyTrimCurves(BrepFace trimSource, Surface surfaceSource, double tolerance) => null;
+        // an untrimmed face has no trims to copy; mapping a trim outline onto another surface is kernel work
+        public static Brep CopyTrimCurves(BrepFace trimSource, Surface surfaceSource, double tolerance) => trimSource?.Outline == null ? CreateFromSurface(surfaceSource) : null;
 
         public Point3d ClosestPoint(Point3d testPoint)
             => ClosestPoint(testPoint, out Point3d p, out ComponentIndex _, out double _, out double _, 0, out Vector3d _) ? p : Point3d.Unset;
