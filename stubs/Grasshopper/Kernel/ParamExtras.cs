@@ -81,7 +81,14 @@ namespace Grasshopper.Kernel
             Menu_AppendSeparator(menu);
             Menu_AppendDestroyPersistent(menu);
             Menu_AppendInternaliseData(menu);
+            if (!AngleParameter) return;
+            Menu_AppendItem(menu, "Degrees", (s, e) => { UseDegrees = true; ExpireSolution(true); }, true, UseDegrees);
+            Menu_AppendItem(menu, "Radians", (s, e) => { UseDegrees = false; ExpireSolution(true); }, true, !UseDegrees);
         }
+
+        /// <summary>A parameter can hold angles: the user picks degrees or radians; components read UseDegrees and convert.</summary>
+        public bool AngleParameter { get; set; }
+        public bool UseDegrees { get; set; }
         protected void Menu_AppendDestroyPersistent(ToolStripDropDown menu) =>
             Menu_AppendItem(menu, "Clear values", (s, e) => { ClearPersistentData(); ExpireSolution(true); }, PersistentDataCount > 0);
         /// <summary>Copies the data that flows in now into the persistent data and drops the wires.</summary>

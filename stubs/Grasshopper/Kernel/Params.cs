@@ -199,12 +199,15 @@ namespace Grasshopper.Kernel
         public override bool Write(GH_IWriter writer)
         {
             base.Write(writer);
+            if (AngleParameter) writer.SetBoolean("UseDegrees", UseDegrees);
             return _persistent.IsEmpty || _persistent.Write(writer.CreateChunk("PersistentData"));
         }
 
         public override bool Read(GH_IReader reader)
         {
             base.Read(reader);
+            var degrees = false;
+            if (reader.TryGetBoolean("UseDegrees", ref degrees)) UseDegrees = degrees;
             var chunk = reader.FindChunk("PersistentData");
             return chunk == null || _persistent.Read(chunk);
         }

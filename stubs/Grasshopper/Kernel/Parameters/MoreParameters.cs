@@ -45,32 +45,6 @@ namespace Grasshopper.Kernel.Parameters
         public override Guid ComponentGuid => new Guid("7fa15783-70da-485c-98c0-a099e6988c3b");
     }
 
-    /// <summary>A number parameter can hold angles: the user picks degrees or radians; components read UseDegrees and convert.</summary>
-    public partial class Param_Number
-    {
-        public bool AngleParameter { get; set; }
-        public bool UseDegrees { get; set; }
-
-        public override void AppendAdditionalMenuItems(ToolStripDropDown menu)
-        {
-            base.AppendAdditionalMenuItems(menu);
-            if (!AngleParameter) return;
-            Menu_AppendItem(menu, "Degrees", (s, e) => { UseDegrees = true; ExpireSolution(true); }, true, UseDegrees);
-            Menu_AppendItem(menu, "Radians", (s, e) => { UseDegrees = false; ExpireSolution(true); }, true, !UseDegrees);
-        }
-        public override bool Write(GH_IWriter writer)
-        {
-            if (AngleParameter) writer.SetBoolean("UseDegrees", UseDegrees);
-            return base.Write(writer);
-        }
-        public override bool Read(GH_IReader reader)
-        {
-            var degrees = false;
-            if (reader.TryGetBoolean("UseDegrees", ref degrees)) UseDegrees = degrees;
-            return base.Read(reader);
-        }
-    }
-
     /// <summary>An integer parameter may name some of its values; the menu sets the value by name.</summary>
     public partial class Param_Integer
     {
