@@ -182,6 +182,7 @@ namespace CSharp.Tests
             var uvw = new[] { "G=0.5,0.5,0.5", "R=0,0,0,1,1,1", "S=0,0,4,2", "U=0 To 4", "V=0 To 2", "W=0 To 1" };
             Near("{2,1,0.5}", Run("Component_MorphToSurfaceSpace", uvw).Out("c", 0).Single());
             Assert.Contains("曲面空间U尺度不能为0", Run("Component_MorphToSurfaceSpace", uvw.Concat(new[] { "U=1 To 1" }).ToArray()).Messages("c", GH_RuntimeMessageLevel.Error));
+            Assert.Contains("参考空间的体积不能为0", Run("Component_MorphToSurfaceSpace", uvw.Concat(new[] { "R=0,0,0,1,1,0" }).ToArray()).Messages("c", GH_RuntimeMessageLevel.Error));
             var splop = Run("Splop", "G=1,1,0", "S=0,0,4,2", "uv=2,1,0");
             Near("{3,2,0}", splop.Out("c", 0).Single());
             Near("{1,2,0}", splop.Do("menu c.A Degrees", "set c.A 90", "copy c2 c").Out("c", 0).Single());
