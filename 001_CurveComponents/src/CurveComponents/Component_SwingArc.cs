@@ -61,7 +61,7 @@ namespace CurveComponents
       {
         double r0 = double.NaN;
         // Input index 1 is the plane parameter, not the radius; the radius is input 2.
-        if (!DA.GetData(1, ref r0)) return;
+        if (!DA.GetData(2, ref r0)) return;
         // The absolute value is taken, so a negative radius acts like its positive value.
         r0 = Math.Abs(r0);
 
@@ -70,7 +70,7 @@ namespace CurveComponents
         else
         {
           GH_Plane plane = null;
-          DA.GetData<GH_Plane>(2, ref plane);
+          DA.GetData<GH_Plane>(1, ref plane);
 
           tSpheres = BaseSpheres(pts, r0);
         }

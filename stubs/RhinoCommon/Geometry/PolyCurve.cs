@@ -33,7 +33,12 @@ namespace Rhino.Geometry
             for (int i = 0; i < m_segs.Count; i++) { var d = m_segs[i].Domain; if (below ? t > d.T0 && t <= d.T1 : t >= d.T0 && t < d.T1) return i; }
             return t <= Domain.T0 ? 0 : m_segs.Count - 1;
         }
-        internal override Vector3d[] Eval(double t, int n, bool below) => m_segs[SegmentIndex(t, below)].Eval(t, n, below);
+        internal override Vector3d[] Eval(double t, int n, bool below)
+        {
+            // an empty chain evaluates to unset values
+            if (m_segs.Count == 0) return Enumerable.Repeat(Vector3d.Unset, n + 1).ToArray();
+            return m_segs[SegmentIndex(t, below)].Eval(t, n, below);
+        }
         internal override Curve SubCurve(double t0, double t1)
         {
             var r = new PolyCurve();

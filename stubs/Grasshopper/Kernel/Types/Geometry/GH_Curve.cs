@@ -37,7 +37,7 @@ namespace Grasshopper.Kernel.Types
             return true;
         }
 
-        /// <summary>The curve a value stands for: curves, lines, circles, arcs, polylines, rectangles, or text.</summary>
+        /// <summary>The curve a value stands for: curves, lines, circles, arcs, ellipses, polylines, rectangles, or text.</summary>
         internal static Curve ToCurve(object source)
         {
             switch (source)
@@ -47,6 +47,7 @@ namespace Grasshopper.Kernel.Types
                 case Line l: return l.IsValid ? new LineCurve(l) : null;
                 case Circle c: return c.IsValid ? new ArcCurve(c) : null;
                 case Arc a: return a.IsValid ? new ArcCurve(a) : null;
+                case Ellipse e: return e.IsValid ? e.ToNurbsCurve() : null;
                 case Polyline p: return p.Count > 1 ? new PolylineCurve(p) : null;
                 case Rectangle3d r: return r.IsValid ? new PolylineCurve(r.ToPolyline()) : null;
                 case string s: return Parse(s);

@@ -1,0 +1,131 @@
+using System;
+using System.Globalization;
+using System.Linq;
+using Grasshopper.Kernel;
+using Grasshopper.Kernel.Types;
+using Rhino.Geometry;
+using Xunit;
+
+namespace CSharp.Tests
+{
+    public class CurveComponentsTests
+    {
+        const string NS = "CurveComponents.";
+        // Lines of a script are split at ';'; "place x Class" may leave out the namespace.
+        static HostRun Run(string script) => new HostRun().Do(script.Split(';').Select(s => s.Trim()).Where(s => s.Length > 0)
+            .Select(s => s.StartsWith("place ") && s.Split(' ').Length == 3 && !s.Contains(".") ? s.Insert(s.LastIndexOf(' ') + 1, NS) : s).ToArray());
+
+        static string N(double x) => (Math.Round(x, 6) + 0.0).ToString("0.######", CultureInfo.InvariantCulture);
+        static string P(Point3d p) => $"{N(p.X)},{N(p.Y)},{N(p.Z)}";
+        /// <summary>What an output item measures: curves by length and ends, circles and arcs by radius and centre.</summary>
+        static string Show(object v)
+        {
+            switch (v is IGH_Goo g ? g.ScriptVariable() : v)
+            {
+                case null: return "null";
+                case Curve c: return $"L{N(c.GetLength())} {P(c.PointAtStart)}>{P(c.PointAtEnd)}{(c.IsClosed ? " closed" : "")}";
+                case Line l: return $"L{N(l.Length)} {P(l.From)}>{P(l.To)}";
+                case Circle c: return $"r{N(c.Radius)} @{P(c.Center)}";
+                case Arc a: return $"r{N(a.Radius)} @{P(a.Center)} a{N(a.Angle)}";
+                case Point3d p: return P(p);
+                case Plane p: return $"O{P(p.Origin)} Z{P((Point3d)p.ZAxis)}";
+                case Rectangle3d r: return $"L{N(r.Circumference)} {P(r.Corner(0))}>{P(r.Corner(2))}";
+                case double d: return N(d);
+                case object o: return o.ToString();
+            }
+        }
+        static string Out(HostRun run, string id, int output) =>
+            string.Join(" | ", run[id].Params.Output[output].VolatileData.AllData(false).Select(Show));
+
+        [Theory]
+        // primitives
+        [InlineData("place x Component_Line; set x.A 0,0,0; set x.B 3,4,0", 0, "L5 0,0,0>3,4,0")]
+        [InlineData("place x Component_Circle; set x.R 2", 0, "r2 @0,0,0")]
+        [InlineData("place x Component_CircleCNR; set x.C 1,1,0; set x.R -2", 0, "r2 @1,1,0")]
+        [InlineData("place x Component_Circle3Pt; set x.A 1,0,0; set x.B 0,1,0; set x.C -1,0,0", 2, "1")]
+        [InlineData("place x Component_CircleFitPoints; set x.P 1,0,0.1 | 0,1,-0.1 | -1,0,0.1 | 0,-1,-0.1", 0, "r1.004988 @0,0,0")]
+        [InlineData("place x Component_CircleTanTan; set x.A 0,0,0,4,0,0; set x.B 0,2,0,4,2,0; set x.P 2,1,0", 0, "r1 @2,1,0")]
+        [InlineData("place x Component_CircleTanTanTan; set x.A 0,0,0,4,0,0; set x.B 0,2,0,4,2,0; set x.C 0,-1,0,0,3,0; set x.P 1.2,0.9,0", 0, "r1 @1,1,0")]
+        [InlineData("place x Component_Ellipse; set x.R1 2; set x.R2 1", 0, "L9.688448 2,0,0>2,0,0 closed")]
+        [InlineData("place x Component_Ellipse; set x.R1 1; set x.R2 2", 1, "0,1.732051,0")]
+        [InlineData("place x Component_InCircle; set x.A 0,0,0; set x.B 4,0,0; set x.C 0,3,0", 0, "r1 @1,1,0")]
+        [InlineData("place x Component_InEllipse; set x.A 0,0,0; set x.B 4,0,0; set x.C 0,3,0", 1, "O0,0,0 Z0,0,1")]
+        [InlineData("place x Component_Arc; set x.R 2", 1, "6.283185")]
+        [InlineData("place a Component_Arc; place x Component_Arc2; wire a.A x.0; set x.R 3; set x.2 0 To 1", 0, "r3 @0,0,0 a1")]
+        [InlineData("place x Component_Arc3Pt; set x.A 1,0,0; set x.B 0,1,0; set x.C -1,0,0", 0, "r1 @0,0,0 a3.141593")]
+        [InlineData("place x Component_ArcSED; set x.S 0,0,0; set x.E 2,0,0; set x.D 0,1,0", 0, "r1 @1,0,0 a3.141593")]
+        [InlineData("place x Component_BiArc; set x.S 0,0,0; set x.Ts 0,1,0; set x.E 4,0,0; set x.Te 0,-1,0", 2, "L6.283185 0,0,0>4,0,0")]
+        [InlineData("place a Component_Circle; place b Component_CircleCNR; set b.C 5,0,0; place x Component_TangentArcs; wire a.C x.A; wire b.C x.B; set x.R 4", 0, "r4 @2.5,-4.330127,0 a1.047198")]
+        [InlineData("place a Component_Circle; place x Component_TangentLines; set x.P 5,0,0; wire a.C x.C", 0, "L4.898979 5,0,0>0.2,0.979796,0")]
+        [InlineData("place a Component_Circle; place b Component_CircleCNR; set b.C 5,0,0; place x Component_TangentLinesEx; wire a.C x.A; wire b.C x.B", 0, "L5 0,1,0>5,1,0")]
+        [InlineData("place a Component_Circle; place b Component_CircleCNR; set b.C 5,0,0; place x Component_TangentLinesIn; wire a.C x.A; wire b.C x.B", 0, "L4.582576 0.4,0.916515,0>4.6,-0.916515,0")]
+        [InlineData("place x Component_Line2Plane; set x.L 0,0,0,1,0,0; set x.A 1,0,0,1,0,0; set x.B 3,5,0,1,0,0", 0, "L2 1,0,0>3,0,0")]
+        [InlineData("place x Component_Line4Pt; set x.L 0,0,0,1,0,0; set x.A -1,1,0; set x.B 5,2,0", 0, "L6 -1,0,0>5,0,0")]
+        [InlineData("place x Component_LineFitPoints; set x.P 0,0,0 | 1,1,0 | 2,2,0", 0, "L2.828427 0,0,0>2,2,0")]
+        [InlineData("place x Component_LineSDL; set x.S 1,0,0; set x.D 0,0,3; set x.L 2", 0, "L2 1,0,0>1,0,2")]
+        [InlineData("place x Component_Polygon; set x.R 1; set x.S 4", 1, "5.656854")]
+        [InlineData("place x Component_PolygonEdge; set x.E0 0,0,0; set x.E1 1,0,0; set x.P 0.5,1,0", 0, "L6 0,0,0>0,0,0 closed")]
+        [InlineData("place x Component_Rectangle", 1, "12")]
+        [InlineData("place x Component_Rectangle2Pt; set x.R 1", 1, "28.283185")]
+        [InlineData("place x Component_Rectangle3Pt; set x.A 0,0,0; set x.B 2,0,0; set x.C 1,3,0", 0, "L10 0,0,0>2,3,0")]
+        // splines
+        [InlineData("place x Component_BezierSpan; set x.A 0,0,0; set x.At 1,0,0; set x.B 3,0,0; set x.Bt -1,0,0", 1, "3")]
+        [InlineData("place x Component_Curve; set x.V 0,0,0 | 1,1,0 | 2,0,0 | 3,1,0; set x.D 1", 0, "L4.242641 0,0,0>3,1,0")]
+        [InlineData("place x Component_InterpCurve; set x.V 0,0,0 | 1,0,0 | 2,0,0; set x.K 0", 1, "2")]
+        [InlineData("place x Component_Polyline; set x.V 0,0,0 | 1,0,0 | 1,1,0; set x.C true", 0, "L3.414214 0,0,0>0,0,0 closed")]
+        [InlineData("place x Component_KinkyCurve; set x.V 0,0,0 | 1,0,0 | 1,1,0 | 2,1,0", 0, "L3 0,0,0>2,1,0")]
+        [InlineData("place x Component_PolyArc; set x.V 0,0,0 | 2,0,0 | 2,2,0; set x.T 0,-1,0", 0, "L5.141593 0,0,0>2,2,0")]
+        [InlineData("place x Component_InterpCurveWithTangents; set x.V 0,0,0 | 1,0,0 | 2,0,0; set x.Ts 1,0,0; set x.Te 1,0,0", 1, "2")]
+        [InlineData("place x Component_InterpTangentialCurve; set x.V 0,0,0 | 1,0,0 | 2,0,0; set x.T 1,0,0 | 1,0,0 | 1,0,0", 0, "L2 0,0,0>2,0,0")]
+        [InlineData("place x Component_SubCurve; set x.C 0,0,0,2,0,0; set x.D 0.5 To 1", 0, "L0.5 0.5,0,0>1,0,0")]
+        [InlineData("place x Component_TweenCurves; set x.A 0,0,0,2,0,0; set x.B 0,2,0,2,2,0", 0, "L2 0,1,0>2,1,0")]
+        [InlineData("place x Component_NurbsCurve; set x.P 0,0,0 | 1,1,0 | 2,0,0; set x.W 1 | 1 | 1; set x.K 0 | 0 | 1 | 1", 1, "2.295587")]
+        [InlineData("place x Component_NurbsKnotVector; set x.N 5; set x.D 3", 0, "0 | 0 | 0 | 1 | 2 | 2 | 2")]
+        [InlineData("place x Component_BlendCurve; set x.A 0,0,0,1,0,0; set x.B 2,0,0,3,0,0; set x.C 0", 0, "L1 1,0,0>2,0,0")]
+        [InlineData("place x Component_BlendCurveThroughPoint; set x.A 0,0,0,1,0,0; set x.B 3,0,0,4,0,0; set x.P 2,0,0; set x.C 1", 0, "L2 1,0,0>3,0,0")]
+        [InlineData("place x Component_Catenary; set x.A 0,0,0; set x.B 4,0,0; set x.L 6", 0, "L5.999468 0,0,0>4,0,0")]
+        [InlineData("place x Component_ConnectCurves; set x.C 0,0,0,1,0,0 | 2,0,0,3,0,0; set x.G 0; set x.L false", 0, "L3 0,0,0>3,0,0")]
+        // utilities
+        [InlineData("place x Component_ExtendCurve; set x.C 0,0,0,2,0,0; set x.L0 1; set x.L1 1", 0, "L4 -1,0,0>3,0,0")]
+        [InlineData("place x Component_FlipCurve; set x.C 0,0,0,2,0,0", 0, "L2 2,0,0>0,0,0")]
+        [InlineData("place x Component_JoinCurves; set x.C 0,0,0,2,0,0 | 2,2,0,2,0,0", 0, "L4 0,0,0>2,2,0")]
+        [InlineData("place x Component_CurveSeam; set x.C {0,0,0} {2,0,0} {2,2,0} {0,2,0} {0,0,0}; set x.t 1.5", 0, "L8 2,1,0>2,1,0 closed")]
+        [InlineData("place x Component_FilletCurve; set x.C {0,0,0} {2,0,0} {2,2,0}; set x.t 1; set x.R 0.5", 0, "L3.785398 0,0,0>2,2,0")]
+        [InlineData("place x Component_OffsetCurve; set x.C {0,0,0} {2,0,0} {2,2,0} {0,2,0} {0,0,0}; set x.D 0.5; set x.3 1", 0, "L12 -0.5,-0.5,0>-0.5,-0.5,0 closed")]
+        [InlineData("place x Component_OffsetCurveLoose; set x.C 0,0,0,2,0,0; set x.D 0.5; set x.P 0,0,0", 0, "L2 0,-0.5,0>2,-0.5,0")]
+        [InlineData("place x Component_OffsetCurveLoose3D; set x.C {0,0,0} {2,0,0} {2,2,0}; set x.D 0.5", 0, "L4 0.353553,-0.353553,0>2.353553,1.646447,0")]
+        [InlineData("place x Component_CollapsePolylineSegments; set x.P {0,0,0} {1,0,0} {1.1,0,0} {2,0,0}; set x.t 0.5", 1, "1")]
+        [InlineData("place x Component_RebuildCurve; set x.C {0,0,0} {1,1,0} {2,0,0}; set x.D 3; set x.N 6", 0, "L2.717586 0,0,0>2,0,0")]
+        [InlineData("place x Component_ReducePolyline; set x.P {0,0,0} {1,0.01,0} {2,0,0}; set x.T 0.1", 1, "1")]
+        [InlineData("place x Component_SmoothPolyline; set x.P {0,0,0} {1,1,0} {2,0,0}; set x.S 1", 0, "L2 0,0,0>2,0,0")]
+        [InlineData("place x Component_CurveToPolyline; set x.C {0,0,0} {1,1,0} {2,0,0}", 1, "2")]
+        [InlineData("place x Component_SimplifyCurve; set x.C {0,0,0} {1,0,0} {2,0,0} {2,1,0}", 1, "True")]
+        [InlineData("place x Component_ShatterCurve; set x.0 0,0,0,2,0,0; set x.1 0.5 | 1.5", 0, "L0.5 0,0,0>0.5,0,0 | L1 0.5,0,0>1.5,0,0 | L0.5 1.5,0,0>2,0,0")]
+        // intersections
+        [InlineData("place x Component_CurveIntersection; set x.A 0,0,0,2,2,0; set x.B 0,2,0,2,0,0", 0, "1,1,0")]
+        [InlineData("place x Component_CurveSelfIntersection; set x.C {0,0,0} {2,2,0} {2,0,0} {0,2,0}", 0, "1,1,0 | 1,1,0")]
+        [InlineData("place x Component_CurvesIntersection; set x.C 0,0,0,2,2,0 | 0,2,0,2,0,0 | 0,1,0,2,1,0", 0, "1,1,0 | 1,1,0 | 1,1,0")]
+        [InlineData("place x Component_CurveLineIntersection; set x.C {0,0,0} {2,0,0} {2,2,0}; set x.L 0,1,0,1,1,0", 0, "2,1,0")]
+        [InlineData("place x Component_LineLineIntersection; set x.A 0,0,0,2,2,0; set x.B 0,2,0,2,0,0", 2, "1,1,0")]
+        [InlineData("place x Component_CurvePlaneIntersection; set x.C {0,0,0} {2,0,0} {2,2,0}; set x.P 0,1,0,0,1,0", 0, "2,1,0")]
+        [InlineData("place x Component_LinePlaneIntersection; set x.L 0,0,0,2,2,0; set x.P 1,0,0,1,0,0", 0, "1,1,0")]
+        [InlineData("place x Component_TrimCurveRegion; set x.C 0,0,0,4,0,0; set x.R {1,-1,0} {3,-1,0} {3,1,0} {1,1,0} {1,-1,0}", 1, "L1 0,0,0>1,0,0 | L1 3,0,0>4,0,0")]
+        [InlineData("place x Component_TrimCurveMultipleRegions; set x.C 0,0,0,4,0,0; set x.R {1,-1,0} {2,-1,0} {2,1,0} {1,1,0} {1,-1,0} | {3,-1,0} {5,-1,0} {5,1,0} {3,1,0} {3,-1,0}", 0, "L1 1,0,0>2,0,0 | L1 3,0,0>4,0,0")]
+        // hidden and obsolete versions
+        [InlineData("place x Component_Arc_OBSOLETE; set x.R 2", 0, "L6.283185 2,0,0>-2,0,0")]
+        [InlineData("place x Component_Arc3Pt_OBSOLETE; set x.A 1,0,0; set x.B 0,1,0; set x.C -1,0,0", 2, "1")]
+        [InlineData("place x Component_ArcSED_OBSOLETE; set x.S 0,0,0; set x.E 2,0,0; set x.D 0,1,0", 0, "L3.141593 0,0,0>2,0,0")]
+        [InlineData("place x Component_CircleFit_OBSOLETE; set x.A 0,0,0,1; set x.B 5,0,0,1; set x.R 4", 0, "r4 @2.5,-4.330127,0")]
+        [InlineData("place x Component_CurveLineIntersection_OBSOLETE; set x.C {0,0,0} {2,0,0} {2,2,0}; set x.L 0,1,0,1,1,0", 0, "2,1,0")]
+        [InlineData("place x Component_CurveLineIntersection_OBSOLETEASWELL; set x.C {0,0,0} {2,0,0} {2,2,0}; set x.L 0,1,0,1,1,0", 2, "1")]
+        [InlineData("place x Component_InterpCurve_OBSOLETE; set x.V 0,0,0 | 1,0,0 | 2,0,0", 1, "2")]
+        [InlineData("place x Component_InterpCurveWithTangents_OBSOLETE; set x.V 0,0,0 | 1,0,0 | 2,0,0; set x.Ts 1,0,0; set x.Te 1,0,0", 1, "2")]
+        [InlineData("place x Component_InterpCurveWithTangents_OBSOLETEASWELL; set x.V 0,0,0 | 1,0,0 | 2,0,0; set x.Ts 1,0,0; set x.Te 1,0,0", 1, "2")]
+        [InlineData("place x Component_PolyArc_OBSOLETE; set x.V 0,0,0 | 1,1,0 | 2,0,0 | 3,-1,0", 0, "L4.712389 0,0,0>3,-1,0")]
+        [InlineData("place x Component_Rectangle_OBSOLETE; set x.R 0", 1, "7")]
+        [InlineData("place x Component_Rectangle3Pt_OBSOLETE; set x.A 0,0,0; set x.B 2,0,0; set x.C 1,3,0", 1, "10")]
+        [InlineData("place x ComponentTwoByFourJam; set x.R {0,0,0} {10,0,0} {10,10,0} {0,10,0} {0,0,0}; set x.W 1; set x.S 100", 0, "L28.185347 0.71,0,0>9.219883,10,0")]
+        [InlineData("place x CurveComponents.Offset.OffsetPolylineComponent; set x.P {0,0,0} {2,0,0} {2,2,0} {0,2,0} {0,0,0}; set x.D 0.5", 0, "L4 0.5,0.5,0>0.5,0.5,0 closed")]
+                public void JobComputes(string script, int output, string expected) => Assert.Equal(expected, Out(Run(script), "x", output));
+    }
+}
