@@ -176,6 +176,7 @@ namespace Host
             var e = new Grasshopper.GUI.GH_CanvasMouseEvent(a.Pivot, MouseButtons.Left);
             if (a is GH_Attributes<IGH_Component> c) c.RespondToMouseDoubleClick(null, e);
             else if (a is GH_Attributes<IGH_Param> p) p.RespondToMouseDoubleClick(null, e);
+            else a.GetType().GetMethod("RespondToMouseDoubleClick")?.Invoke(a, new object[] { null, e });
         }
 
         /// <summary>Adds an input or output to a variable-parameter component, as the canvas's zoomable interface does.</summary>

@@ -107,6 +107,16 @@ namespace AnalysisComponents
         measurements[j] = new DepthMeasurement(curve, t, span, plane);
       }
 
+      // The shallowest and deepest measured points (rays that hit nothing are left out).
+      var hits = measurements.Where(m => !double.IsInfinity(m.Depth)).OrderBy(m => m.Depth).ToList();
+      if (hits.Count > 0)
+      {
+        DA.SetData(0, hits[0].Parameter);
+        DA.SetData(1, hits[0].Depth);
+        DA.SetData(2, hits[hits.Count - 1].Parameter);
+        DA.SetData(3, hits[hits.Count - 1].Depth);
+      }
+
       for (var j = 0; j < measurements.Length - 1; j++)
       {
         var display = new DepthDisplay(measurements[j], measurements[j + 1], gradient);

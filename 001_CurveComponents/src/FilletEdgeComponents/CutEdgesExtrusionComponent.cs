@@ -280,9 +280,8 @@ namespace FilletEdgeComponents
       }
 
       var ydir = Vector3d.Zero;
-      // Skips one more vertex so the y direction is built only from vertices after the one used
-      // for x.
-      i++;
+      // i is already past the vertex used for x (an extra increment here skipped one more, so a
+      // triangle found no y direction).
 
       // The loop stops before the closing vertex, which repeats vertex 0 and would add nothing.
       for (; i < polyline.SegmentCount; i++)
@@ -290,8 +289,7 @@ namespace FilletEdgeComponents
         ydir += polyline[i] - polyline[0];
       }
 
-      // With fewer than four distinct vertices no y direction is collected and this throws, even
-      // for a valid triangle.
+      // Only vertices in line with the first two leave no y direction.
       if (ydir.IsZero)
       {
         throw new ArgumentException("在此多重直线上没有找到非零y轴方向。");

@@ -1,4 +1,4 @@
-// Stand-in for the host SDK: baking (writing a component's geometry into the geometry library's document) and the document's angle tolerance.
+// Stand-in for the host SDK: baking (writing a component's geometry into the geometry library's document).
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -14,8 +14,6 @@ namespace Grasshopper.Kernel
 
     public abstract partial class GH_Component
     {
-        public static double DocumentAngleTolerance() => RhinoDoc.ActiveDoc?.ModelAngleToleranceRadians ?? Math.PI / 180;
-
         /// <summary>Bakes every output item that can bake itself and collects the new object ids.</summary>
         public virtual void BakeGeometry(RhinoDoc doc, ObjectAttributes att, List<Guid> obj_ids)
         {

@@ -1,0 +1,96 @@
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using Grasshopper.Kernel;
+using Rhino;
+using Xunit;
+
+namespace CSharp.Tests
+{
+    /// <summary>Part 001's analysis, dimension, Brep edge and gallery jobs, run through the host.</summary>
+    public class CurveAnalysisTests
+    {
+        const string Square = "{0,0,0} {2,0,0} {2,2,0} {0,2,0} {0,0,0}";
+
+        /// <summary>Places component "c" of the class and sets its inputs ("name text"); "@circle r" wires a circle of radius r from part 001's circle job.</summary>
+        static HostRun Job(string cls, params string[] inputs)
+        {
+            var run = new HostRun().Do("place c " + cls);
+            foreach (var input in inputs)
+            {
+                var parts = input.Split(new[] { ' ' }, 2);
+                if (parts[1].StartsWith("@circle "))
+                    run.Do("place ci CurveComponents.Component_Circle", "set ci.R " + parts[1].Substring(8), $"wire ci.C c.{parts[0]}");
+                else run.Do($"set c.{parts[0]} {parts[1]}");
+            }
+            return run;
+        }
+
+        /// <summary>The outputs that the expected text names: outputs split by " ; ", items by " | ", "*" for an output not checked.</summary>
+        static string Outputs(HostRun run, string expected) =>
+            string.Join(" ; ", expected.Split(new[] { " ; " }, StringSplitOptions.None).Select((e, i) => e == "*" ? e : string.Join(" | ", run.Out("c", i))));
+
+        [Theory]
+        [InlineData("AnalysisComponents.Component_EndPoints", "C 0,0,0,3,4,0", "{0, 0, 0} ; {3, 4, 0}")]
+        [InlineData("AnalysisComponents.Component_CurveMidPoint", "C 0,0,0,3,4,0", "{1.5, 2, 0}")]
+        [InlineData("AnalysisComponents.Component_Length", "C 0,0,0,3,4,0", "5")]
+        [InlineData("AnalysisComponents.Component_EvaluateCurve", "C 0,0,0,3,4,0; t 2.5", "{1.5, 2, 0} ; {0.6, 0.8, 0} ; 0")]
+        [InlineData("AnalysisComponents.Component_EvaluateCurve", "C {0,0,0} {2,0,0} {2,2,0}; t 1", "{2, 0, 0} ; {0, 1, 0} ; 1.570796327")]
+        [InlineData("AnalysisComponents.Component_CurveCurvature", "C @circle 2; t 0", "{2, 0, 0} ; {-0.5, 0, 0}")]
+        [InlineData("AnalysisComponents.Component_Closed", "C @circle 2", "True ; False")]
+        [InlineData("AnalysisComponents.Component_Closed", "C 0,0,0,3,4,0", "False ; False")]
+        [InlineData("AnalysisComponents.Component_Planar", "C @circle 2", "True ; O:{2, 0, 0} Z:{0, 0, 1} ; 0")]
+        [InlineData("AnalysisComponents.Component_PointInRegion", "P 1,1,0; C " + Square, "2 ; {1, 1, 0}")]
+        [InlineData("AnalysisComponents.Component_PointInRegion", "P 9,9,5; C " + Square, "0 ; {9, 9, 0}")]
+        [InlineData("AnalysisComponents.Component_PointInRegion", "P 2,1,0; C " + Square, "1")]
+        [InlineData("AnalysisComponents.Component_PointInRegions", "P 5,5,0; C " + Square + " | {4,4,0} {6,4,0} {6,6,0} {4,6,0} {4,4,0}", "2 ; 1 ; {5, 5, 0}")]
+        [InlineData("AnalysisComponents.Component_PointInRegions", "P 9,9,0; C " + Square, "0 ; -1")]
+        [InlineData("AnalysisComponents.Component_PolygonCenterPoint", "P " + Square, "{1, 1, 0} ; {1, 1, 0} ; {1, 1, 0}")]
+        [InlineData("AnalysisComponents.Component_PolygonCenterPoint", "P {0,0,0} {4,0,0} {0,3,0} {0,0,0}", "{1.333333333, 1, 0} ; {1.5, 1, 0} ; {1.333333333, 1, 0}")]
+        [InlineData("AnalysisComponents.Component_CurveClosestPoint", "P 3,5,0; C 0,0,0,10,0,0", "{3, 0, 0} ; 3 ; 5")]
+        [InlineData("AnalysisComponents.Component_DeconstructArc", "A @circle 2", "O:{0, 0, 0} Z:{0, 0, 1} ; 2 ; 0 To 6.283185307")]
+        [InlineData("AnalysisComponents.Component_DeconstructRectangle", "R 0,0,3,2", "O:{0, 0, 0} Z:{0, 0, 1} ; 0 To 3 ; 0 To 2")]
+        [InlineData("AnalysisComponents.Component_CurveTorsion", "C @circle 2; t 0", "{2, 0, 0} ; 0")]
+        [InlineData("AnalysisComponents.Component_CurveDiscontinuity", "C {0,0,0} {2,0,0} {2,2,0} {0,2,0}", "{0, 0, 0} | {2, 0, 0} | {2, 2, 0} | {0, 2, 0} ; 0 | 1 | 2 | 3")]
+        [InlineData("AnalysisComponents.Component_CurveDiscontinuity", "C " + Square + "; L 2", "{2, 0, 0} | {2, 2, 0} | {0, 2, 0} ; 1 | 2 | 3")]
+        [InlineData("AnalysisComponents.Component_CurveDomain", "C 0,0,0,3,4,0", "Line Curve (L:5) {0, 0, 0} to {3, 4, 0} ; 0 To 5")]
+        [InlineData("AnalysisComponents.Component_CurveSegmentLengths", "C {0,0,0} {2,0,0} {2,3,0} {0,3,0}", "2 ; 0 To 1 ; 3 ; 1 To 2")]
+        [InlineData("AnalysisComponents.Component_LengthDomain", "C 0,0,0,3,4,0; D 1 To 3", "2")]
+        [InlineData("AnalysisComponents.Component_LengthDomain", "C 0,0,0,3,4,0; D 3 To 1", "-2")]
+        [InlineData("AnalysisComponents.Component_LengthParameter", "C 0,0,0,3,4,0; P 1", "1 ; 4")]
+        [InlineData("AnalysisComponents.Component_ArcLengthPoint", "C 0,0,0,3,4,0; L 0.2", "{0.6, 0.8, 0} ; {0.6, 0.8, 0} ; 1")]
+        [InlineData("AnalysisComponents.Component_ArcLengthPoint", "C 0,0,0,3,4,0; L 4; N false", "{2.4, 3.2, 0} ; {0.6, 0.8, 0} ; 4")]
+        [InlineData("AnalysisComponents.Component_CurveSide", "C {0,0,0} {10,0,0} {10,10,0}; P 3,5,0", "-1 ; True ; False")]
+        [InlineData("AnalysisComponents.Component_CurveSide", "C 0,0,0,10,0,0; P 3,-5,0; Pl 0,0,0", "1 ; False ; True")]
+        [InlineData("AnalysisComponents.Component_CurveProximity", "A 0,0,0,10,0,0; B 0,3,0,10,5,0", "{0, 0, 0} ; {0, 3, 0} ; 3")]
+        [InlineData("AnalysisComponents.Component_CurveExtremes", "C {0,0,0} {2,0,3} {4,0,-1}", "{2, 0, 3} ; {4, 0, -1}")]
+        [InlineData("AnalysisComponents.Component_CurveNearestObject", "C 0,0,0,10,0,0; G 3,5,0 | 5,-2,0 | 0,8,0,10,9,0", "{5, 0, 0} ; {5, -2, 0} ; 1")]
+        [InlineData("AnalysisComponents.Component_ControlPoints", "C {0,0,0} {2,0,0} {2,2,0}", "{0, 0, 0} | {2, 0, 0} | {2, 2, 0} ; 1 | 1 | 1 ; 0 | 1 | 2")]
+        [InlineData("AnalysisComponents.Component_ControlPolygon", "C {0,0,0} {2,0,0} {2,2,0}", "Polyline Curve (L:4) {0, 0, 0} to {2, 2, 0} ; {0, 0, 0} | {2, 0, 0} | {2, 2, 0}")]
+        [InlineData("AnalysisComponents.Component_ExplodeCurve", "C " + Square, "Line Curve (L:2) {0, 0, 0} to {2, 0, 0} | Line Curve (L:2) {2, 0, 0} to {2, 2, 0} | Line Curve (L:2) {2, 2, 0} to {0, 2, 0} | Line Curve (L:2) {0, 2, 0} to {0, 0, 0} ; {0, 0, 0} | {2, 0, 0} | {2, 2, 0} | {0, 2, 0} | {0, 0, 0}")]
+        [InlineData("AnalysisComponents.Component_ExplodeCurve", "C " + Square + "; R false", "Polyline Curve (L:8) {0, 0, 0} to {0, 0, 0} ; {0, 0, 0} | {0, 0, 0}")]
+        [InlineData("AnalysisComponents.Component_CurveDerivatives", "C @circle 2; t 0", "{2, 0, 0} ; {0, 2, 0}")]
+        [InlineData("AnalysisComponents.Component_CurveDepth", "C @circle 2", "* ; 4 ; * ; 4")]
+        // obsolete versions, still placed and solved like the current ones
+        [InlineData("AnalysisComponents.Component_ArcCenterPoint", "A @circle 2", "{0, 0, 0} ; 2")]
+        [InlineData("AnalysisComponents.Component_Closed_OBSOLETE", "C " + Square, "True")]
+        [InlineData("AnalysisComponents.Component_ControlPoints_OBSOLETE", "C 0,0,0,3,4,0", "{0, 0, 0} | {3, 4, 0} ; 1 | 1")]
+        [InlineData("AnalysisComponents.Component_CurveDerivatives_OBSOLETE", "C @circle 2; t 0; N 2", "{2, 0, 0} ; {2, 0, 0} | {0, 2, 0} | {-2, 0, 0}")]
+        [InlineData("AnalysisComponents.Component_CurveDomain_OBSOLETE", "C 0,0,0,3,4,0", "0 To 5")]
+        [InlineData("AnalysisComponents.Component_EvaluateCurve_OBSOLETE", "C 0,0,0,3,4,0; t 2.5", "{1.5, 2, 0} ; {0.6, 0.8, 0}")]
+        [InlineData("AnalysisComponents.Component_EvaluateCurve_OBSOLETE_AS_WELL", "C 0,0,0,3,4,0; t 2.5", "{1.5, 2, 0} ; {0.6, 0.8, 0} ; 2.5")]
+        [InlineData("AnalysisComponents.Component_PointInRegion_OBSOLETE", "P 1,1,0; C " + Square, "1 ; {1, 1, 0}")]
+        [InlineData("AnalysisComponents.Component_PolygonCenterPoint_OBSOLETE", "P {0,0,0} {4,0,0} {0,3,0} {0,0,0}", "{1.333333333, 1, 0}")]
+        [InlineData("AnalysisComponents.Component_PolygonCenterPoint_OBSOLETE_AS_WELL", "P {0,0,0} {4,0,0} {0,3,0} {0,0,0}", "{1.333333333, 1, 0} ; {1.5, 1, 0}")]
+        public void AnalysisJobsCompute(string cls, string inputs, string expected)
+        {
+            var run = Job(cls, inputs.Split(';').Select(s => s.Trim()).ToArray());
+            Assert.Empty(run.Messages("c", GH_RuntimeMessageLevel.Error));
+            Assert.Equal(expected, Outputs(run, expected));
+        }
+    }
+}
