@@ -92,5 +92,84 @@ namespace CSharp.Tests
             Assert.Empty(run.Messages("c", GH_RuntimeMessageLevel.Error));
             Assert.Equal(expected, Outputs(run, expected));
         }
+        [Theory]
+        [InlineData("AnalysisComponents.Component_PointInRegion", "P 1,1,0; C {0,0,0} {2,0,0} {2,2,0}", GH_RuntimeMessageLevel.Warning, "曲线点关系不能确定。")]
+        [InlineData("AnalysisComponents.Component_PointInRegion_OBSOLETE", "P 1,1,0; C {0,0,0} {2,0,0} {2,2,0}", GH_RuntimeMessageLevel.Warning, "曲线点关系不能确定。")]
+        [InlineData("AnalysisComponents.Component_EvaluateCurve", "C 0,0,0,3,4,0; t 7", GH_RuntimeMessageLevel.Warning, "参数在曲线区间之外，结果可能是不可预知的。")]
+        [InlineData("AnalysisComponents.Component_EvaluateCurve_OBSOLETE", "C 0,0,0,3,4,0; t 7", GH_RuntimeMessageLevel.Remark, "Parameter is outside the curve domain, results may be unpredictable")]
+        [InlineData("AnalysisComponents.Component_ArcLengthPoint", "C 0,0,0,3,4,0; L -0.1", GH_RuntimeMessageLevel.Warning, "归一化长度不能小于零。")]
+        [InlineData("AnalysisComponents.Component_ArcLengthPoint", "C 0,0,0,3,4,0; L 1.5", GH_RuntimeMessageLevel.Warning, "归一化长度不能大于一。")]
+        [InlineData("AnalysisComponents.Component_ArcLengthPoint", "C 0,0,0,3,4,0; L -1; N false", GH_RuntimeMessageLevel.Warning, "长度系数不能小于零。")]
+        [InlineData("AnalysisComponents.Component_ArcLengthPoint", "C 0,0,0,3,4,0; L 6; N false", GH_RuntimeMessageLevel.Warning, "长度系数不能大于此曲线的长度。")]
+        [InlineData("AnalysisComponents.Component_CurveDiscontinuity", "C 0,0,0,3,4,0; L 4", GH_RuntimeMessageLevel.Warning, "无效的不连续级别。允许值为：1，2，3")]
+        [InlineData("AnalysisComponents.Component_CurveCurvature", "C 0,0,0,3,4,0; t 1", GH_RuntimeMessageLevel.Warning, "此处的曲率为无限:1")]
+        [InlineData("AnalysisComponents.Component_CurveDepth", "C {0,0,0} {2,0,0} {2,2,0} {0,2,3}", GH_RuntimeMessageLevel.Error, "仅平面曲线具有合理的深度度量。")]
+        [InlineData("AnalysisComponents.Component_PolygonCenterPoint", "P {0,0,0} {2,0,0} {2,2,0}", GH_RuntimeMessageLevel.Error, "非封闭多边形的面积质心无法被计算")]
+        [InlineData("AnalysisComponents.Component_PolygonCenterPoint", "P @circle 1", GH_RuntimeMessageLevel.Warning, "无法将输入曲线转换为多重直线")]
+        [InlineData("AnalysisComponents.Component_PolygonCenterPoint_OBSOLETE", "P @circle 1", GH_RuntimeMessageLevel.Warning, "无法将输入曲线转换为多重直线")]
+        [InlineData("AnalysisComponents.Component_CurveDerivatives_OBSOLETE", "C 0,0,0,3,4,0; t 1; N 0", GH_RuntimeMessageLevel.Error, "You must supply a positive derivative count")]
+        public void AnalysisJobsReportWhatTheyReject(string cls, string inputs, GH_RuntimeMessageLevel level, string message)
+        {
+            var run = Job(cls, inputs.Split(';').Select(s => s.Trim()).ToArray());
+            Assert.Contains(message, run.Messages("c", level));
+        }
+
+        [Fact]
+        public void PlanarFitsAPlaneToACurveOffItsPlane()
+        {
+            var run = Job("AnalysisComponents.Component_Planar", "C {0,0,0} {1,0,0} {1,1,1} {0,1,0}");
+            Assert.Equal("False", run.Out("c", 0)[0]);
+            Assert.True(double.Parse(run.Out("c", 2)[0]) > 0.1);
+        }
+
+        [Fact]
+        public void CurveDomainGivesTheCurveANewDomain()
+        {
+            var run = Job("AnalysisComponents.Component_CurveDomain", "C 0,0,0,3,4,0", "D 0 To 1")
+                .Do("place d AnalysisComponents.Component_CurveDomain_OBSOLETE", "wire c.C d.C");
+            Assert.Equal(new[] { "0 To 5" }, run.Out("c", 1));
+            Assert.Equal(new[] { "0 To 1" }, run.Out("d", 0));
+        }
+
+        [Fact]
+        public void DerivativesTakeMoreOutputsAndKeepThemInCopies()
+        {
+            var run = Job("AnalysisComponents.Component_CurveDerivatives", "C @circle 2", "t 0").Do("insert c output", "insert c output");
+            Assert.Equal(new[] { "P", "1", "2", "3" }, run["c"].Params.Output.Select(p => p.NickName));
+            Assert.Equal(new[] { "{0, -2, 0}" }, run.Out("c", 3));
+            Assert.Throws<InvalidOperationException>(() => run.Do("insert c output", "insert c output", "insert c output", "insert c output"));
+            run.Do("copy d c", "wire ci.C d.C", "set d.t 0");
+            Assert.Equal(run["c"].Params.Output.Count, run["d"].Params.Output.Count);
+            var tip = new Grasshopper.GUI.GH_TooltipDisplayEventArgs();
+            ((Grasshopper.Kernel.Attributes.GH_ComponentAttributes)run["c"].Attributes).SetupTooltip(PointF.Empty, tip);
+            Assert.Equal("注意:视窗中的导数向量\n仅指示方向,而非程度。", tip.Description);
+            run.Do("draw c");
+            Assert.Contains("dot '3' at", run.Log.ToString());
+        }
+
+        [Fact]
+        public void ArcLengthPointTakesItsLengthFromInitCode()
+        {
+            var run = Job("AnalysisComponents.Component_ArcLengthPoint", "C 0,0,0,3,4,0");
+            ((IGH_InitCodeAware)run["c"]).SetInitCode("0.5");
+            run["c"].ExpireSolution(false);
+            run.Host.Document.NewSolution(false);
+            Assert.Equal(new[] { "{1.5, 2, 0}" }, run.Out("c", 0));
+        }
+
+        [Fact]
+        public void UpgradersSwapInTheNewComponentsWithTheirExtraOutput()
+        {
+            var run = new HostRun().Do("place a AnalysisComponents.Component_Closed_OBSOLETE", "place b AnalysisComponents.Component_PolygonCenterPoint_OBSOLETE",
+                "place d AnalysisComponents.Component_PolygonCenterPoint_OBSOLETE_AS_WELL");
+            var closed = (IGH_Component)new AnalysisComponents.Upgrade_ClosedComponent().Upgrade(run["a"], run.Host.Document);
+            Assert.IsType<AnalysisComponents.Component_Closed>(closed);
+            Assert.Equal(new[] { "C", "P" }, closed.Params.Output.Select(p => p.NickName));
+            var centre = (IGH_Component)new AnalysisComponents.Upgrade_PolygonCenterComponent().Upgrade(run["b"], run.Host.Document);
+            Assert.Equal(new[] { "C", "Ce" }, centre.Params.Output.Select(p => p.NickName));
+            var centre2 = (IGH_Component)new AnalysisComponents.Upgrade_PolygonCenterComponent2().Upgrade(run["d"], run.Host.Document);
+            Assert.IsType<AnalysisComponents.Component_PolygonCenterPoint>(centre2);
+            Assert.Equal(new[] { "Cv", "Ce", "Ca" }, centre2.Params.Output.Select(p => p.NickName));
+        }
     }
 }
