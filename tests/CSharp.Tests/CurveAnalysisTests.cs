@@ -171,5 +171,58 @@ namespace CSharp.Tests
             Assert.IsType<AnalysisComponents.Component_PolygonCenterPoint>(centre2);
             Assert.Equal(new[] { "Cv", "Ce", "Ca" }, centre2.Params.Output.Select(p => p.NickName));
         }
+        const string Box = "0,0,0,2,1,3";
+
+        [Theory]
+        [InlineData("FilletEdgeComponents.EdgesByLengthComponent", "B " + Box + "; L- 2.5; L+ 3.5", "* ; 8 | 9 | 10 | 11")]
+        [InlineData("FilletEdgeComponents.EdgesByLengthComponent", "B " + Box + "; L- 0; L+ 1.5", "* ; 0 | 2 | 5 | 7")]
+        [InlineData("FilletEdgeComponents.EdgesByDirectionComponent", "B " + Box + "; D 0,1,0", "Line Curve (L:1) {0, 0, 0} to {0, 1, 0} | Line Curve (L:1) {2, 1, 0} to {2, 0, 0} | Line Curve (L:1) {2, 0, 3} to {2, 1, 3} | Line Curve (L:1) {0, 1, 3} to {0, 0, 3} ; 0 | 2 | 5 | 7 ; 0 | 0 | 0 | 0")]
+        [InlineData("FilletEdgeComponents.EdgesByDirectionComponent", "B " + Box + "; D 0,1,0 | 0,0,1; R false", "* ; 0 | 5 | 8 | 10 | 11 ; 0 | 0 | 1 | 1 | 1")]
+        [InlineData("FilletEdgeComponents.EdgesByConcavityComponent", "B " + Box, "0 | 1 | 2 | 3 | 4 | 5 | 6 | 7 | 8 | 9 | 10 | 11 ;  ; ")]
+        [InlineData("FilletEdgeComponents.EdgesByLinearityComponent", "B " + Box, "* ; 0 | 1 | 2 | 3 | 4 | 5 | 6 | 7 | 8 | 9 | 10 | 11")]
+        [InlineData("FilletEdgeComponents.EdgesByLinearityComponent", "B " + Box + "; L- 0.1", " ; ")]
+        [InlineData("FilletEdgeComponents.EdgesByPointsComponent", "B " + Box + "; P 0,0,0 | 2,0,0", "* ; 0 | 2 | 3 | 8 | 9 ; 0 | 1 | 0,1 | 1 | 0")]
+        [InlineData("FilletEdgeComponents.EdgesByPointsComponent", "B " + Box + "; P 0,0,0 | 2,0,0; V 2", "Line Curve (L:2) {2, 0, 0} to {0, 0, 0} ; 3 ; 0,1")]
+        [InlineData("FilletEdgeComponents.EdgesFromFacesComponent", "B " + Box + "; P 1,0.5,0", "* ; 0 | 1 | 2 | 3")]
+        [InlineData("FilletEdgeComponents.EdgesByClosednessComponent", "B " + Box, " ;  ; * ; 0 | 1 | 2 | 3 | 4 | 5 | 6 | 7 | 8 | 9 | 10 | 11")]
+        [InlineData("FilletEdgeComponents.EdgesByClosednessComponent", "B " + Box + "; T true", " ;  ; * ; 0 | 1 | 2 | 3 | 4 | 5 | 6 | 7 | 8 | 9 | 10 | 11")]
+        public void BrepEdgeSelections(string cls, string inputs, string expected)
+        {
+            var run = Job(cls, inputs.Split(';').Select(s => s.Trim()).ToArray());
+            Assert.Empty(run.Messages("c", GH_RuntimeMessageLevel.Error));
+            Assert.Equal(expected, Outputs(run, expected));
+        }
+
+        [Theory]
+        [InlineData("S " + Box + "; E 0; R 0.2", GH_RuntimeMessageLevel.Warning, "倒角边操作失败。")]
+        [InlineData("S " + Box + "; E 0; R 0.2; B 5; M -1", GH_RuntimeMessageLevel.Warning, "混接类型无效，假定为平滑混接。")]
+        [InlineData("S " + Box + "; E 0; R 0.2; M -1", GH_RuntimeMessageLevel.Warning, "度量类型无效，假定为滚球。")]
+        [InlineData("S " + Box + "; E 0; R 0.2 | 0.3", GH_RuntimeMessageLevel.Warning, "你不能指定比边索引更多的半径。")]
+        [InlineData("S " + Box + "; E 0 | 99; R 0.2", GH_RuntimeMessageLevel.Warning, "边索引超过了brep的边数。")]
+        [InlineData("S " + Box + "; E 0 | 0; R 0.2", GH_RuntimeMessageLevel.Remark, "边只能被倒角一次。")]
+        [InlineData("S " + Box + "; E 0; R -1", GH_RuntimeMessageLevel.Remark, "负圆角半径将被忽略。")]
+        [InlineData("S 2,3; E 0; R 0.2", GH_RuntimeMessageLevel.Remark, "外露边不能被倒角。")]
+        [InlineData("S " + Box + "; E 0", GH_RuntimeMessageLevel.Warning, "至少需要一个半径。")]
+        public void FilletEdgeChecksItsEdgesAndGivesTheBrepBackWhenTheKernelFails(string inputs, GH_RuntimeMessageLevel level, string message)
+        {
+            var run = Job("FilletEdgeComponents.FilletEdgeComponent", inputs.Split(';').Select(s => s.Trim()).ToArray());
+            Assert.Contains(message, run.Messages("c", level));
+            Assert.Single(run.Out("c", 0));
+        }
+
+        [Theory]
+        [InlineData("P " + Square + "; A 0.5 | 0.5 | 0.5 | 0.5", "无法将面组合到一个brep内。")]
+        [InlineData("P {0,0,0} {4,0,0} {0,3,0} {0,0,0}; A 1 | 1 | 1", "无法将面组合到一个brep内。")]
+        [InlineData("P {0,0,0} {4,0,0} {0,3,0}; A 1 | 1", "多重直线必须已封闭。")]
+        [InlineData("P " + Square + "; A 0.5 | 0.5", "此角度数组必须包含每个多重直线对应的一个值。")]
+        [InlineData("P " + Square + "; A 0.5 | 0.5 | 0 | 0.5", "不允许使用零或负角度。")]
+        [InlineData("P " + Square + "; A 0.5 | 0.5 | 3.5 | 0.5", "角度太大。")]
+        [InlineData("P " + Square + "; A 0.5 | 0.5 | 0.5 | 0.5; Ht 0", "顶高必须是显著的正数。")]
+        [InlineData("P @circle 1; A 0.5", "此电池仅处理多重直线")]
+        public void AngledExtrusionRejectsItsInputsOrFailsWhereTheKernelJoins(string inputs, string message)
+        {
+            var run = Job("FilletEdgeComponents.CutEdgesExtrusionComponent", inputs.Split(';').Select(s => s.Trim()).ToArray());
+            Assert.Equal(new[] { message }, run.Messages("c", GH_RuntimeMessageLevel.Warning));
+        }
     }
 }
