@@ -224,5 +224,57 @@ namespace CSharp.Tests
             var run = Job("FilletEdgeComponents.CutEdgesExtrusionComponent", inputs.Split(';').Select(s => s.Trim()).ToArray());
             Assert.Equal(new[] { message }, run.Messages("c", GH_RuntimeMessageLevel.Warning));
         }
+        [Theory]
+        [InlineData("DimensionComponents.Component_AlignedDimension", "A 0,0,0; B 3,4,0", "3d text '5.00'")]
+        [InlineData("DimensionComponents.Component_AlignedDimension", "A 0,0,0; B 3,4,7; T {0:0.0} mm", "3d text '5.0 mm'")]
+        [InlineData("DimensionComponents.Component_LinearDimension", "L 0,-1,0,10,-1,0; A 1,0,0; B 4,3,0", "3d text '3.00'")]
+        [InlineData("DimensionComponents.Component_LineDimension", "L 0,0,0,3,4,0", "3d text '5.00'")]
+        [InlineData("DimensionComponents.Component_MarkerDimension", "L 1,2,3,4,6,3", "3d text 'Z=3.0'")]
+        [InlineData("DimensionComponents.Component_SerialDimension", "L 0,-1,0,10,-1,0; P 1,0,0 | 4,3,0 | 6,0,0", "3d text '0.00'|3d text '3.00'|3d text '5.00'")]
+        [InlineData("DimensionComponents.Component_AngularSimpleDimension", "C 0,0,0; A 1,0,0; B 0,2,0", "arc at {0, 0, 0} radius 1 angle 1.5707963267949|3d text '90.0°'")]
+        [InlineData("DimensionComponents.Component_AngularSimpleDimension", "C 0,0,0; A 1,0,0; B 0,2,0; R true", "3d text '270.0°'")]
+        [InlineData("DimensionComponents.Component_AngularCircleDimension", "C @circle 2; A 5,0,0; B 0,-5,0", "arc at {0, 0, 0} radius 2|3d text '270.0°'")]
+        [InlineData("DimensionComponents.Component_AngularArcDimension", "A @circle 2; O 1", "arc at {0, 0, 0} radius 3 angle 6.28318530717959|3d text '360.0°'")]
+        [InlineData("DimensionComponents.Component_AngularArcDimension", "A @circle 2; T {x}", "3d text '{x}'")]
+        public void DimensionsDrawTheirMeasure(string cls, string inputs, string drawn)
+        {
+            var run = Job(cls, inputs.Split(';').Select(s => s.Trim()).ToArray()).Do("draw c");
+            foreach (var d in drawn.Split('|')) Assert.Contains("draw: " + d, run.Log.ToString());
+            Assert.True(((GH_Component)run["c"]).ClippingBox.IsValid);
+        }
+
+        [Fact]
+        public void DimensionsAndPointDisplaysBake()
+        {
+            var doc = RhinoDoc.ActiveDoc;
+            var run = Job("DimensionComponents.Component_AlignedDimension", "A 0,0,0", "B 3,4,0", "O 2")
+                .Do("place l DimensionComponents.Component_PointListDisplay", "set l.P 0,0,0 | 1,0,0 | 2,0,0",
+                    "place o DimensionComponents.Component_PointOrderDisplay", "set o.P 0,0,0 | 4,0,0 | 4,3,0");
+            var ids = new List<Guid>();
+            ((GH_Component)run["c"]).BakeGeometry(doc, null, ids);
+            Assert.Equal("5.00", ((Rhino.Geometry.TextEntity)doc.Objects.Find(ids.Single()).Geometry).PlainText);
+            ids.Clear();
+            ((GH_Component)run["l"]).BakeGeometry(doc, null, ids);
+            Assert.Equal(new[] { "0", "1", "2" }, ids.Select(id => ((Rhino.Geometry.TextDot)doc.Objects.Find(id).Geometry).Text));
+            ids.Clear();
+            ((GH_Component)run["o"]).BakeGeometry(doc, null, ids);
+            Assert.Equal(2, ids.Count);
+            Assert.All(ids, id => Assert.Equal(Rhino.DocObjects.ObjectDecoration.EndArrowhead, doc.Objects.Find(id).Attributes.ObjectDecoration));
+        }
+
+        [Fact]
+        public void PointDisplaysDrawIndicesAndOrderAndWarnWithoutPoints()
+        {
+            var run = new HostRun().Do("place l DimensionComponents.Component_PointListDisplay", "set l.P 0,0,0 | 1,0,0", "draw l",
+                "set l.S 0.5", "draw l", "place o DimensionComponents.Component_PointOrderDisplay", "set o.P 0,0,0 | 4,0,0 | 4,3,0", "draw o");
+            var log = run.Log.ToString();
+            Assert.Contains("draw: 2d text '1' at {1, 0, 0}", log);
+            Assert.Contains("draw: 3d text '1' at {0.85, -0.25, 0} height 0.5", log);
+            // the order is shown by a line from each point to the next and an arrow head on it, pointing on
+            Assert.Contains("draw: line {0, 0, 0} to {4, 0, 0}", log);
+            Assert.Contains("draw: line {2.5, 0, 0} to {1.5, 0.35, 0}", log);
+            run.Do("place e DimensionComponents.Component_PointOrderDisplay", "set e.P");
+            Assert.Contains("输入参数P收集失败", run["e"].Params.Input[0].RuntimeMessages(GH_RuntimeMessageLevel.Warning));
+        }
     }
 }
