@@ -46,17 +46,21 @@ namespace Host
                 if (!proceed) continue;
                 foreach (var t in types.Where(t => typeof(GH_AssemblyInfo).IsAssignableFrom(t) && !t.IsAbstract))
                     Instances.ComponentServer.Libraries.Add((GH_AssemblyInfo)Activator.CreateInstance(t));
-                Instances.ComponentServer.ObjectTypes.AddRange(types.Where(t => t.IsPublic && !t.IsAbstract
-                    && typeof(IGH_DocumentObject).IsAssignableFrom(t) && t.GetConstructor(Type.EmptyTypes) != null));
+                Instances.ComponentServer.ObjectTypes.AddRange(types.Where(t => Placeable(t, typeof(IGH_DocumentObject))));
             }
+            // The host's own parameters can be placed too, as from its toolbar; the listing shows the parts' classes.
+            Instances.ComponentServer.ObjectTypes.AddRange(typeof(GH_Component).Assembly.GetTypes().Where(t => Placeable(t, typeof(IGH_Param))));
         }
+
+        static bool Placeable(Type t, Type kind) =>
+            t.IsPublic && !t.IsAbstract && kind.IsAssignableFrom(t) && t.GetConstructor(Type.EmptyTypes) != null;
 
         public static void List(TextWriter o)
         {
             LoadLibraries();
             foreach (var lib in Instances.ComponentServer.Libraries)
                 o.WriteLine($"library {lib.GetType().Assembly.GetName().Name}: {lib.Name} {lib.Version} [{lib.Id}] by {lib.AuthorName} - {lib.Description}");
-            foreach (var group in Instances.ComponentServer.ObjectTypes.GroupBy(t => t.Assembly.GetName().Name))
+            foreach (var group in Instances.ComponentServer.ObjectTypes.GroupBy(t => t.Assembly.GetName().Name).Where(g => PartAssemblies.Contains(g.Key)))
             {
                 o.WriteLine($"assembly {group.Key}: {group.Count()} objects");
                 foreach (var t in group)
