@@ -29,7 +29,20 @@ namespace Host
         readonly Dictionary<IGH_Param, Param_String> _panels = new Dictionary<IGH_Param, Param_String>();
         readonly TextWriter _out;
 
-        public HostSession(TextWriter output) { _out = output; LoadLibraries(); }
+        /// <summary>A session opens the editor window and its canvas on this session's document, as the host does at start.</summary>
+        public HostSession(TextWriter output)
+        {
+            _out = output;
+            LoadLibraries();
+            if (Instances.DocumentEditor == null)
+            {
+                var editor = new Grasshopper.GUI.GH_DocumentEditor();
+                editor.CreateControl();
+                GC.KeepAlive(editor.Handle);
+                Instances.DocumentEditor = editor;
+            }
+            Instances.ActiveCanvas = new Grasshopper.GUI.Canvas.GH_Canvas { Document = Document };
+        }
 
         /// <summary>Loads each part assembly found beside the host, runs its loading hooks and registers its object classes.</summary>
         public static void LoadLibraries()
@@ -96,6 +109,7 @@ namespace Host
                 case "wire": Wire(Arg(2), Arg(1)); break;
                 case "answer": Rhino.UI.FileDialogBase.NextAnswer = Arg(1) + (words.Length > 2 ? " " + words[2] : ""); break;
                 case "menu": Menu(Arg(1), Arg(2)); break;
+                case "mainmenu": MainMenu(Arg(1) + (words.Length > 2 ? " " + words[2] : "")); break;
                 case "copy": Copy(Arg(1), Arg(2)); break;
                 case "insert": Insert(Arg(1), Arg(2)); break;
                 case "open": Open(Arg(1)); break;
@@ -152,7 +166,21 @@ namespace Host
         {
             var menu = new ToolStripDropDown();
             (Objects.TryGetValue(id, out var obj) ? obj : Param(id, false)).AppendMenuItems(menu);
-            ToolStripItemCollection items = menu.Items;
+            Click(menu.Items, path);
+        }
+
+        /// <summary>Clicks an item of the editor's main menu; plug-ins add theirs while loading, so the first step may take a moment to appear.</summary>
+        public void MainMenu(string path)
+        {
+            var items = Instances.DocumentEditor.MainMenuStrip.Items;
+            var first = path.Split('>')[0].Trim();
+            for (var wait = 0; wait < 100 && !items.OfType<ToolStripMenuItem>().Any(i => i.Text.Replace("&", "") == first.Replace("&", "")); wait++)
+                System.Threading.Thread.Sleep(100);
+            Click(items, path);
+        }
+
+        void Click(ToolStripItemCollection items, string path)
+        {
             ToolStripMenuItem found = null;
             foreach (var step in path.Split('>').Select(s => s.Trim()))
             {
