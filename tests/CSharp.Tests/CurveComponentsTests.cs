@@ -29,6 +29,8 @@ namespace CSharp.Tests
                 case Arc a: return $"r{N(a.Radius)} @{P(a.Center)} a{N(a.Angle)}";
                 case Point3d p: return P(p);
                 case Plane p: return $"O{P(p.Origin)} Z{P((Point3d)p.ZAxis)}";
+                case Brep b: return Show(b.Faces[0]);
+                case Surface f: return $"srf {f.Domain(0)} x {f.Domain(1)}";
                 case Rectangle3d r: return $"L{N(r.Circumference)} {P(r.Corner(0))}>{P(r.Corner(2))}";
                 case double d: return N(d);
                 case object o: return o.ToString();
@@ -111,6 +113,20 @@ namespace CSharp.Tests
         [InlineData("place x Component_LinePlaneIntersection; set x.L 0,0,0,2,2,0; set x.P 1,0,0,1,0,0", 0, "1,1,0")]
         [InlineData("place x Component_TrimCurveRegion; set x.C 0,0,0,4,0,0; set x.R {1,-1,0} {3,-1,0} {3,1,0} {1,1,0} {1,-1,0}", 1, "L1 0,0,0>1,0,0 | L1 3,0,0>4,0,0")]
         [InlineData("place x Component_TrimCurveMultipleRegions; set x.C 0,0,0,4,0,0; set x.R {1,-1,0} {2,-1,0} {2,1,0} {1,1,0} {1,-1,0} | {3,-1,0} {5,-1,0} {5,1,0} {3,1,0} {3,-1,0}", 0, "L1 1,0,0>2,0,0 | L1 3,0,0>4,0,0")]
+        // surfaces and Breps (kernel work like pulling, projecting and geodesics fails as the kernel does)
+        [InlineData("place x Component_IsoCurve; set x.S 2,2; set x.uv 0.5,0.5,0", 1, "L2 0.5,0,0>0.5,2,0")]
+        [InlineData("place x Component_IsoCurve_OBSOLETE; set x.S 2,2; set x.uv 0.5,0.5,0", 0, "L2 0,0.5,0>2,0.5,0")]
+        [InlineData("place x Component_InterpCurveOnSurface; set x.S 2,2; set x.uv 0,0,0 | 1,1,0", 0, "null")]
+        [InlineData("place x Component_ShortPath; set x.0 2,2; set x.1 0,0,0; set x.2 1,1,0", 0, "null")]
+        [InlineData("place x Component_OffsetCurveOnSurface; set x.C 0,0,0,1,0,0; set x.S 2,2", 0, "")]
+        [InlineData("place x Component_ProjectCurve; set x.C 0,0,0,1,0,0; set x.B 0,0,0,2,2,2", 0, "")]
+        [InlineData("place x Component_PullCurve; set x.C 0,0,0,1,0,0; set x.S 2,2", 0, "null")]
+        [InlineData("place x Component_SplitCurveBRep; set x.C -1,1,1,3,1,1; set x.B 0,0,0,2,2,2", 1, "0,1,1 | 2,1,1")]
+        [InlineData("place x Component_SplitCurveMultipleBReps; set x.C -1,1,1,5,1,1; set x.B 0,0,0,2,2,2 | 3,0,0,4,2,2", 0, "L1 -1,1,1>0,1,1 | L2 0,1,1>2,1,1 | L1 2,1,1>3,1,1 | L1 3,1,1>4,1,1 | L1 4,1,1>5,1,1")]
+        [InlineData("place x Component_TrimCurveBRep; set x.C -1,1,1,3,1,1; set x.B 0,0,0,2,2,2", 0, "L2 0,1,1>2,1,1")]
+        [InlineData("place x Component_TrimCurveMultipleBReps; set x.C -1,1,1,5,1,1; set x.B 0,0,0,2,2,2 | 3,0,0,4,2,2", 1, "L1 -1,1,1>0,1,1 | L1 2,1,1>3,1,1 | L1 4,1,1>5,1,1")]
+        [InlineData("place x Component_ControlPointLoft; set x.C 0,0,0,2,0,0 | 0,1,1,2,1,1 | 0,2,0,2,2,0; set x.D 2", 0, "srf 0 To 2 x 0 To 1")]
+        [InlineData("place x Component_FitLoft; set x.C 0,0,0,2,0,0 | 0,1,1,2,1,1 | 0,2,0,2,2,0; set x.Dv 2", 0, "srf 0 To 1 x 0 To 1")]
         // hidden and obsolete versions
         [InlineData("place x Component_Arc_OBSOLETE; set x.R 2", 0, "L6.283185 2,0,0>-2,0,0")]
         [InlineData("place x Component_Arc3Pt_OBSOLETE; set x.A 1,0,0; set x.B 0,1,0; set x.C -1,0,0", 2, "1")]
