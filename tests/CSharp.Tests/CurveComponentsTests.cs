@@ -3,6 +3,7 @@ using System.Globalization;
 using System.Linq;
 using Grasshopper.Kernel;
 using Grasshopper.Kernel.Types;
+using CurveComponents;
 using Rhino.Geometry;
 using Xunit;
 
@@ -143,5 +144,97 @@ namespace CSharp.Tests
         [InlineData("place x ComponentTwoByFourJam; set x.R {0,0,0} {10,0,0} {10,10,0} {0,10,0} {0,0,0}; set x.W 1; set x.S 100", 0, "L28.185347 0.71,0,0>9.219883,10,0")]
         [InlineData("place x CurveComponents.Offset.OffsetPolylineComponent; set x.P {0,0,0} {2,0,0} {2,2,0} {0,2,0} {0,0,0}; set x.D 0.5", 0, "L4 0.5,0.5,0>0.5,0.5,0 closed")]
                 public void JobComputes(string script, int output, string expected) => Assert.Equal(expected, Out(Run(script), "x", output));
+
+        static T Value<T>(HostRun run, string id, int output, int item = 0) =>
+            (T)run[id].Params.Output[output].VolatileData.AllData(false).ElementAt(item).ScriptVariable();
+
+        [Fact]
+        public void CurvesPassThroughTheirPointsAndShapesMeasureUp()
+        {
+            var run = Run("place ic Component_InterpCurve; set ic.V 0,0,0 | 1,1,0 | 2,0,0 | 3,1,0; place c Component_Circle; set c.R 2;" +
+                "place pg Component_Polygon; set pg.R 1; set pg.S 4; place e Component_InEllipse; set e.A 0,0,0; set e.B 4,0,0; set e.C 0,3,0;" +
+                "place j Component_JoinCurves; wire ic.C j.C; wire pg.P j.C");
+            var ic = Value<Curve>(run, "ic", 0);
+            foreach (var p in new[] { new Point3d(0, 0, 0), new Point3d(1, 1, 0), new Point3d(2, 0, 0), new Point3d(3, 1, 0) })
+                Assert.True(ic.ClosestPoint(p, out double t) && ic.PointAt(t).DistanceTo(p) < 1e-9);
+            Assert.Equal(4 * Math.PI, new ArcCurve(Value<Circle>(run, "c", 0)).GetLength(), 9);
+            Assert.True(Value<Curve>(run, "pg", 0).TryGetPolyline(out var square) && square.SegmentCount == 4);
+            // the Steiner inellipse touches each side at its midpoint
+            var e = Value<Curve>(run, "e", 0);
+            foreach (var m in new[] { new Point3d(2, 0, 0), new Point3d(2, 1.5, 0), new Point3d(0, 1.5, 0) })
+                Assert.True(e.ClosestPoint(m, out double t) && e.PointAt(t).DistanceTo(m) < 1e-9);
+            Assert.Equal(2, run.Out("j", 0).Length);
+        }
+
+        [Theory]
+        [InlineData("place x Component_Circle3Pt; set x.A 0,0,0; set x.B 1,0,0; set x.C 2,0,0", GH_RuntimeMessageLevel.Error, "三点不可以共线")]
+        [InlineData("place x Component_Arc3Pt; set x.A 0,0,0; set x.B 1,0,0; set x.C 2,0,0", GH_RuntimeMessageLevel.Warning, "共线点产生线段而非圆弧")]
+        [InlineData("place x Component_Polygon; set x.R 0", GH_RuntimeMessageLevel.Warning, "多边形半径不能为0")]
+        [InlineData("place x Component_Polygon; set x.S 2", GH_RuntimeMessageLevel.Warning, "多边形必须最少有3边")]
+        [InlineData("place x Component_Polyline; set x.V 0,0,0 | 1,0,0 | 1,0,0 | 2,0,0", GH_RuntimeMessageLevel.Warning, "1个零长度的分段被塌缩以创建有效的多重直线")]
+        [InlineData("place x Component_Polyline; set x.V 1,0,0", GH_RuntimeMessageLevel.Warning, "多重直线的点不足")]
+        [InlineData("place x Component_CurveSeam; set x.C 0,0,0,2,0,0; set x.t 1", GH_RuntimeMessageLevel.Remark, "曲线未封闭，此接缝无法被调整")]
+        [InlineData("place x Component_ExtendCurve; set x.C 0,0,0,2,0,0; set x.L0 -1.5; set x.L1 -1", GH_RuntimeMessageLevel.Error, "负延伸长度比曲线长。")]
+        [InlineData("place x Component_FilletCurve; set x.C {0,0,0} {2,0,0} {2,2,0}; set x.t 1; set x.R -1", GH_RuntimeMessageLevel.Error, "半径必须大于等于0")]
+        [InlineData("place x Component_NurbsKnotVector; set x.N 1", GH_RuntimeMessageLevel.Error, "不能计算少于2个点的节点向量。")]
+        [InlineData("place x Component_NurbsKnotVector; set x.N 3; set x.D 5", GH_RuntimeMessageLevel.Warning, "阶数不能大于[PointCount-1]。")]
+        [InlineData("place x Component_Catenary; set x.A 0,0,0; set x.B 4,0,0; set x.L 3", GH_RuntimeMessageLevel.Warning, "链是紧绷的")]
+        [InlineData("place x Component_TrimCurveMultipleRegions; set x.C 0,0,0,4,0,0; set x.R 1,-1,0,1,1,0", GH_RuntimeMessageLevel.Warning, "仅封闭切割用区域能被使用。")]
+        [InlineData("place x Component_CircleFitPoints; set x.P 1,0,0", GH_RuntimeMessageLevel.Warning, "至少需要两个有效的不同点。")]
+        [InlineData("place x Component_InterpCurveOnSurface; set x.S 2,2; set x.uv 0,0,0 | 1,1,0", GH_RuntimeMessageLevel.Error, "曲面上曲线内插失败")]
+        [InlineData("place x Component_OffsetCurveOnSurface; set x.C 0,0,0,1,0,0; set x.S 2,2", GH_RuntimeMessageLevel.Warning, "曲线偏移失败。")]
+        [InlineData("place x Component_SwingArc; set x.C 0,0,0 | 1,0,0; set x.R 0", GH_RuntimeMessageLevel.Error, "Radius cannot be zero")]
+        [InlineData("place x Component_SwingArc; set x.C 0,0,0; set x.R 1", GH_RuntimeMessageLevel.Error, "Insufficient points for a Swing curve, you need at least 2")]
+        public void RejectedInputsGiveMessages(string script, GH_RuntimeMessageLevel level, string message) =>
+            Assert.Contains(message, Run(script).Messages("x", level));
+
+        [Fact]
+        public void MenusAndCopiesKeepSettings()
+        {
+            var run = Run("place x Component_CurveLineIntersection; set x.C {0,0,0} {2,0,0} {2,2,0} {0,2,0} {0,0,0}; set x.L 0,1,0,1,1,0");
+            Assert.Equal(new[] { "2" }, run.Out("x", 2));
+            run.Do("menu x 限制为第一个(L)", "copy y x", "set y.C {0,0,0} {2,0,0} {2,2,0} {0,2,0} {0,0,0}", "set y.L 0,1,0,1,1,0");
+            Assert.Equal("限第一个", run["x"].Message);
+            Assert.Equal(new[] { "1" }, run.Out("x", 2));
+            Assert.Equal("限第一个", run["y"].Message);
+
+            run.Do("place ln Component_Line", "set ln.A 0,0,0", "set ln.B 4,0,0", "place pt Component_CurvePointAt", "wire ln.L pt", "menu pt 1/4(四分之一)", "copy pt2 pt", "wire ln.L pt2");
+            Assert.Equal(new Point3d(1, 0, 0), ((GH_Point)((IGH_Param)run.Host.Objects["pt2"]).VolatileData.AllData(true).First()).Value);
+            Assert.Equal("0.25", ((Component_CurvePointAt)run.Host.Objects["pt"]).SaveState());
+
+            run.Do("place t Component_TweenCurves", "set t.A 0,0,0,2,0,0", "set t.B 0,2,0,2,2,0", "set t.F 0.25", "copy t2 t", "set t2.A 0,0,0,2,0,0", "set t2.B 0,2,0,2,2,0", "set t2.F 0.25");
+            Assert.Equal("L2 0,0.5,0>2,0.5,0", Out(run, "t2", 0));
+        }
+
+        [Fact]
+        public void DrawingAndBakingGoThroughTheDisplayAndDocument()
+        {
+            var run = Run("place x Component_BiArc; set x.S 0,0,0; set x.Ts 0,1,0; set x.E 4,0,0; set x.Te 0,-1,0; place ln Component_Line; set ln.A 0,0,0; set ln.B 4,0,0;" +
+                "place pt Component_CurvePointAt; wire ln.L pt; place op CurveComponents.Offset.OffsetPolylineComponent; set op.P {0,0,0} {2,0,0} {2,2,0} {0,2,0} {0,0,0}; set op.D 0.5; draw x; draw pt");
+            var log = run.Log.ToString();
+            Assert.Contains("draw: marker at {2, 2, 0}", log);
+            Assert.Contains("draw: points {2, 0, 0}", log);
+            var doc = Rhino.RhinoDoc.ActiveDoc; int before = doc.Objects.Count; var ids = new System.Collections.Generic.List<Guid>();
+            ((GH_Component)run["op"]).BakeGeometry(doc, doc.CreateDefaultAttributes(), ids);
+            Assert.True(doc.Objects.Count - before > ids.Count && ids.Count > 0);
+        }
+
+        [Fact]
+        public void UpgradersSwapObsoleteComponentsAndTheListingHidesThem()
+        {
+            var run = Run("place a Component_InterpCurve_OBSOLETE; set a.V 0,0,0 | 1,0,0 | 2,0,0; place b Component_InterpCurveWithTangents_OBSOLETE; place c Component_InterpCurveWithTangents_OBSOLETEASWELL");
+            var doc = run.Host.Document;
+            var up1 = (IGH_Component)new Component_InterpCurveUpgrader().Upgrade(run["a"], doc);
+            Assert.IsType<Component_InterpCurve>(up1);
+            Assert.Equal("K", up1.Params.Input[3].NickName);
+            Assert.IsType<Component_InterpCurveWithTangents_OBSOLETEASWELL>(new Component_InterpCurveWithTangentsUpgrader().Upgrade(run["b"], doc));
+            var up3 = (IGH_Component)new Component_InterpCurveWithTangentsUpgrader2().Upgrade(run["c"], doc);
+            Assert.IsType<Component_InterpCurveWithTangents>(up3);
+            Assert.DoesNotContain(up3.Params.Input, p => p.NickName == "D");
+
+            var list = new System.IO.StringWriter(); Host.HostSession.List(list);
+            Assert.Contains("library CurveComponents: 曲线电池", list.ToString());
+            Assert.Contains("CurveComponents.Component_InterpCurve_OBSOLETE | 内插 | IntCrv | 曲线 | Spline | hidden | obsolete", list.ToString());
+        }
     }
 }
