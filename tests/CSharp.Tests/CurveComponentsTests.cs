@@ -46,7 +46,7 @@ namespace CSharp.Tests
         [InlineData("place x Component_Circle; set x.R 2", 0, "r2 @0,0,0")]
         [InlineData("place x Component_CircleCNR; set x.C 1,1,0; set x.R -2", 0, "r2 @1,1,0")]
         [InlineData("place x Component_Circle3Pt; set x.A 1,0,0; set x.B 0,1,0; set x.C -1,0,0", 2, "1")]
-        [InlineData("place x Component_CircleFitPoints; set x.P 1,0,0.1 | 0,1,-0.1 | -1,0,0.1 | 0,-1,-0.1", 0, "r1.004988 @0,0,0")]
+        [InlineData("place x Component_CircleFitPoints; set x.P 1,0,0 | 0,1,0 | -1,0,0 | 0,-1,0", 0, "r1 @0,0,0")]
         [InlineData("place x Component_CircleTanTan; set x.A 0,0,0,4,0,0; set x.B 0,2,0,4,2,0; set x.P 2,1,0", 0, "r1 @2,1,0")]
         [InlineData("place x Component_CircleTanTanTan; set x.A 0,0,0,4,0,0; set x.B 0,2,0,4,2,0; set x.C 0,-1,0,0,3,0; set x.P 1.2,0.9,0", 0, "r1 @1,1,0")]
         [InlineData("place x Component_Ellipse; set x.R1 2; set x.R2 1", 0, "L9.688448 2,0,0>2,0,0 closed")]

@@ -206,7 +206,7 @@ Public Class TriangulationComponentsTests
         Assert.Equal(1.0, Geo(Of GH_Surface)(run, "f", 2).Value.Faces(0).PointAt(0.3, 0.2).DistanceTo(Point3d.Origin), 9)
         run.Do("set f.P 1,0,0 | 0,1,0")
         Assert.Contains("用于拟合球体的点不足，你最少需要3个。", run.Messages("f", GH_RuntimeMessageLevel.Error))
-        run.Do("set f.P 1,0,0 | 0,1,0 | 0,0,1")
+        run.Do("set f.P 1,0,0 | 2,0,0 | 3,0,0")
         Assert.Contains("球体无法被拟合", run.Messages("f", GH_RuntimeMessageLevel.Error))
     End Sub
 

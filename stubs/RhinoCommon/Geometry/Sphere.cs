@@ -29,27 +29,40 @@ namespace Rhino.Geometry
             m_radius = p.Origin.DistanceTo(px); m_plane = p; return true;
         }
         public bool Translate(Vector3d delta) => m_plane.Translate(delta);
+        /// <summary>Least squares: |p|^2 = 2 c.p + (r^2 - |c|^2). Points in one plane give the smallest
+        /// sphere through their circle, centred in that plane; points on a line give Unset.</summary>
         public static Sphere FitSphereToPoints(IEnumerable<Point3d> points)
         {
-            // linear least squares: |p|^2 = 2 c.p + (r^2 - |c|^2), solved through normal equations
-            var n = new double[4, 5]; int count = 0;
-            foreach (var p in points)
+            var pts = new List<Point3d>(points);
+            if (pts.Count < 3) return Unset;
+            var x = Solve(pts.ConvertAll(p => new[] { 2 * p.X, 2 * p.Y, 2 * p.Z, 1.0, p.X * p.X + p.Y * p.Y + p.Z * p.Z }));
+            if (x != null) return Make(new Point3d(x[0], x[1], x[2]), x[3] + x[0] * x[0] + x[1] * x[1] + x[2] * x[2]);
+            if (Plane.FitPlaneToPoints(pts, out Plane plane) != PlaneFitResult.Success) return Unset;
+            var uv = pts.ConvertAll(p => { plane.ClosestParameter(p, out double u, out double v); return new[] { 2 * u, 2 * v, 1.0, u * u + v * v }; });
+            x = Solve(uv);
+            return x == null ? Unset : Make(plane.PointAt(x[0], x[1]), x[2] + x[0] * x[0] + x[1] * x[1]);
+        }
+
+        static Sphere Make(Point3d center, double r2) => r2 > 0 ? new Sphere(center, Math.Sqrt(r2)) : Unset;
+
+        /// <summary>Solves the normal equations of rows [a.., rhs]; null when they are singular.</summary>
+        static double[] Solve(List<double[]> rows)
+        {
+            int m = rows[0].Length - 1;
+            var n = new double[m, m + 1];
+            foreach (var row in rows)
+                for (int i = 0; i < m; i++) for (int j = 0; j <= m; j++) n[i, j] += row[i] * row[j];
+            double scale = 0; for (int i = 0; i < m; i++) scale = Math.Max(scale, Math.Abs(n[i, i]));
+            for (int c = 0; c < m; c++)
             {
-                var row = new[] { 2 * p.X, 2 * p.Y, 2 * p.Z, 1.0 }; double rhs = p.X * p.X + p.Y * p.Y + p.Z * p.Z;
-                for (int i = 0; i < 4; i++) { for (int j = 0; j < 4; j++) n[i, j] += row[i] * row[j]; n[i, 4] += row[i] * rhs; }
-                count++;
+                int piv = c; for (int r = c + 1; r < m; r++) if (Math.Abs(n[r, c]) > Math.Abs(n[piv, c])) piv = r;
+                if (Math.Abs(n[piv, c]) <= 1e-12 * scale) return null;
+                for (int j = 0; j <= m; j++) { double t = n[c, j]; n[c, j] = n[piv, j]; n[piv, j] = t; }
+                for (int r = 0; r < m; r++) if (r != c) { double f = n[r, c] / n[c, c]; for (int j = 0; j <= m; j++) n[r, j] -= f * n[c, j]; }
             }
-            if (count < 4) return Unset;
-            for (int c = 0; c < 4; c++)
-            {
-                int piv = c; for (int r = c + 1; r < 4; r++) if (Math.Abs(n[r, c]) > Math.Abs(n[piv, c])) piv = r;
-                if (Math.Abs(n[piv, c]) < 1e-14) return Unset;
-                for (int j = 0; j < 5; j++) { double t = n[c, j]; n[c, j] = n[piv, j]; n[piv, j] = t; }
-                for (int r = 0; r < 4; r++) if (r != c) { double f = n[r, c] / n[c, c]; for (int j = 0; j < 5; j++) n[r, j] -= f * n[c, j]; }
-            }
-            var center = new Point3d(n[0, 4] / n[0, 0], n[1, 4] / n[1, 1], n[2, 4] / n[2, 2]);
-            double k = n[3, 4] / n[3, 3], r2 = k + center.X * center.X + center.Y * center.Y + center.Z * center.Z;
-            return r2 > 0 ? new Sphere(center, Math.Sqrt(r2)) : Unset;
+            var x = new double[m];
+            for (int i = 0; i < m; i++) x[i] = n[i, m] / n[i, i];
+            return x;
         }
     }
 }
