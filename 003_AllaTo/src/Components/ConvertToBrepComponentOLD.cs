@@ -2,6 +2,7 @@ using System.Drawing;
 using System.Linq;
 using Grasshopper.Kernel;
 using Grasshopper.Kernel.Data;
+using Grasshopper.Kernel.Types;
 using AllaTo.Tools;
 using AllaTo.Types;
 using Tekla.Structures.Model;
@@ -45,7 +46,6 @@ namespace AllaTo.Components
             {
                 var modelObject = objects[i];
                 var breps = GeometryTekla2Rhino.GetBreps(modelObject,
-                        Tekla.Structures.Model.Solid.SolidCreationTypeEnum.NORMAL,
                         _splitComponents, _recursive)
                     .Where(b => b.IsValid).Select(b => new GH_Brep(b)).ToList();
                 // Invalid Breps are dropped before this check, so an object whose only results are

@@ -2,6 +2,7 @@ using System.Drawing;
 using System.Linq;
 using Grasshopper.Kernel;
 using Grasshopper.Kernel.Data;
+using Grasshopper.Kernel.Types;
 using AllaTo.Tools;
 using AllaTo.Types;
 using Tekla.Structures.Model;
@@ -44,7 +45,6 @@ namespace AllaTo.Components
             {
                 var modelObject = objects[i];
                 var meshes = GeometryTekla2Rhino.GetMeshes(modelObject,
-                        Tekla.Structures.Model.Solid.SolidCreationTypeEnum.NORMAL,
                         _splitComponents, _recursive).Where(m => m.IsValid)
                     .Select(m => new GH_Mesh(m)).ToList();
                 // Invalid meshes are filtered out first, so an object yielding only invalid meshes

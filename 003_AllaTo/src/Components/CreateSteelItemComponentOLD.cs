@@ -1,7 +1,7 @@
 using Grasshopper.Kernel;
 using Grasshopper.Kernel.Data;
 using Grasshopper.Kernel.Types;
-using Grasshopper.Utility;
+//using Grasshopper.Utility;
 using AllaTo.Tools;
 using Rhino.Geometry;
 using Rhino.Geometry.Intersect;

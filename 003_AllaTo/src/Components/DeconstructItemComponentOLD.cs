@@ -4,7 +4,7 @@ using AllaTo.Tools;
 using Rhino.Geometry;
 using Tekla.Structures.Catalogs;
 using Tekla.Structures.Model;
-using GH_IO.Types;
+//using GH_IO.Types;
 using AllaTo.Types;
 
 namespace AllaTo.Components

@@ -7,7 +7,7 @@ using Grasshopper.GUI.Canvas;
 using Grasshopper.GUI;
 using Grasshopper.Kernel.Types;
 using AllaTo.Tools;
-using AllaTo.UI;
+//using AllaTo.UI;
 using Grasshopper.Kernel.Special;
 using Tekla.Structures.Model.UI;
 using Grasshopper.Kernel.Parameters;
@@ -35,7 +35,7 @@ namespace AllaTo.Components
 
                 // The constructor only accepts a MaterialCatalogComponent owner, so this cast is
                 // expected to succeed.
-                owner.PickMaterial();
+                owner.PickFromCatalog();
 
                 return GH_ObjectResponse.Handled;
             }

@@ -426,12 +426,12 @@ namespace AllaTo.Components
             _modelObjectInputParam.RefreshModelObjects();
         }
 
-        public void HighlightObjects()
+        public virtual void HighlightObjects()
         {
             _modelObjectInputParam.HighlightObjects();
         }
 
-        public void UnHighlightObjects()
+        public virtual void UnHighlightObjects()
         {
             _modelObjectInputParam.UnHighlightObjects();
         }

@@ -159,7 +159,7 @@ namespace AllaTo.Tools
             var origin = GetTeklaPoint(brep.Vertices[0].Location);
 
             return brep.Faces
-                .Select(f => f.OuterLoop.Trims.SelectMany(t => GetCurveVertices(t, TSMaxControlPoints)).Select(p => p + origin).ToList())
+                .Select(f => f.OuterLoop.Trims.SelectMany(t => GetCurveVertices(t.Edge, TSMaxControlPoints)).Select(p => p + origin).ToList())
                 .Where(l => l.Count > 2)
                 .ToList();
         }

@@ -160,7 +160,7 @@ namespace AllaTo.Types
 			_knownObjects.Clear();
 			ExpireSolution(true);
 		}
-		public IEnumerable<ModelObject> GetReferencedModelObjects()
+		public virtual IEnumerable<ModelObject> GetReferencedModelObjects()
 		{
 			// Null items become null entries via Value; callers should expect nulls when items
 			// were dropped by the filter.
