@@ -1,4 +1,4 @@
-// Stand-in for the structural CAD program's API: dialog base, catalog picker controls and environment files; dialogs show no window.
+// Stand-in for the structural CAD program's API: dialog base, catalog picker controls (a drop-down list of the catalog's names) and environment files.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -19,33 +19,44 @@ namespace Tekla.Structures.Dialog
     public partial class ApplicationFormBase : Form
     {
         protected StructuresExtender structuresExtender = new StructuresExtender();
-        // No window: the dialog is accepted as it stands, so the caller gets what was preselected.
-        public new DialogResult ShowDialog() => DialogResult = DialogResult.OK;
     }
 }
 
 namespace Tekla.Structures.Dialog.UIControls
 {
-    public partial class MaterialCatalog : UserControl
+    // A drop-down of the catalog's names: opening it raises SelectClicked, choosing a name sets the selection and raises SelectionDone.
+    public partial class CatalogPicker : UserControl
     {
-        public string SelectedMaterial { get; set; } = "";
+        readonly ComboBox _list = new ComboBox { Dock = DockStyle.Fill, DropDownStyle = ComboBoxStyle.DropDownList };
         public event EventHandler SelectClicked;
         public event EventHandler SelectionDone;
-        List<string> MaterialList { get; } = Catalogs.CatalogData.Materials.ToList();
+        protected string Selected { get; set; } = "";
+        protected CatalogPicker(Func<IEnumerable<string>> names)
+        {
+            Controls.Add(_list);
+            void Fill() { _list.Items.Clear(); _list.Items.AddRange(names().ToArray<object>()); }
+            Fill();
+            _list.DropDown += (s, e) => { Fill(); SelectClicked?.Invoke(this, e); };
+            _list.SelectedIndexChanged += (s, e) => { if (_list.SelectedItem == null) return; Selected = (string)_list.SelectedItem; SelectionDone?.Invoke(this, e); };
+        }
     }
 
-    public partial class ProfileCatalog : UserControl
+    public partial class MaterialCatalog : CatalogPicker
     {
-        public string SelectedProfile { get; set; } = "";
-        public event EventHandler SelectClicked;
-        public event EventHandler SelectionDone;
+        public MaterialCatalog() : base(() => Catalogs.CatalogData.Materials) { }
+        public string SelectedMaterial { get => Selected; set => Selected = value; }
     }
 
-    public partial class ShapeCatalog : UserControl
+    public partial class ProfileCatalog : CatalogPicker
     {
-        public string SelectedShape { get; set; } = "";
-        public event EventHandler SelectClicked;
-        public event EventHandler SelectionDone;
+        public ProfileCatalog() : base(() => Catalogs.CatalogData.Profiles.Keys) { }
+        public string SelectedProfile { get => Selected; set => Selected = value; }
+    }
+
+    public partial class ShapeCatalog : CatalogPicker
+    {
+        public ShapeCatalog() : base(() => Catalogs.CatalogData.Shapes.Select(x => x.Name).ToList()) { }
+        public string SelectedShape { get => Selected; set => Selected = value; }
     }
 
     public static partial class EnvironmentFiles

@@ -1,5 +1,6 @@
 using System;
 using System.Linq;
+using System.Windows.Forms;
 using Grasshopper.Kernel;
 using Grasshopper.Kernel.Parameters;
 using Rhino.Geometry;
@@ -10,17 +11,32 @@ namespace CSharp.Tests
 {
     public class AllaToTests
     {
-        // A line typed into a line parameter and wired to the component's curve input.
-        static Param_Line Line(HostRun run, string input, params Line[] lines)
+        // The link's editor menu and its background solves hand work to the document editor.
+        static HostRun Run(params string[] lines)
         {
-            var p = new Param_Line();
-            p.SetPersistentData(lines.Cast<object>().ToArray());
+            Grasshopper.Instances.DocumentEditor = Grasshopper.Instances.DocumentEditor ?? new Grasshopper.GUI.GH_DocumentEditor();
+            return new HostRun().Do(lines);
+        }
+
+        // A creating component set to solve in the foreground, so each solution ends with its objects in the model.
+        static string[] Place(string id, string cls) => new[] { $"place {id} AllaTo.Components.{cls}", $"menu {id} 在后台运行" };
+
+        // Geometry held by a parameter wired to a component's input, as a user's referenced geometry would be.
+        static T Feed<T>(HostRun run, string input, T p, params object[] data) where T : IGH_Param
+        {
+            p.GetType().GetMethod("SetPersistentData", new[] { typeof(object[]) }).Invoke(p, new object[] { data });
             run.Host.Document.AddObject(p, false);
             run.Host.Param(input, false).AddSource(p);
             return p;
         }
 
+        static Param_Line Line(HostRun run, string input, params Line[] lines) => Feed(run, input, new Param_Line(), lines.Cast<object>().ToArray());
+
         static T Stored<T>(int id) where T : ModelObject => new Model().GetModelObjectSelector().GetAllObjects().Cast<ModelObject>().OfType<T>().Single(o => o.Identifier.ID == id);
+
+        // What a component's output refers to, as the model holds it now.
+        static T[] Made<T>(HostRun run, string id) where T : ModelObject =>
+            run[id].Params.Output[0].VolatileData.AllData(true).Select(g => Stored<T>(((AllaTo.Types.TeklaModelObjectGoo)g).Value.Identifier.ID)).ToArray();
 
         static void Settle(HostRun run)
         {
@@ -30,35 +46,196 @@ namespace CSharp.Tests
         }
 
         [Fact]
-        public void SteelBeamFromALineIsInsertedThenModifiedInPlace()
+        public void SteelBeamFromALineIsInsertedThenModifiedInPlaceAndReinsertedWhenGone()
         {
-            Grasshopper.Instances.DocumentEditor = Grasshopper.Instances.DocumentEditor ?? new Grasshopper.GUI.GH_DocumentEditor();
-            var run = new HostRun().Do("place b AllaTo.Components.CreateSteelBeamComponent");
+            var run = Run("place b AllaTo.Components.CreateSteelBeamComponent");
             var line = Line(run, "b.0", new Line(0, 0, 0, 6000, 0, 0));
             run.Do("set b.1 HEA300");
             Settle(run);
-            var beam = (Beam)((AllaTo.Types.TeklaModelObjectGoo)run["b"].Params.Output[0].VolatileData.AllData(true).Single()).Value;
-            var stored = Stored<Beam>(beam.Identifier.ID);
-            Assert.Equal("HEA300", stored.Profile.ProfileString);
-            Assert.Equal(6000, stored.EndPoint.X, 6);
+            var beam = Made<Beam>(run, "b").Single();
+            Assert.Equal("HEA300", beam.Profile.ProfileString);
+            Assert.Equal(6000, beam.EndPoint.X, 6);
 
             line.SetPersistentData(new Line(0, 0, 0, 3000, 0, 0));
             line.ExpireSolution(false);
             run.Host.Document.NewSolution(false);
             Settle(run);
             Assert.Equal(3000, Stored<Beam>(beam.Identifier.ID).EndPoint.X, 6);
+
+            // Gone from the model: the next solution inserts a new one instead of modifying.
+            Stored<Beam>(beam.Identifier.ID).Delete();
+            run.Do("menu b 重新计算");
+            Settle(run);
+            var again = Made<Beam>(run, "b").Single();
+            Assert.NotEqual(beam.Identifier.ID, again.Identifier.ID);
+            Assert.Equal(3000, again.EndPoint.X, 6);
         }
-    
+
+        [Theory]
+        [InlineData("CreateSteelColumnComponent", Beam.BeamTypeEnum.COLUMN, "HEA300")]
+        [InlineData("CreateConcreteColumnComponent", Beam.BeamTypeEnum.COLUMN, "400*400")]
+        [InlineData("CreateConcreteBeamComponent", Beam.BeamTypeEnum.BEAM, "400*600")]
+        [InlineData("CreatePanelComponent", Beam.BeamTypeEnum.PANEL, "200")]
+        public void ColumnsBeamsAndPanelsFromALine(string component, Beam.BeamTypeEnum type, string profile)
+        {
+            var run = Run(Place("c", component));
+            Line(run, "c.0", new Line(1000, 2000, 0, 1000, 2000, 3500));
+            run.Do("set c.1 " + profile);
+            var part = Made<Beam>(run, "c").Single();
+            Assert.Equal((type, profile, 3500.0), (part.Type, part.Profile.ProfileString, part.EndPoint.Z));
+        }
+
+        [Theory]
+        [InlineData("CreatePlateComponent", "PL20")]
+        [InlineData("CreateSlabComponent", "200")]
+        public void PlatesAndSlabsFromAClosedPolylineReadBackByDeconstruct(string component, string profile)
+        {
+            var run = Run(Place("p", component));
+            var square = new Polyline(new[] { new Point3d(0, 0, 0), new Point3d(2000, 0, 0), new Point3d(2000, 1000, 0), new Point3d(0, 1000, 0), new Point3d(0, 0, 0) });
+            Feed(run, "p.0", new Param_Curve(), new PolylineCurve(square));
+            run.Do("set p.1 " + profile, "place d AllaTo.Components.DeconstructPlateComponent", "wire p.0 d.0");
+            var plate = Made<ContourPlate>(run, "p").Single();
+            Assert.Equal(4, plate.Contour.ContourPoints.Count);
+            Assert.Equal(profile, plate.Profile.ProfileString);
+            Assert.Equal(new[] { profile }, run.Out("d", 1));
+            var boundary = (Curve)((Grasshopper.Kernel.Types.IGH_Goo)run["d"].Params.Output[0].VolatileData.AllData(true).Single()).ScriptVariable();
+            Assert.True(boundary.IsClosed);
+            Assert.Equal(6000, boundary.GetLength(), 6);
+        }
+
+        [Fact]
+        public void TwoPointBeamsReadBackAsTheirLinesProfileAndLength()
+        {
+            var run = Run(Place("b", "CreateSteelBeam2PtComponent"));
+            run.Do("set b.0 0,0,0 | 0,3000,0", "set b.1 6000,0,0 | 6000,3000,0", "set b.2 IPE300",
+                "place d AllaTo.Components.DeconstructBeamComponent", "wire b.0 d.0",
+                "place r AllaTo.Components.GetReportPropertyComponent", "wire b.0 r.0", "set r.1 LENGTH");
+            Assert.Equal(new[] { (0.0, 6000.0), (3000.0, 6000.0) }, Made<Beam>(run, "b").Select(x => (x.StartPoint.Y, x.EndPoint.X)));
+            Assert.Equal(new[] { "Line Curve (L:6000) {0, 0, 0} to {6000, 0, 0}", "Line Curve (L:6000) {0, 3000, 0} to {6000, 3000, 0}" }, run.Out("d", 0));
+            Assert.Equal(new[] { "IPE300", "IPE300" }, run.Out("d", 1));
+            Assert.Equal(new[] { "6000", "6000" }, run.Out("r", 0));
+        }
+
+        [Fact]
+        public void SingleRebarAndRebarGroupInAConcreteBeam()
+        {
+            var run = Run(Place("b", "CreateConcreteBeamComponent"));
+            Line(run, "b.0", new Line(0, 0, 0, 6000, 0, 0));
+            run.Do("set b.1 400*600");
+            run.Do(Place("r", "CreateSingleRebarComponent")).Do("wire b.0 r.0");
+            Feed(run, "r.1", new Param_Curve(), new PolylineCurve(new[] { new Point3d(100, 0, 250), new Point3d(100, 0, -250), new Point3d(5900, 0, -250) }));
+            run.Do(Place("g", "CreateRebarGroupComponent")).Do("wire b.0 g.0", "set g.2 100,0,0 | 5900,0,0");
+            Feed(run, "g.1", new Param_Curve(), new PolylineCurve(new[] { new Point3d(100, -150, -250), new Point3d(100, -150, 250), new Point3d(100, 150, 250), new Point3d(100, 150, -250) }));
+            run.Do("menu b 重新计算");
+            var beam = Made<Beam>(run, "b").Single();
+            var bar = Made<SingleRebar>(run, "r").Single();
+            Assert.Equal(beam.Identifier.ID, bar.Father.Identifier.ID);
+            Assert.Equal(3, bar.Polygon.Points.Count);
+            Assert.Equal(("12", "Undefined"), (bar.Size, bar.Grade));
+            var group = Made<RebarGroup>(run, "g").Single();
+            Assert.Equal((100.0, 5900.0), (group.StartPoint.X, group.EndPoint.X));
+            Assert.Equal((beam.Identifier.ID, "12"), (group.Father.Identifier.ID, group.Size));
+        }
+
+        [Fact]
+        public void AssemblyOfTwoBeamsHasAMainPartAndOneSecondary()
+        {
+            var run = Run(Place("b", "CreateSteelBeam2PtComponent"));
+            run.Do("set b.0 0,0,0 | 0,3000,0", "set b.1 6000,0,0 | 6000,3000,0");
+            run.Do(Place("a", "CreateAssemblyComponent")).Do("wire b.0 a.0", "place d AllaTo.Components.DeconstructAssemblyComponent", "wire a.0 d.0");
+            var beams = Made<Beam>(run, "b").Select(x => x.Identifier.ID).ToArray();
+            var assembly = Made<Assembly>(run, "a").Single();
+            Assert.Equal(beams[0], assembly.GetMainPart().Identifier.ID);
+            Assert.Equal(new[] { beams[1] }, assembly.GetSecondaries().Cast<ModelObject>().Select(x => x.Identifier.ID));
+            Assert.Equal((1, 2), (run.Out("d", 3).Length, run.Out("d", 4).Length));
+        }
+
+        [Fact]
+        public void ComponentByCatalogNameWithTwoBeamsAsInputThenOneAttributeSet()
+        {
+            var run = Run(Place("b", "CreateSteelBeam2PtComponent"));
+            run.Do("set b.0 0,0,0 | 0,3000,0", "set b.1 6000,0,0 | 6000,3000,0", "place i AllaTo.Components.ComponentInputComponent", "wire b.0 i.0");
+            run.Do(Place("k", "CreateComponentComponent")).Do("set k.0 LayoutPointPlugin", "set k.2 tpl 20", "wire i.0 k.3");
+            var component = Made<Component>(run, "k").Single();
+            int tpl = 0;
+            Assert.True(component.GetAttribute("tpl", ref tpl));
+            Assert.Equal(("LayoutPointPlugin", 20), (component.Name, tpl));
+            var input = component.GetComponentInput().Cast<InputItem>().Single();
+            Assert.Equal(2, ((System.Collections.ArrayList)input.GetData()).Count);
+
+            run.Do("place s AllaTo.Components.SetComponentAttributeComponent", "wire k.0 s.0", "set s.1 tpl 25");
+            Stored<Component>(component.Identifier.ID).GetAttribute("tpl", ref tpl);
+            Assert.Equal(25, tpl);
+        }
+
+        [Theory]
+        [InlineData("ProfileCatalogComponent", "HEA400")]
+        [InlineData("MaterialCatalogComponent", "S355")]
+        public void CatalogsOutputWhatIsPickedInTheirDialogs(string component, string pick)
+        {
+            var form = component.StartsWith("Profile") ? (Form)AllaTo.Catalog.Catalogs.ProfileCatalog : AllaTo.Catalog.Catalogs.MaterialCatalog;
+            EventHandler pickAndAccept = (s, e) =>
+            {
+                var list = form.Controls.OfType<UserControl>().Single().Controls.OfType<ComboBox>().Single();
+                list.SelectedItem = pick;
+                form.Controls.OfType<Button>().Single(b => b.Text == "OK").PerformClick();
+            };
+            form.Shown += pickAndAccept;
+            try
+            {
+                var run = Run("place c AllaTo.Components." + component, "menu c Pick from catalog...");
+                Assert.Equal(new[] { pick }, run.Out("c", 0));
+            }
+            finally { form.Shown -= pickAndAccept; }
+        }
+
+        // Each attribute builder's output, expanded again, gives back what was typed into it.
+        [Theory]
+        [InlineData("PartAttributesComponent", "ExpandPartAttributesComponent", "0=GIRDER;1=HEA200;2=S355", "0=GIRDER;1=HEA200;2=S355")]
+        [InlineData("NumberingAttributesComponent", "ExpandNumberingAttributesComponent", "0=P;1=7;2=A;3=3", "0=P;1=7;2=A;3=3")]
+        [InlineData("DeformingAttributesComponent", "ExpandDeformingAttributesComponent", "0=10;3=25;6=5", "0=10;3=25;6=5")]
+        [InlineData("PositionComponent", "ExpandPositionComponent", "2=50", "0=MIDDLE;2=TOP;4=BEHIND;5=50")]
+        public void AttributeBuildersExpandToWhatTheyWereGiven(string build, string expand, string given, string expected)
+        {
+            var run = Run("place a AllaTo.Components." + build, "place x AllaTo.Components." + expand, "wire a.0 x.0");
+            foreach (var kv in given.Split(';').Select(s => s.Split('='))) run.Do($"set a.{kv[0]} {kv[1]}");
+            foreach (var kv in expected.Split(';').Select(s => s.Split('=')))
+                Assert.Equal(kv[1], run.Out("x", int.Parse(kv[0])).Single());
+        }
+
+        [Fact]
+        public void UdaSetOnBeamsReadsBackByNameAndAsAll()
+        {
+            var run = Run(Place("b", "CreateSteelBeam2PtComponent"));
+            run.Do("set b.0 0,0,0 | 0,3000,0", "set b.1 6000,0,0 | 6000,3000,0",
+                "place s AllaTo.Components.SetUDAComponent", "wire b.0 s.0", "set s.1 COMMENT \"hello\"",
+                "place v AllaTo.Components.GetUDAValueComponent", "wire s.0 v.0", "set v.1 COMMENT",
+                "place a AllaTo.Components.GetAllUDAsComponent", "wire s.0 a.0");
+            Assert.Equal(new[] { "hello", "hello" }, run.Out("v", 0));
+            Assert.All(run.Out("a", 0), u => Assert.Contains("COMMENT \"hello\"", u));
+        }
+
         [Fact]
         public void UdasBuiltAsTextReadBackWithTheirTypes()
         {
-            var run = new HostRun().Do("place u AllaTo.Components.ConstructUDAComponent", "set u.0 COMMENT | WIDTH",
+            var run = Run("place u AllaTo.Components.ConstructUDAComponent", "set u.0 COMMENT | WIDTH",
                 "set u.1 top flange | 12.5", "menu u 合并UDAs");
             run.Do("place x AllaTo.Components.ExpandUDAsComponent").Host.Param("x.0", false).AddSource(run["u"].Params.Output[0]);
             run.Do("set u.1 top flange | 12.5");
             Assert.Equal(new[] { "COMMENT", "WIDTH" }, run.Out("x", 0));
             Assert.Equal(new[] { "top flange", "12.5" }, run.Out("x", 1));
             Assert.Equal(new[] { "string", "float" }, run.Out("x", 2));
+        }
+
+        // Inputs the code rejects give its messages and make nothing.
+        [Theory]
+        [InlineData("CreateComponentComponent", "set c.0 NoSuchComponent", "ComponentItem type not supported: 0")]
+        [InlineData("CreateSingleRebarComponent", "set c.1 100,0,0", "Unable to extract enough boundary points from supplied geometry.")]
+        public void RejectedInputsGiveTheirMessages(string component, string input, string message)
+        {
+            var run = Run(Place("c", component)).Do(input);
+            Assert.Equal(message, run.Messages("c", GH_RuntimeMessageLevel.Error).Single());
+            Assert.Empty(run.Out("c", 0));
         }
 
         [Fact]
