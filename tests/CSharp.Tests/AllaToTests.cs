@@ -239,6 +239,24 @@ namespace CSharp.Tests
         }
 
         [Fact]
+        public void TheEditorMenuDeletesWhatTheComponentsMade()
+        {
+            var run = Run(Place("b", "CreateSteelBeam2PtComponent")).Do("set b.0 0,0,0", "set b.1 6000,0,0");
+            var id = Made<Beam>(run, "b").Single().Identifier.ID;
+            Grasshopper.Instances.ActiveCanvas = new Grasshopper.GUI.Canvas.GH_Canvas { Document = run.Host.Document };
+            var editor = Grasshopper.Instances.DocumentEditor;
+            _ = editor.Handle;
+            ToolStripMenuItem link = null;
+            for (int i = 0; i < 50 && link == null; i++, System.Threading.Thread.Sleep(100))
+                link = editor.MainMenuStrip.Items.OfType<ToolStripMenuItem>().FirstOrDefault(m => m.Text == AllaTo.GrasshopperUIModifier.TeklaMenuText);
+            link.DropDownItems.OfType<ToolStripMenuItem>().Single(m => m.Text == "删除Tekla中的所有对象").PerformClick();
+            // The objects are deleted in the background.
+            bool Gone() => !new Model().GetModelObjectSelector().GetAllObjects().Cast<ModelObject>().Any(o => o.Identifier.ID == id);
+            for (int i = 0; i < 50 && !Gone(); i++) System.Threading.Thread.Sleep(100);
+            Assert.True(Gone());
+        }
+
+        [Fact]
         public void WithoutTheModelTheComponentsSayThereIsNoConnection()
         {
             Environment.SetEnvironmentVariable("STANDIN_MODEL", "absent");
