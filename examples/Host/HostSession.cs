@@ -42,7 +42,33 @@ namespace Host
                 Instances.DocumentEditor = editor;
             }
             Instances.ActiveCanvas = new Grasshopper.GUI.Canvas.GH_Canvas { Document = Document };
+            _dialogs.Tick += (s, e) => AnswerDialog();
+            _dialogs.Start();
         }
+
+        readonly Queue<string> _dialogAnswers = new Queue<string>();
+        readonly Timer _dialogs = new Timer { Interval = 50 };
+
+        /// <summary>Answers a modal window that is open: picks the queued text in its list or types it into its
+        /// text box, then presses OK; "cancel", or no queued answer, closes it as cancelled.</summary>
+        void AnswerDialog()
+        {
+            var form = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Modal && f.Visible);
+            if (form == null) return;
+            var answer = _dialogAnswers.Count > 0 ? _dialogAnswers.Dequeue() : "cancel";
+            _out.WriteLine($"dialog: {form.Text} <- {answer}");
+            if (answer == "cancel") { form.DialogResult = DialogResult.Cancel; return; }
+            var controls = All(form).ToList();
+            var list = controls.OfType<ListControl>().FirstOrDefault(c => c is ComboBox b ? b.Items.Cast<object>().Any(i => i.ToString() == answer)
+                : c is ListBox l && l.Items.Cast<object>().Any(i => i.ToString() == answer));
+            if (list is ComboBox combo) combo.SelectedItem = combo.Items.Cast<object>().First(i => i.ToString() == answer);
+            else if (list is ListBox box) box.SelectedItem = box.Items.Cast<object>().First(i => i.ToString() == answer);
+            else if (answer.Length > 0 && controls.OfType<TextBoxBase>().FirstOrDefault() is TextBoxBase text) text.Text = answer;
+            var ok = form.AcceptButton as Button ?? controls.OfType<Button>().FirstOrDefault(b => b.Text.Replace("&", "") == "OK" || b.Text == "确定");
+            if (ok != null) ok.PerformClick(); else form.DialogResult = DialogResult.OK;
+        }
+
+        static IEnumerable<Control> All(Control c) => c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(All(x)));
 
         /// <summary>Loads each part assembly found beside the host, runs its loading hooks and registers its object classes.</summary>
         public static void LoadLibraries()
@@ -107,6 +133,7 @@ namespace Host
                 case "place": Place(Arg(1), Arg(2)); break;
                 case "set": Set(Arg(1), words.Length > 2 ? words[2] : string.Empty); break;
                 case "wire": Wire(Arg(2), Arg(1)); break;
+                case "dialog": _dialogAnswers.Enqueue(words.Length > 1 ? line.Substring(line.IndexOf(' ') + 1) : ""); return;
                 case "answer": Rhino.UI.FileDialogBase.NextAnswer = Arg(1) + (words.Length > 2 ? " " + words[2] : ""); break;
                 case "menu": Menu(Arg(1), Arg(2)); break;
                 case "mainmenu": MainMenu(Arg(1) + (words.Length > 2 ? " " + words[2] : "")); break;
