@@ -34,13 +34,8 @@ namespace Host
         {
             _out = output;
             LoadLibraries();
-            if (Instances.DocumentEditor == null)
-            {
-                var editor = new Grasshopper.GUI.GH_DocumentEditor();
-                editor.CreateControl();
-                GC.KeepAlive(editor.Handle);
-                Instances.DocumentEditor = editor;
-            }
+            if (Instances.DocumentEditor == null) Instances.DocumentEditor = new Grasshopper.GUI.GH_DocumentEditor();
+            GC.KeepAlive(Instances.DocumentEditor.Handle);
             Instances.ActiveCanvas = new Grasshopper.GUI.Canvas.GH_Canvas { Document = Document };
             _dialogs.Tick += (s, e) => AnswerDialog();
             _dialogs.Start();

@@ -11,12 +11,7 @@ namespace CSharp.Tests
 {
     public class AllaToTests
     {
-        // The link's editor menu and its background solves hand work to the document editor.
-        static HostRun Run(params string[] lines)
-        {
-            Grasshopper.Instances.DocumentEditor = Grasshopper.Instances.DocumentEditor ?? new Grasshopper.GUI.GH_DocumentEditor();
-            return new HostRun().Do(lines);
-        }
+        static HostRun Run(params string[] lines) => new HostRun().Do(lines);
 
         // A creating component set to solve in the foreground, so each solution ends with its objects in the model.
         static string[] Place(string id, string cls) => new[] { $"place {id} AllaTo.Components.{cls}", $"menu {id} 在后台运行" };
@@ -239,21 +234,26 @@ namespace CSharp.Tests
         }
 
         [Fact]
-        public void TheEditorMenuDeletesWhatTheComponentsMade()
+        public void TheEditorMenuLocksRecomputesAndDeletesTheLinksComponents()
         {
-            var run = Run(Place("b", "CreateSteelBeam2PtComponent")).Do("set b.0 0,0,0", "set b.1 6000,0,0");
+            var menu = "mainmenu " + AllaTo.GrasshopperUIModifier.TeklaMenuText + " > ";
+            var run = Run(Place("b", "CreateSteelBeam2PtComponent")).Do("set b.0 0,0,0", "set b.1 6000,0,0",
+                "place p AllaTo.Components.PartAttributesComponent", menu + "禁用Tekla组件");
+            Assert.True(run["b"].Locked && run["p"].Locked);
+            run.Do(menu + "启用Tekla组件");
+            Assert.False(run["b"].Locked || run["p"].Locked);
+            run.Do(menu + "禁用对象创建组件");
+            Assert.True(run["b"].Locked && !run["p"].Locked);
+
             var id = Made<Beam>(run, "b").Single().Identifier.ID;
-            Grasshopper.Instances.ActiveCanvas = new Grasshopper.GUI.Canvas.GH_Canvas { Document = run.Host.Document };
-            var editor = Grasshopper.Instances.DocumentEditor;
-            _ = editor.Handle;
-            ToolStripMenuItem link = null;
-            for (int i = 0; i < 50 && link == null; i++, System.Threading.Thread.Sleep(100))
-                link = editor.MainMenuStrip.Items.OfType<ToolStripMenuItem>().FirstOrDefault(m => m.Text == AllaTo.GrasshopperUIModifier.TeklaMenuText);
-            link.DropDownItems.OfType<ToolStripMenuItem>().Single(m => m.Text == "删除Tekla中的所有对象").PerformClick();
-            // The objects are deleted in the background.
+            run.Do(menu + "启用Tekla组件", menu + "删除Tekla中的所有对象");
+            // The objects are deleted in the background; recomputing makes them again.
             bool Gone() => !new Model().GetModelObjectSelector().GetAllObjects().Cast<ModelObject>().Any(o => o.Identifier.ID == id);
             for (int i = 0; i < 50 && !Gone(); i++) System.Threading.Thread.Sleep(100);
             Assert.True(Gone());
+            run.Do(menu + "重算Tekla组件");
+            Settle(run);
+            Assert.NotEqual(id, Made<Beam>(run, "b").Single().Identifier.ID);
         }
 
         [Fact]
