@@ -231,11 +231,11 @@ namespace Host
             foreach (var kv in Objects)
             {
                 var c = kv.Value as IGH_Component;
-                var a = (IGH_ActiveObject)kv.Value;
+                var a = kv.Value as IGH_ActiveObject; // canvas objects that are no component or parameter have no messages or data
                 _out.WriteLine($"[{kv.Key}] {kv.Value.GetType().Name}{(c?.Message != null ? " (" + c.Message + ")" : "")}");
                 foreach (var level in new[] { GH_RuntimeMessageLevel.Error, GH_RuntimeMessageLevel.Warning, GH_RuntimeMessageLevel.Remark })
-                    foreach (var m in a.RuntimeMessages(level)) _out.WriteLine($"  {level}: {m}");
-                var outputs = c != null ? c.Params.Output : new List<IGH_Param> { (IGH_Param)kv.Value };
+                    foreach (var m in a?.RuntimeMessages(level) ?? new string[0]) _out.WriteLine($"  {level}: {m}");
+                var outputs = c != null ? c.Params.Output : kv.Value is IGH_Param param ? new List<IGH_Param> { param } : new List<IGH_Param>();
                 foreach (var p in outputs)
                 {
                     _out.WriteLine($"  out {p.NickName}:");

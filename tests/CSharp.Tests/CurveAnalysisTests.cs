@@ -276,5 +276,100 @@ namespace CSharp.Tests
             run.Do("place e DimensionComponents.Component_PointOrderDisplay", "set e.P");
             Assert.Contains("输入参数P收集失败", run["e"].Params.Input[0].RuntimeMessages(GH_RuntimeMessageLevel.Warning));
         }
+        /// <summary>Runs the host's message loop until the condition holds (images arrive from worker threads through the editor window).</summary>
+        static void Pump(Func<bool> until)
+        {
+            for (int i = 0; i < 250 && !until(); i++) { Application.DoEvents(); System.Threading.Thread.Sleep(20); }
+            Assert.True(until());
+        }
+
+        /// <summary>Double-clicks the object and, once its editor dialog shows, lets the action work the dialog's controls.</summary>
+        static void WithEditor(HostRun run, string id, Action<OtherComponents.ImageGalleryEditor> action)
+        {
+            var timer = new Timer { Interval = 50 };
+            timer.Tick += (s, e) =>
+            {
+                var form = Application.OpenForms.OfType<OtherComponents.ImageGalleryEditor>().FirstOrDefault(f => f.Visible);
+                if (form == null) return;
+                timer.Stop();
+                action(form);
+            };
+            timer.Start();
+            run.Do("open " + id);
+            timer.Dispose();
+        }
+
+        static T Find<T>(Form form, string name) where T : Control => (T)form.Controls.Find(name, true).Single();
+
+        [Fact]
+        public void GalleryTakesDroppedImagesAndAddressesFromItsEditorAndKeepsThemInCopies()
+        {
+            var file = HostRun.TempFile("pic.png");
+            using (var bmp = new Bitmap(12, 8)) { bmp.SetPixel(1, 1, Color.Red); bmp.Save(file, System.Drawing.Imaging.ImageFormat.Png); }
+            Grasshopper.Instances.DocumentEditor = new Grasshopper.GUI.GH_DocumentEditor();
+            Assert.NotEqual(IntPtr.Zero, Grasshopper.Instances.DocumentEditor.Handle);
+            try
+            {
+                var run = new HostRun().Do("place g OtherComponents.ImageGallery");
+                var gallery = (OtherComponents.ImageGallery)run.Host.Objects["g"];
+                gallery.Attributes.PerformLayout();
+                Assert.Equal(new SizeF(170, 120), gallery.Attributes.Bounds.Size);
+
+                WithEditor(run, "g", form =>
+                {
+                    var list = Find<ListView>(form, "LocalImageList");
+                    var drop = new DragEventArgs(new DataObject(DataFormats.FileDrop, new[] { file, file + ".txt" }), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None);
+                    foreach (var raise in new[] { "OnDragEnter", "OnDragDrop" })
+                        typeof(Control).GetMethod(raise, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(list, new object[] { drop });
+                    Assert.Equal(DragDropEffects.Copy, drop.Effect);
+                    Find<TextBox>(form, "UrlsTextBox").Lines = new[] { "http://gallery.invalid/a.png" };
+                    Find<CheckBox>(form, "LocalImageCheckBox").Checked = false;
+                    form.CycleDelay = 5;
+                    Find<Button>(form, "btnOK").PerformClick();
+                });
+                Assert.Equal(5, gallery.CycleDelay);
+                Assert.False(gallery.UseLocalImages);
+                // the next picture is the typed address; with no internet access allowed it is the picture of that message
+                Pump(() => gallery.Image.Width != 12);
+                gallery.Attributes.PerformLayout();
+                Assert.Equal(gallery.Image.Width + 20, gallery.Attributes.Bounds.Width);
+
+                var copy = (OtherComponents.ImageGallery)run.Host.Copy("g2", "g");
+                Assert.Equal(5, copy.CycleDelay);
+                Pump(() => copy.Image.Width != 12);
+                WithEditor(run, "g2", form =>
+                {
+                    var images = form.GetImages();
+                    Assert.Equal(Color.Red.ToArgb(), Assert.Single(images).GetPixel(1, 1).ToArgb());
+                    Assert.Equal(new[] { "http://gallery.invalid/a.png" }, form.GetUrls());
+                    Assert.False(form.UseLocalImages);
+                    // Delete removes the selected image from the list
+                    Find<TabControl>(form, "DataTabs").SelectedIndex = 1;
+                    var list = Find<ListView>(form, "LocalImageList");
+                    list.Items[0].Selected = true;
+                    typeof(Control).GetMethod("OnKeyDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(list, new object[] { new KeyEventArgs(Keys.Delete) });
+                    Assert.Empty(form.GetImages());
+                    Find<Button>(form, "btnCancel").PerformClick();
+                });
+                gallery.StopTimer();
+                copy.StopTimer();
+                Application.DoEvents();
+            }
+            finally { Grasshopper.Instances.DocumentEditor = null; }
+        }
+
+        [Fact]
+        public void TheListingShowsTheGalleryAndThePlaceholder()
+        {
+            var listing = new StringWriter();
+            Host.HostSession.List(listing);
+            foreach (var line in new[] { "OtherComponents.ImageGallery | 图像画廊 | Gallery | Display | Graphs", "OtherComponents.LolCat | 哦，不！ | LolCat | 参数 | Util | hidden",
+                "DimensionComponents.Component_AlignedDimension | 对齐标注 | AlignDim | Display | Dimensions", "FilletEdgeComponents.CutEdgesExtrusionComponent | 按角度挤出 | ExtrAng | 曲面 | Freeform | hidden",
+                "AnalysisComponents.Component_ArcCenterPoint | 中心 | Cen | 曲线 | Analysis | hidden | obsolete" })
+                Assert.Contains(line, listing.ToString());
+            var run = new HostRun().Do("place x OtherComponents.LolCat");
+            run.Host.Objects["x"].Attributes.PerformLayout();
+            Assert.Equal(new SizeF(250, 80), run.Host.Objects["x"].Attributes.Bounds.Size);
+        }
     }
 }
