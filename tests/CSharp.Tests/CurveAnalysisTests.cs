@@ -306,56 +306,50 @@ namespace CSharp.Tests
         {
             var file = HostRun.TempFile("pic.png");
             using (var bmp = new Bitmap(12, 8)) { bmp.SetPixel(1, 1, Color.Red); bmp.Save(file, System.Drawing.Imaging.ImageFormat.Png); }
-            Grasshopper.Instances.DocumentEditor = new Grasshopper.GUI.GH_DocumentEditor();
-            Assert.NotEqual(IntPtr.Zero, Grasshopper.Instances.DocumentEditor.Handle);
-            try
+            var run = new HostRun().Do("place g OtherComponents.ImageGallery");
+            var gallery = (OtherComponents.ImageGallery)run.Host.Objects["g"];
+            gallery.Attributes.PerformLayout();
+            Assert.Equal(new SizeF(170, 120), gallery.Attributes.Bounds.Size);
+
+            WithEditor(run, "g", form =>
             {
-                var run = new HostRun().Do("place g OtherComponents.ImageGallery");
-                var gallery = (OtherComponents.ImageGallery)run.Host.Objects["g"];
-                gallery.Attributes.PerformLayout();
-                Assert.Equal(new SizeF(170, 120), gallery.Attributes.Bounds.Size);
+                var list = Find<ListView>(form, "LocalImageList");
+                var drop = new DragEventArgs(new DataObject(DataFormats.FileDrop, new[] { file, file + ".txt" }), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None);
+                foreach (var raise in new[] { "OnDragEnter", "OnDragDrop" })
+                    typeof(Control).GetMethod(raise, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(list, new object[] { drop });
+                Assert.Equal(DragDropEffects.Copy, drop.Effect);
+                Find<TextBox>(form, "UrlsTextBox").Lines = new[] { "http://gallery.invalid/a.png" };
+                Find<CheckBox>(form, "LocalImageCheckBox").Checked = false;
+                form.CycleDelay = 5;
+                Find<Button>(form, "btnOK").PerformClick();
+            });
+            Assert.Equal(5, gallery.CycleDelay);
+            Assert.False(gallery.UseLocalImages);
+            // the next picture is the typed address; with no internet access allowed it is the picture of that message
+            Pump(() => gallery.Image.Width != 12);
+            gallery.Attributes.PerformLayout();
+            Assert.Equal(gallery.Image.Width + 20, gallery.Attributes.Bounds.Width);
 
-                WithEditor(run, "g", form =>
-                {
-                    var list = Find<ListView>(form, "LocalImageList");
-                    var drop = new DragEventArgs(new DataObject(DataFormats.FileDrop, new[] { file, file + ".txt" }), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None);
-                    foreach (var raise in new[] { "OnDragEnter", "OnDragDrop" })
-                        typeof(Control).GetMethod(raise, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(list, new object[] { drop });
-                    Assert.Equal(DragDropEffects.Copy, drop.Effect);
-                    Find<TextBox>(form, "UrlsTextBox").Lines = new[] { "http://gallery.invalid/a.png" };
-                    Find<CheckBox>(form, "LocalImageCheckBox").Checked = false;
-                    form.CycleDelay = 5;
-                    Find<Button>(form, "btnOK").PerformClick();
-                });
-                Assert.Equal(5, gallery.CycleDelay);
-                Assert.False(gallery.UseLocalImages);
-                // the next picture is the typed address; with no internet access allowed it is the picture of that message
-                Pump(() => gallery.Image.Width != 12);
-                gallery.Attributes.PerformLayout();
-                Assert.Equal(gallery.Image.Width + 20, gallery.Attributes.Bounds.Width);
-
-                var copy = (OtherComponents.ImageGallery)run.Host.Copy("g2", "g");
-                Assert.Equal(5, copy.CycleDelay);
-                Pump(() => copy.Image.Width != 12);
-                WithEditor(run, "g2", form =>
-                {
-                    var images = form.GetImages();
-                    Assert.Equal(Color.Red.ToArgb(), Assert.Single(images).GetPixel(1, 1).ToArgb());
-                    Assert.Equal(new[] { "http://gallery.invalid/a.png" }, form.GetUrls());
-                    Assert.False(form.UseLocalImages);
-                    // Delete removes the selected image from the list
-                    Find<TabControl>(form, "DataTabs").SelectedIndex = 1;
-                    var list = Find<ListView>(form, "LocalImageList");
-                    list.Items[0].Selected = true;
-                    typeof(Control).GetMethod("OnKeyDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(list, new object[] { new KeyEventArgs(Keys.Delete) });
-                    Assert.Empty(form.GetImages());
-                    Find<Button>(form, "btnCancel").PerformClick();
-                });
-                gallery.StopTimer();
-                copy.StopTimer();
-                Application.DoEvents();
-            }
-            finally { Grasshopper.Instances.DocumentEditor = null; }
+            var copy = (OtherComponents.ImageGallery)run.Host.Copy("g2", "g");
+            Assert.Equal(5, copy.CycleDelay);
+            Pump(() => copy.Image.Width != 12);
+            WithEditor(run, "g2", form =>
+            {
+                var images = form.GetImages();
+                Assert.Equal(Color.Red.ToArgb(), Assert.Single(images).GetPixel(1, 1).ToArgb());
+                Assert.Equal(new[] { "http://gallery.invalid/a.png" }, form.GetUrls());
+                Assert.False(form.UseLocalImages);
+                // Delete removes the selected image from the list
+                Find<TabControl>(form, "DataTabs").SelectedIndex = 1;
+                var list = Find<ListView>(form, "LocalImageList");
+                list.Items[0].Selected = true;
+                typeof(Control).GetMethod("OnKeyDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(list, new object[] { new KeyEventArgs(Keys.Delete) });
+                Assert.Empty(form.GetImages());
+                Find<Button>(form, "btnCancel").PerformClick();
+            });
+            gallery.StopTimer();
+            copy.StopTimer();
+            Application.DoEvents();
         }
 
         [Fact]
