@@ -44,12 +44,16 @@ namespace Host
         readonly Queue<string> _dialogAnswers = new Queue<string>();
         readonly Timer _dialogs = new Timer { Interval = 50 };
 
+        Form _waiting;
+        DateTime _since;
+
         /// <summary>Answers a modal window that is open: picks the queued text in its list or types it into its
-        /// text box, then presses OK; "cancel", or no queued answer, closes it as cancelled.</summary>
+        /// text box, then presses OK; "cancel", or no queued answer within two seconds, closes it as cancelled.</summary>
         void AnswerDialog()
         {
             var form = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Modal && f.Visible);
-            if (form == null) return;
+            if (form != _waiting) { _waiting = form; _since = DateTime.Now; }
+            if (form == null || (_dialogAnswers.Count == 0 && DateTime.Now - _since < TimeSpan.FromSeconds(2))) return;
             var answer = _dialogAnswers.Count > 0 ? _dialogAnswers.Dequeue() : "cancel";
             _out.WriteLine($"dialog: {form.Text} <- {answer}");
             if (answer == "cancel") { form.DialogResult = DialogResult.Cancel; return; }
