@@ -1083,26 +1083,6 @@ namespace AllaTo.Properties {
             }
         }
 
-        internal static System.Drawing.Bitmap IconAutoValueList => (System.Drawing.Bitmap)ResourceManager.GetObject("IconAutoValueList", resourceCulture);
-
-        internal static System.Drawing.Bitmap IconExpandObjectProperties => (System.Drawing.Bitmap)ResourceManager.GetObject("IconExpandObjectProperties", resourceCulture);
-
-        internal static System.Drawing.Bitmap IconGetChildren => (System.Drawing.Bitmap)ResourceManager.GetObject("IconGetChildren", resourceCulture);
-
-        internal static System.Drawing.Bitmap IconGetCoordinateSystem => (System.Drawing.Bitmap)ResourceManager.GetObject("IconGetCoordinateSystem", resourceCulture);
-
         internal static System.Drawing.Bitmap IconPoint => (System.Drawing.Bitmap)ResourceManager.GetObject("IconPoint", resourceCulture);
-
-        internal static System.Drawing.Bitmap ModifyItem => (System.Drawing.Bitmap)ResourceManager.GetObject("ModifyItem", resourceCulture);
-
-        internal static System.Drawing.Bitmap ModifyPlate => (System.Drawing.Bitmap)ResourceManager.GetObject("ModifyPlate", resourceCulture);
-
-        internal static System.Drawing.Bitmap ModifyReinforcement => (System.Drawing.Bitmap)ResourceManager.GetObject("ModifyReinforcement", resourceCulture);
-
-        internal static System.Drawing.Bitmap ModifySingleBar => (System.Drawing.Bitmap)ResourceManager.GetObject("ModifySingleBar", resourceCulture);
-
-        internal static System.Drawing.Bitmap ObjectPipeline => (System.Drawing.Bitmap)ResourceManager.GetObject("ObjectPipeline", resourceCulture);
-
-        internal static System.Drawing.Bitmap ParamPolyline => (System.Drawing.Bitmap)ResourceManager.GetObject("ParamPolyline", resourceCulture);
     }
 }
