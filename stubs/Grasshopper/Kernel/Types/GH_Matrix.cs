@@ -1,4 +1,4 @@
-// Stand-in for the host SDK: a matrix value, its parameter and registration (until the math types' own file lands).
+// Stand-in for the host SDK: a matrix value, its parameter and registration.
 using System;
 using System.Linq;
 using Grasshopper.Kernel.Parameters;
