@@ -200,9 +200,17 @@ namespace Host
         {
             var items = Instances.DocumentEditor.MainMenuStrip.Items;
             var first = path.Split('>')[0].Trim();
-            for (var wait = 0; wait < 100 && !items.OfType<ToolStripMenuItem>().Any(i => i.Text.Replace("&", "") == first.Replace("&", "")); wait++)
+            for (var wait = 0; wait < 100 && Item(items, first) == null; wait++)
                 System.Threading.Thread.Sleep(100);
             Click(items, path);
+        }
+
+        /// <summary>The item of that text, or else the one whose text begins with it (a busy mark may follow a label).</summary>
+        static ToolStripMenuItem Item(ToolStripItemCollection items, string text)
+        {
+            var all = items.OfType<ToolStripMenuItem>().ToList();
+            return all.FirstOrDefault(i => i.Text == text || i.Text.Replace("&", "") == text)
+                ?? all.FirstOrDefault(i => i.Text.Replace("&", "").StartsWith(text.Replace("&", "")));
         }
 
         void Click(ToolStripItemCollection items, string path)
@@ -220,8 +228,7 @@ namespace Host
                         .Invoke(box, new object[] { new KeyEventArgs(Keys.Enter) });
                     return;
                 }
-                found = items.OfType<ToolStripMenuItem>().FirstOrDefault(i => i.Text == step || i.Text.Replace("&", "") == step)
-                    ?? throw new ArgumentException("no menu item " + step);
+                found = Item(items, step) ?? throw new ArgumentException("no menu item " + step);
                 items = found.DropDownItems;
             }
             found.PerformClick();
