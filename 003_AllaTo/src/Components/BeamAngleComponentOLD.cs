@@ -1,6 +1,6 @@
 using System;
 using Grasshopper.Kernel;
-//using Grasshopper.Utility;
+using Grasshopper.Utility;
 using AllaTo.Tools;
 using Rhino.Geometry;
 using Tekla.Structures.Model;

@@ -2,7 +2,7 @@ using System.Windows.Forms;
 using Grasshopper.Kernel;
 using Tekla.Structures.Model;
 using AllaTo.Types;
-//using AllaTo.MVVM;
+using AllaTo.MVVM;
 using Grasshopper.Kernel.Types;
 using Grasshopper.Kernel.Data;
 using AllaTo.Tools;

@@ -408,7 +408,7 @@ namespace AllaTo.Components
                     // component must therefore sit in one multiline string, not spread across list
                     // items.
                     foreach (var attributeString in componentAttributeStrings)
-                        componentAttributes.Add(Tools.Attributes.Parse(attributeString, true));
+                        componentAttributes.Add(Attributes.Parse(attributeString, true));
                 }
                 catch (Exception e)
                 {

@@ -362,7 +362,7 @@ namespace AllaTo.Components
                 try
                 {
                     foreach (string at in attributesStr)
-                        attributes.Add(Tools.Attributes.Parse(at, true));
+                        attributes.Add(Attributes.Parse(at, true));
                 }
                 catch (Exception e)
                 {

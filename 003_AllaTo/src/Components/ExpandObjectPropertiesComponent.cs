@@ -268,7 +268,7 @@ namespace AllaTo.Components
             }
         }
 
-        private void ToDataTree(object data, ref Grasshopper.DataTree<object> Tree, IEnumerable<int> path, bool graftData = false)
+        private void ToDataTree(object data, ref DataTree<object> Tree, IEnumerable<int> path, bool graftData = false)
         {
             // First, handle the case where our value is a one dimensional but 
             // not a 'null' thing. Just inject the value right into the tree.

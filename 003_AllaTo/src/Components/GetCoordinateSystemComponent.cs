@@ -86,7 +86,7 @@ namespace AllaTo.Components
             DA.SetDataList(Tools.ParamInfos.LocalPlane.Name, localCoordinateSystems);
         }
 
-        private Rhino.Geometry.Plane GetRhinoPlane(CoordinateSystem coordSys, bool rotateY = false)
+        private Plane GetRhinoPlane(CoordinateSystem coordSys, bool rotateY = false)
         {
             var pt = Tools.GeometryHelper.GetRhinoPoint(coordSys.Origin);
             var vecX = Tools.GeometryHelper.GetRhinoVector(coordSys.AxisX);
