@@ -2,7 +2,7 @@ using Grasshopper.Kernel;
 using Grasshopper.Kernel.Types;
 using Grasshopper.Kernel.Types.Transforms;
 using Rhino.Geometry;
-// using Rhino.RTree;
+using Rhino.RTree;
 
 namespace LinearXForms
 {
