@@ -99,6 +99,20 @@ namespace CSharp.Tests
         }
 
         [Fact]
+        public void AReopenedComponentFindsItsBeamsThroughItsSavedGuidsAndModifiesThem()
+        {
+            var run = Run(Place("b", "CreateSteelBeam2PtComponent")).Do("set b.0 0,0,0", "set b.1 6000,0,0");
+            var id = Made<Beam>(run, "b").Single().Identifier.ID;
+            var reopened = new HostRun();
+            reopened.Host.Objects["b"] = run.Host.Objects["b"];
+            reopened.Do("copy b2 b", "set b2.0 0,1000,0", "set b2.1 6000,1000,0");
+            Settle(reopened);
+            var beam = Made<Beam>(reopened, "b2").Single();
+            Assert.Equal(id, beam.Identifier.ID);
+            Assert.Equal(1000, beam.StartPoint.Y, 6);
+        }
+
+        [Fact]
         public void TwoPointBeamsReadBackAsTheirLinesProfileAndLength()
         {
             var run = Run(Place("b", "CreateSteelBeam2PtComponent"));

@@ -103,8 +103,10 @@ namespace Grasshopper.Kernel
             return true;
         }
 
+        /// <summary>An object read from an archive keeps the identity it was written with, as an opened document does.</summary>
         public virtual bool Read(GH_IReader reader)
         {
+            if (reader.ItemExists("InstanceGuid")) InstanceGuid = reader.GetGuid("InstanceGuid");
             if (reader.ItemExists("NickName")) NickName = reader.GetString("NickName");
             return true;
         }
