@@ -6,7 +6,7 @@ namespace Rhino
     {
         public static void WriteLine(string s) => Console.WriteLine(s);
         public static void WriteLine(string format, params object[] args) => Console.WriteLine(format, args);
-        public static bool IsInternetAccessAllowed => false;
+        public static bool IsInternetAccessAllowed => true;
         public static event EventHandler AppSettingsChanged;
         public static event EventHandler Closing;
         // runs the call at once on the calling thread

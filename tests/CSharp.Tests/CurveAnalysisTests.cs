@@ -306,6 +306,8 @@ namespace CSharp.Tests
         {
             var file = HostRun.TempFile("pic.png");
             using (var bmp = new Bitmap(12, 8)) { bmp.SetPixel(1, 1, Color.Red); bmp.Save(file, System.Drawing.Imaging.ImageFormat.Png); }
+            var web = new Uri(HostRun.TempFile("web.png")).AbsoluteUri;
+            using (var bmp = new Bitmap(7, 5)) bmp.Save(new Uri(web).LocalPath, System.Drawing.Imaging.ImageFormat.Png);
             var run = new HostRun().Do("place g OtherComponents.ImageGallery");
             var gallery = (OtherComponents.ImageGallery)run.Host.Objects["g"];
             gallery.Attributes.PerformLayout();
@@ -318,26 +320,26 @@ namespace CSharp.Tests
                 foreach (var raise in new[] { "OnDragEnter", "OnDragDrop" })
                     typeof(Control).GetMethod(raise, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(list, new object[] { drop });
                 Assert.Equal(DragDropEffects.Copy, drop.Effect);
-                Find<TextBox>(form, "UrlsTextBox").Lines = new[] { "http://gallery.invalid/a.png" };
+                Find<TextBox>(form, "UrlsTextBox").Lines = new[] { web };
                 Find<CheckBox>(form, "LocalImageCheckBox").Checked = false;
                 form.CycleDelay = 5;
                 Find<Button>(form, "btnOK").PerformClick();
             });
             Assert.Equal(5, gallery.CycleDelay);
             Assert.False(gallery.UseLocalImages);
-            // the next picture is the typed address; with no internet access allowed it is the picture of that message
-            Pump(() => gallery.Image.Width != 12);
+            // the next picture is the one at the typed address
+            Pump(() => gallery.Image.Width == 7);
             gallery.Attributes.PerformLayout();
             Assert.Equal(gallery.Image.Width + 20, gallery.Attributes.Bounds.Width);
 
             var copy = (OtherComponents.ImageGallery)run.Host.Copy("g2", "g");
             Assert.Equal(5, copy.CycleDelay);
-            Pump(() => copy.Image.Width != 12);
+            Pump(() => copy.Image.Width == 7);
             WithEditor(run, "g2", form =>
             {
                 var images = form.GetImages();
                 Assert.Equal(Color.Red.ToArgb(), Assert.Single(images).GetPixel(1, 1).ToArgb());
-                Assert.Equal(new[] { "http://gallery.invalid/a.png" }, form.GetUrls());
+                Assert.Equal(new[] { web }, form.GetUrls());
                 Assert.False(form.UseLocalImages);
                 // Delete removes the selected image from the list
                 Find<TabControl>(form, "DataTabs").SelectedIndex = 1;
