@@ -138,6 +138,7 @@ namespace Host
                 case "mainmenu": MainMenu(Arg(1) + (words.Length > 2 ? " " + words[2] : "")); break;
                 case "copy": Copy(Arg(1), Arg(2)); break;
                 case "insert": Insert(Arg(1), Arg(2)); break;
+                case "rename": Param(Arg(1), false).NickName = Arg(2); break;
                 case "open": Open(Arg(1)); break;
                 case "draw": Draw(Arg(1)); return;
                 default: throw new ArgumentException("unknown command " + words[0]);

@@ -31,6 +31,10 @@ Public Class MathComponentsTests
         Assert.Equal({"1", "2", "3"}, r.Out("s", 0))
         Assert.Equal({"a", "b", "c"}, r.Out("s", 1))
         Assert.Equal({"y", "z", "x"}, r.Out("s", 2))
+        ' A renamed value input renames its output; the key keeps its own names.
+        r.Do("rename s.2 Q", "rename s.0 K2")
+        Assert.Equal("Q", r("s").Params.Output(2).NickName)
+        Assert.NotEqual("K2", r("s").Params.Output(0).NickName)
     End Sub
 
     <Fact>
