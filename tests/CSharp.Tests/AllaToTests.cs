@@ -43,7 +43,7 @@ namespace CSharp.Tests
         [Fact]
         public void SteelBeamFromALineIsInsertedThenModifiedInPlaceAndReinsertedWhenGone()
         {
-            var run = Run("place b AllaTo.Components.CreateSteelBeamComponent");
+            var run = Run(Place("b", "CreateSteelBeamComponent"));
             var line = Line(run, "b.0", new Line(0, 0, 0, 6000, 0, 0));
             run.Do("set b.1 HEA300");
             Settle(run);
@@ -64,6 +64,16 @@ namespace CSharp.Tests
             var again = Made<Beam>(run, "b").Single();
             Assert.NotEqual(beam.Identifier.ID, again.Identifier.ID);
             Assert.Equal(3000, again.EndPoint.X, 6);
+        }
+
+        [Fact]
+        public void InTheBackgroundTheBeamArrivesWithTheNextSolution()
+        {
+            var run = Run("place b AllaTo.Components.CreateSteelBeamComponent");
+            Line(run, "b.0", new Line(0, 0, 0, 6000, 0, 0));
+            run.Do("set b.1 HEA300");
+            Settle(run);
+            Assert.Equal("HEA300", Made<Beam>(run, "b").Single().Profile.ProfileString);
         }
 
         [Theory]
