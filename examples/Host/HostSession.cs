@@ -1,11 +1,15 @@
 // The host's part, on the stand-in SDK: load the part libraries, place components, feed them
 // text as a panel would, wire them, click their menus, copy them through an archive, draw them,
-// and print what each solution gives.
+// and print what each solution gives. As the real host's single window thread does, one thread
+// owns the editor window and runs the loading hooks, every command and all work that other
+// threads hand to the window; after a command the host waits for that work before it prints.
 using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Runtime.ExceptionServices;
+using System.Threading;
 using System.Windows.Forms;
 using GH_IO.Serialization;
 using Grasshopper;
@@ -23,26 +27,78 @@ namespace Host
         };
 
         static bool _loaded;
+        static Thread _window;
 
         public GH_Document Document { get; } = new GH_Document();
         public Dictionary<string, IGH_DocumentObject> Objects { get; } = new Dictionary<string, IGH_DocumentObject>();
         readonly Dictionary<IGH_Param, Param_String> _panels = new Dictionary<IGH_Param, Param_String>();
         readonly TextWriter _out;
 
-        /// <summary>A session opens the editor window and its canvas on this session's document, as the host does at start.</summary>
+        /// <summary>A session opens the editor window and its canvas on this session's document, as the host does at start;
+        /// the plug-ins' start-up work has ended before it takes the first command.</summary>
         public HostSession(TextWriter output)
         {
             _out = output;
-            LoadLibraries();
-            if (Instances.DocumentEditor == null) Instances.DocumentEditor = new Grasshopper.GUI.GH_DocumentEditor();
-            GC.KeepAlive(Instances.DocumentEditor.Handle);
-            Instances.ActiveCanvas = new Grasshopper.GUI.Canvas.GH_Canvas { Document = Document };
-            _dialogs.Tick += (s, e) => AnswerDialog();
-            _dialogs.Start();
+            StartWindowThread();
+            OnWindow(() =>
+            {
+                Instances.ActiveCanvas = new Grasshopper.GUI.Canvas.GH_Canvas { Document = Document };
+                _dialogs.Tick += (s, e) => AnswerDialog();
+                _dialogs.Start();
+            });
+            AwaitBackgroundWork();
+        }
+
+        /// <summary>Starts the window thread once: it loads the libraries, opens the editor window and runs its message loop.</summary>
+        static void StartWindowThread()
+        {
+            if (_window != null) return;
+            var ready = new ManualResetEventSlim();
+            _window = new Thread(() =>
+            {
+                LoadLibraries();
+                Instances.DocumentEditor = new Grasshopper.GUI.GH_DocumentEditor();
+                GC.KeepAlive(Instances.DocumentEditor.Handle);
+                ready.Set();
+                Application.Run();
+            }) { IsBackground = true, Name = "window" };
+            _window.SetApartmentState(ApartmentState.STA);
+            _window.Start();
+            ready.Wait();
+        }
+
+        /// <summary>Runs an action on the window thread and hands on what it throws.</summary>
+        static void OnWindow(Action action)
+        {
+            ExceptionDispatchInfo error = null;
+            Instances.DocumentEditor.Invoke(new Action(() =>
+            {
+                try { action(); }
+                catch (Exception e) { error = ExceptionDispatchInfo.Capture(e); }
+            }));
+            error?.Throw();
+        }
+
+        static readonly object WorkQueue = typeof(ThreadPool).Assembly.GetType("System.Threading.ThreadPoolGlobals")?
+            .GetField("workQueue", BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic)?.GetValue(null);
+        static readonly FieldInfo Requests = WorkQueue?.GetType().GetField("numOutstandingThreadRequests", BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public);
+
+        /// <summary>Waits until no work queued to or running on the thread pool is left (but the caller's own thread);
+        /// the window thread meanwhile runs what that work hands to it.</summary>
+        static void AwaitBackgroundWork()
+        {
+            var own = Thread.CurrentThread.IsThreadPoolThread ? 1 : 0;
+            ThreadPool.GetMaxThreads(out var max, out _);
+            for (var quiet = 0; quiet < 2; Thread.Sleep(10))
+            {
+                ThreadPool.GetAvailableThreads(out var free, out _);
+                var busy = max - free - own + (int)(Requests?.GetValue(WorkQueue) ?? 0);
+                quiet = busy > 0 ? 0 : quiet + 1;
+            }
         }
 
         readonly Queue<string> _dialogAnswers = new Queue<string>();
-        readonly Timer _dialogs = new Timer { Interval = 50 };
+        readonly System.Windows.Forms.Timer _dialogs = new System.Windows.Forms.Timer { Interval = 50 };
 
         Form _waiting;
         DateTime _since;
@@ -123,7 +179,21 @@ namespace Host
             }
         }
 
+        /// <summary>Runs one command on the window thread, waits for the background work it started, then solves and prints.</summary>
         public void Execute(string line)
+        {
+            var solve = false;
+            OnWindow(() => solve = Command(line));
+            if (!solve) return;
+            AwaitBackgroundWork();
+            OnWindow(() =>
+            {
+                Document.NewSolution(false);
+                Print();
+            });
+        }
+
+        bool Command(string line)
         {
             var words = line.Split(new[] { ' ' }, 3, StringSplitOptions.RemoveEmptyEntries);
             string Arg(int i) => i < words.Length ? words[i] : throw new ArgumentException("missing argument in: " + line);
@@ -132,7 +202,7 @@ namespace Host
                 case "place": Place(Arg(1), Arg(2)); break;
                 case "set": Set(Arg(1), words.Length > 2 ? words[2] : string.Empty); break;
                 case "wire": Wire(Arg(2), Arg(1)); break;
-                case "dialog": _dialogAnswers.Enqueue(words.Length > 1 ? line.Substring(line.IndexOf(' ') + 1) : ""); return;
+                case "dialog": _dialogAnswers.Enqueue(words.Length > 1 ? line.Substring(line.IndexOf(' ') + 1) : ""); return false;
                 case "answer": Rhino.UI.FileDialogBase.NextAnswer = Arg(1) + (words.Length > 2 ? " " + words[2] : ""); break;
                 case "menu": Menu(Arg(1), Arg(2)); break;
                 case "mainmenu": MainMenu(Arg(1) + (words.Length > 2 ? " " + words[2] : "")); break;
@@ -140,11 +210,12 @@ namespace Host
                 case "insert": Insert(Arg(1), Arg(2)); break;
                 case "rename": Param(Arg(1), false).NickName = Arg(2); break;
                 case "open": Open(Arg(1)); break;
-                case "draw": Draw(Arg(1)); return;
+                case "click": ClickAt(Arg(1), Arg(2)); break;
+                case "draw": Draw(Arg(1)); return false;
                 default: throw new ArgumentException("unknown command " + words[0]);
             }
             Document.NewSolution(false);
-            Print();
+            return true;
         }
 
         public IGH_DocumentObject Place(string id, string className)
@@ -196,15 +267,8 @@ namespace Host
             Click(menu.Items, path);
         }
 
-        /// <summary>Clicks an item of the editor's main menu; plug-ins add theirs while loading, so the first step may take a moment to appear.</summary>
-        public void MainMenu(string path)
-        {
-            var items = Instances.DocumentEditor.MainMenuStrip.Items;
-            var first = path.Split('>')[0].Trim();
-            for (var wait = 0; wait < 100 && Item(items, first) == null; wait++)
-                System.Threading.Thread.Sleep(100);
-            Click(items, path);
-        }
+        /// <summary>Clicks an item of the editor's main menu.</summary>
+        public void MainMenu(string path) => Click(Instances.DocumentEditor.MainMenuStrip.Items, path);
 
         /// <summary>The item of that text, or else the one whose text begins with it (a busy mark may follow a label).</summary>
         static ToolStripMenuItem Item(ToolStripItemCollection items, string text)
@@ -235,14 +299,26 @@ namespace Host
             found.PerformClick();
         }
 
-        /// <summary>Double-clicks an object on the canvas; a dialog it opens answers with the "answer" text.</summary>
+        /// <summary>Double-clicks an object on the canvas, laid out as the canvas shows it; a dialog it opens answers with the "answer" text.</summary>
         public void Open(string id)
         {
             var a = Objects[id].Attributes;
+            a.PerformLayout();
             var e = new Grasshopper.GUI.GH_CanvasMouseEvent(a.Pivot, MouseButtons.Left);
             if (a is GH_Attributes<IGH_Component> c) c.RespondToMouseDoubleClick(null, e);
             else if (a is GH_Attributes<IGH_Param> p) p.RespondToMouseDoubleClick(null, e);
             else a.GetType().GetMethod("RespondToMouseDoubleClick")?.Invoke(a, new object[] { null, e });
+        }
+
+        /// <summary>Clicks (mouse down, then up) an object on the canvas at "x,y" from the top left corner of its laid-out box.</summary>
+        public void ClickAt(string id, string at)
+        {
+            var a = Objects[id].Attributes;
+            a.PerformLayout();
+            var xy = at.Split(',').Select(v => float.Parse(v, System.Globalization.CultureInfo.InvariantCulture)).ToArray();
+            var e = new Grasshopper.GUI.GH_CanvasMouseEvent(new System.Drawing.PointF(a.Bounds.X + xy[0], a.Bounds.Y + xy[1]), MouseButtons.Left);
+            foreach (var respond in new[] { "RespondToMouseDown", "RespondToMouseUp" })
+                a.GetType().GetMethod(respond).Invoke(a, new object[] { null, e });
         }
 
         /// <summary>Adds an input or output to a variable-parameter component, as the canvas's zoomable interface does.</summary>

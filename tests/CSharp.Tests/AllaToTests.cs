@@ -188,9 +188,9 @@ namespace CSharp.Tests
         }
 
         [Theory]
-        [InlineData("ProfileCatalogComponent", "HEA400")]
-        [InlineData("MaterialCatalogComponent", "S355")]
-        public void CatalogsOutputWhatIsPickedInTheirDialogs(string component, string pick)
+        [InlineData("ProfileCatalogComponent", "HEA400", "open c")]
+        [InlineData("MaterialCatalogComponent", "S355", "menu c Pick from catalog...")]
+        public void CatalogsOutputWhatIsPickedInTheirDialogs(string component, string pick, string click)
         {
             var form = component.StartsWith("Profile") ? (Form)AllaTo.Catalog.Catalogs.ProfileCatalog : AllaTo.Catalog.Catalogs.MaterialCatalog;
             EventHandler pickAndAccept = (s, e) =>
@@ -202,7 +202,7 @@ namespace CSharp.Tests
             form.Shown += pickAndAccept;
             try
             {
-                var run = Run("place c AllaTo.Components." + component, "menu c Pick from catalog...");
+                var run = Run("place c AllaTo.Components." + component, click);
                 Assert.Equal(new[] { pick }, run.Out("c", 0));
             }
             finally { form.Shown -= pickAndAccept; }
@@ -266,10 +266,11 @@ namespace CSharp.Tests
             Assert.True(run["b"].Locked && run["p"].Locked);
             run.Do(menu + "启用Tekla组件");
             Assert.False(run["b"].Locked || run["p"].Locked);
+            var id = Made<Beam>(run, "b").Single().Identifier.ID;
             run.Do(menu + "禁用对象创建组件");
             Assert.True(run["b"].Locked && !run["p"].Locked);
+            Assert.Empty(run.Out("b", 0));
 
-            var id = Made<Beam>(run, "b").Single().Identifier.ID;
             run.Do(menu + "启用Tekla组件", menu + "删除Tekla中的所有对象");
             // The objects are deleted in the background; recomputing makes them again.
             bool Gone() => !new Model().GetModelObjectSelector().GetAllObjects().Cast<ModelObject>().Any(o => o.Identifier.ID == id);

@@ -276,10 +276,10 @@ namespace CSharp.Tests
             run.Do("place e DimensionComponents.Component_PointOrderDisplay", "set e.P");
             Assert.Contains("输入参数P收集失败", run["e"].Params.Input[0].RuntimeMessages(GH_RuntimeMessageLevel.Warning));
         }
-        /// <summary>Runs the host's message loop until the condition holds (images arrive from worker threads through the editor window).</summary>
+        /// <summary>Waits until the condition holds (images arrive from worker threads through the editor window's thread).</summary>
         static void Pump(Func<bool> until)
         {
-            for (int i = 0; i < 250 && !until(); i++) { Application.DoEvents(); System.Threading.Thread.Sleep(20); }
+            for (int i = 0; i < 250 && !until(); i++) System.Threading.Thread.Sleep(20);
             Assert.True(until());
         }
 
@@ -294,7 +294,7 @@ namespace CSharp.Tests
                 timer.Stop();
                 action(form);
             };
-            timer.Start();
+            Grasshopper.Instances.DocumentEditor.Invoke(new Action(timer.Start));
             run.Do("open " + id);
             timer.Dispose();
         }

@@ -71,11 +71,14 @@ namespace CSharp.Tests
         {
             var file = HostRun.TempFile("d.ghdata");
             var run = WriteData(file).Do("place in IOComponents.DataInputComponent", "answer " + file, "menu in 来源(S)",
-                "menu in 延迟(D) > 长(L)", "copy in2 in", "copy out2 out");
+                "menu in 延迟(D) > 长(L)", "copy in2 in");
             var copy = (DataInputComponent)run["in2"];
             Assert.Equal(file, copy.SourceFile);
             Assert.Equal(TimeSpan.FromMilliseconds(2000), copy.DelayOnSourceChange);
             Assert.Equal(new[] { "1", "2.5", "three" }, run.Out("in2", 0));
+            // the copied output, with nothing wired to it, rewrites the file empty, and both inputs follow the file
+            run.Do("copy out2 out", "menu in 延迟(D) > 长(L)");
+            Assert.Empty(run.Out("in2", 0));
             Assert.Equal(file, ((DataOutputComponent)run["out2"]).Destination);
             Assert.Equal(2, run["out2"].Params.Input.Count);
         }

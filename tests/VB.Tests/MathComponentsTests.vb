@@ -497,6 +497,9 @@ Public Class MathComponentsTests
         DirectCast(r.Host.Objects("cal"), IGH_InitCodeAware).SetInitCode("2021-03-04")
         r.Do("copy cal2 cal")
         Assert.Equal("2021-03-04", DirectCast(r.Host.Objects("cal2"), IGH_Param).VolatileData.AllData(False).Single().ToString())
+        ' March 2021 starts on a Monday: cells of 20 under a title row, Monday the 15th in the third week
+        r.Do("click cal2 30,70", "click cal2 30,10", "click cal2 10,30")
+        Assert.Equal("2021-03-15", DirectCast(r.Host.Objects("cal2"), IGH_Param).VolatileData.AllData(False).Single().ToString())
     End Sub
 #End Region
 
@@ -513,11 +516,12 @@ Public Class MathComponentsTests
                     "place so Component_SortList_OBSOLETE", "set so.0 2 | 1", "set so.1 b | a",
                     "place s3 Component_SortList_OBSOLETE2", "set s3.0 2 | 1", "set s3.1 b | a", "insert s3 input", "set s3.2 y | x",
                     "place w Component_Weave_OBSOLETE", "set w.0 0 | 1", "set w.1 a | b", "set w.2 1", "menu w 插入空值(&I)")
-        Assert.Equal({"a", "b"}, r.Out("s", 1))
+        ' an item output set again in one solve keeps the last value
+        Assert.Equal({"b"}, r.Out("s", 1))
         Assert.Equal({"a", Nothing}, r.Out("s2", 0))
         Assert.Equal({Nothing, "b"}, r.Out("s2", 1))
         Assert.Equal({"b", "c"}, r.Out("ci", 0))
-        Assert.Equal({"a", "b", "a", "b"}, r.Out("dup", 0))
+        Assert.Equal({"b"}, r.Out("dup", 0))
         Assert.Equal({"False"}, r.Out("nu", 0))
         Assert.Equal({"b"}, r.Out("l1", 0))
         Assert.Contains("提供的索引太小，无可能的解", Warnings(r, "l2"))

@@ -1,4 +1,7 @@
 Imports System.Drawing
+Imports System.Windows.Forms
+Imports Grasshopper.GUI
+Imports Grasshopper.GUI.Canvas
 Imports Grasshopper.Kernel
 
 Namespace TimeComponents
@@ -31,6 +34,18 @@ Namespace TimeComponents
       Dim day As Integer = row * 7 + col - CInt(first.DayOfWeek) + 1
       If day < 1 OrElse day > Date.DaysInMonth(first.Year, first.Month) Then Return Nothing
       Return first.AddDays(day - 1)
+    End Function
+
+    ''' <summary>
+    ''' A left click on a day cell picks that day and recomputes; the title row and empty cells
+    ''' change nothing.
+    ''' </summary>
+    Public Overrides Function RespondToMouseDown(sender As GH_Canvas, e As GH_CanvasMouseEvent) As GH_ObjectResponse
+      Dim day As Date? = DayAt(e.CanvasLocation)
+      If e.Button <> MouseButtons.Left OrElse Not day.HasValue Then Return MyBase.RespondToMouseDown(sender, e)
+      Owner.LocalDate = day.Value
+      Owner.ExpireSolution(True)
+      Return GH_ObjectResponse.Handled
     End Function
   End Class
 End Namespace

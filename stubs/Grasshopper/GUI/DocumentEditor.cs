@@ -1,6 +1,6 @@
-// Stand-in for the host SDK's editor window: a plain form with a main menu. It runs no message loop
-// of its own, so work handed to it runs at once on the caller's thread, one call at a time.
-using System;
+// Stand-in for the host SDK's editor window: a plain form with a main menu. Work handed to it
+// (Invoke) runs on the thread that owns it, through that thread's message loop, as the host's
+// window thread does; the host example runs that loop.
 using System.Windows.Forms;
 
 namespace Grasshopper.GUI
@@ -12,7 +12,5 @@ namespace Grasshopper.GUI
             MainMenuStrip = new MenuStrip();
             Controls.Add(MainMenuStrip);
         }
-        public new bool InvokeRequired => false;
-        public new object Invoke(Delegate method) { lock (this) return method.DynamicInvoke(); }
     }
 }

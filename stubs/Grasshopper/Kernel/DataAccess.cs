@@ -155,14 +155,16 @@ namespace Grasshopper.Kernel
             return Outputs[index].Access != GH_ParamAccess.item && _itemCount > 1 ? path.AppendElement(_item) : path;
         }
 
-        public int ParameterTargetIndex(int index) => Outputs[index].VolatileData.get_Branch(ParameterTargetPath(index))?.Count ?? 0;
+        /// <summary>The next index of the target branch; an item output set again in the same iteration keeps its one item.</summary>
+        public int ParameterTargetIndex(int index) => (Outputs[index].VolatileData.get_Branch(ParameterTargetPath(index))?.Count ?? 0)
+            - (_set[index] && Outputs[index].Access == GH_ParamAccess.item ? 1 : 0);
 
         public bool SetData(int index, object data)
         {
             if (index < 0 || index >= Outputs.Count) return false;
-            _set[index] = true;
             var path = ParameterTargetPath(index);
             Outputs[index].AddVolatileData(path, ParameterTargetIndex(index), data);
+            _set[index] = true;
             return true;
         }
         public bool SetData(string name, object data) => SetData(Output(name), data);

@@ -62,6 +62,7 @@ namespace Grasshopper.Kernel
             if (expireAllObjects)
                 foreach (var a in _objects.OfType<GH_ActiveObject>()) a.Expired = true;
             if (!Enabled) return;
+            GH_FileWatcher.RunPending();
             SolutionStart?.Invoke(this, new GH_SolutionEventArgs(this));
             foreach (var obj in _objects.ToList()) Solve(obj);
             SolutionEnd?.Invoke(this, new GH_SolutionEventArgs(this));

@@ -160,7 +160,9 @@ namespace Grasshopper.Kernel
             : base(name, nickname, description, category, subcategory) { }
 
         public bool MutableNickName { get; set; } = true;
-        public bool Locked { get; set; }
+        bool _locked;
+        /// <summary>Locking or unlocking expires the object, so the next solution clears or computes it.</summary>
+        public bool Locked { get => _locked; set { if (_locked == value) return; _locked = value; m_document?.Expire(this); } }
         internal bool Expired { get; set; } = true;
 
         public GH_RuntimeMessageLevel RuntimeMessageLevel =>
