@@ -87,6 +87,7 @@ namespace CSharp.Tests
         [InlineData("place x Component_BlendCurve; set x.A 0,0,0,1,0,0; set x.B 2,0,0,3,0,0; set x.C 0", 0, "L1 1,0,0>2,0,0")]
         [InlineData("place x Component_BlendCurveThroughPoint; set x.A 0,0,0,1,0,0; set x.B 3,0,0,4,0,0; set x.P 2,0,0; set x.C 1", 0, "L2 1,0,0>3,0,0")]
         [InlineData("place x Component_Catenary; set x.A 0,0,0; set x.B 4,0,0; set x.L 6", 0, "L5.999468 0,0,0>4,0,0")]
+        [InlineData("place x Component_Catenary; set x.A 0,0,0; set x.B 0,0,10; set x.L 12", 0, "L12 0,0,0>0,0,10")]
         [InlineData("place x Component_ConnectCurves; set x.C 0,0,0,1,0,0 | 2,0,0,3,0,0; set x.G 0; set x.L false", 0, "L3 0,0,0>3,0,0")]
         // utilities
         [InlineData("place x Component_ExtendCurve; set x.C 0,0,0,2,0,0; set x.L0 1; set x.L1 1", 0, "L4 -1,0,0>3,0,0")]

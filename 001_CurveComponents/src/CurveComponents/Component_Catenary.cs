@@ -128,9 +128,10 @@ namespace CurveComponents
 
             //Avoid deep roundoff errors by scaling everything up.
             Transform Scale = Transform.Identity;
-            // Spans shorter than 10 units are scaled up to 10, and the length is scaled with them.
+            // Spans shorter than 10 units (a zero span is left for the vertical test below) are
+            // scaled up to 10, and the length is scaled with them.
             // For example, AB = 2 gives s = 5, so a length of 3 becomes 15.
-            if (AB.Length < 10)
+            if (AB.Length < 10 && AB.Length > 0)
             {
                 double s = 10 / AB.Length;
                 Scale = Transform.Scale(Point3d.Origin, s);
