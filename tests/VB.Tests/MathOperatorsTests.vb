@@ -81,6 +81,7 @@ Public Class MathOperatorsTests
   <InlineData("place c ~OperatorComponents.Operator_IntegerDivision;set c.0 7;set c.1 2", 0, "3")>
   <InlineData("place c ~OperatorComponents.Operator_Modulus;set c.0 7;set c.1 3", 0, "1")>
   <InlineData("place c ~OperatorComponents.Operator_Power;set c.0 2;set c.1 10", 0, "1024")>
+  <InlineData("place k Param_Colour;set k 255,128,128,128 | 255,200,100,0;place c ~OperatorComponents.Operator_Power;wire k c.0;set c.1 2", 0, "255,64,64,64|255,157,39,0")>
   <InlineData("place c ~OperatorComponents.Operator_Addition_OBSOLETE;set c.0 2;set c.1 2.5", 0, "4.5")>
   <InlineData("place c ~OperatorComponents.Operator_Subtraction_OBSOLETE;set c.0 {1,2,3};set c.1 {1,1,1}", 0, "{0, 1, 2}")>
   <InlineData("place c ~OperatorComponents.Operator_Multiplication_OBSOLETE;set c.0 3;set c.1 4", 0, "12")>

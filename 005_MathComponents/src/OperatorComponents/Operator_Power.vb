@@ -81,7 +81,7 @@ Namespace OperatorComponents
             Dim blue As Double = A.B / 255
 
             ' Raise to the power and repack
-            Return ColourComponents.ColourUtil.ColourFromARGB(Math.Pow(alpha, B) * 255, Math.Pow(red, B) * 255, Math.Pow(green, B) * 255, Math.Pow(blue, B) * 255)
+            Return ColourComponents.ColourUtil.ColourFromARGB(Math.Pow(alpha, B), Math.Pow(red, B), Math.Pow(green, B), Math.Pow(blue, B))
 
         End Function
 
