@@ -134,6 +134,7 @@ Public Class MathComponentsTests
         r.Do("set sh.2 false", "set sub.2 false", "set li.2 false")
         Assert.Equal({"b", "c", "d"}, r.Out("sh", 0))
         Assert.Equal({"c", "d"}, r.Out("sub", 0))
+        Assert.Equal({"d", "c", "b"}, r.Do("set sub.1 3 To 1").Out("sub", 0))
     End Sub
 
     <Fact>

@@ -27,8 +27,8 @@ Namespace ArrayComponents
             If DA.GetData(1, Domain) AndAlso
                DA.GetData(2, Wrap) Then
 
-                Dim iStart As Integer = Convert.ToInt32(Domain.Min)
-                Dim iEnd As Integer = Convert.ToInt32(Domain.Max)
+                Dim iStart As Integer = Convert.ToInt32(Domain.T0)
+                Dim iEnd As Integer = Convert.ToInt32(Domain.T1)
                 Dim iDirection As Integer = 1
                 If iEnd < iStart Then
                     iDirection = -1
