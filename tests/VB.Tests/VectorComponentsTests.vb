@@ -282,8 +282,7 @@ Public Class VectorComponentsTests
     Assert.Contains("draw: arrow {0, 1, 0} to {3, 1, 0} colour 255,150,0,0" & Environment.NewLine, r.Log.ToString())
     r.Do("menu c 箭头(A) > 屏幕尺寸(S)", "draw c")
     Assert.Contains("arrow {0, 0, 0} to {1, 0, 0} colour 255,150,0,0 head screen 15 relative 0", r.Log.ToString())
-    DirectCast(r("c"), Global.VectorComponents.VectorComponents.Component_VectorDisplay).ApplyGradient = True
-    r.Do("copy d c", "set d.A 0,0,0 | 0,1,0", "set d.V 1,0,0 | 3,0,0", "draw d")
+    r.Do("menu c 应用渐变(A)", "copy d c", "set d.A 0,0,0 | 0,1,0", "set d.V 1,0,0 | 3,0,0", "draw d")
     Assert.Contains("arrow {0, 0, 0} to {1, 0, 0} colour 255,255,0,0 head screen 15", r.Log.ToString())
     Assert.Contains("arrow {0, 1, 0} to {3, 1, 0} colour 255,124,252,0 head screen 15", r.Log.ToString())
     r("d").Attributes.Selected = True

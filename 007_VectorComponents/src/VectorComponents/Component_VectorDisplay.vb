@@ -174,7 +174,7 @@ Public Class Component_VectorDisplay
     AddHandler numSizeWorld.ValueChanged, AddressOf Menu_RelativeSizeChanged
     Menu_AppendCustomItem(subItem.DropDown, numSizeWorld, Nothing, True, 150, False)
 
-    Menu_AppendItem(menu, "应用渐变(&A)", AddressOf Menu_ApplyGradientClicked, m_applyGradient)
+    Menu_AppendItem(menu, "应用渐变(&A)", AddressOf Menu_ApplyGradientClicked, True, m_applyGradient)
     Menu_AppendItem(menu, "渐变(&G)…", AddressOf Menu_GradientClicked)
   End Sub
 
