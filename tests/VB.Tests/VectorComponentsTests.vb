@@ -304,10 +304,10 @@ Public Class VectorComponentsTests
     Assert.Contains("分隔长度太短,已终止操作", Run("Component_DivideCurveLength", "C=0,0,0,10,0,0", "L=0").Messages("c", Err))
     Assert.Equal({"{0, 0, 0}", "{4, 0, 0}", "{8, 0, 0}"}, Run("Component_DivideCurveDistance", "C=0,0,0,10,0,0", "D=4").Out("c", 0))
     Assert.Contains("分隔距离太短", Run("Component_DivideCurveDistance", "C=0,0,0,10,0,0", "D=0").Messages("c", Err))
-    ' Each chord is measured against the whole curve, so a half chord of a line is 5 from its far end.
+    ' Each chord is measured against its own piece of the curve, so the halves of a line lie on their chords.
     r = Run("Component_DivideCurveDeviation", "C=0,0,0,10,0,0", "N=2")
     Assert.Equal({"0", "5", "10"}, r.Out("c", 2))
-    Assert.Equal({"5", "5"}, r.Out("c", 3))
+    Assert.Equal({"0", "0"}, r.Out("c", 3))
     Assert.Contains("Count must be larger than one", r.Do("set c.N 1").Messages("c", Err))
   End Sub
 

@@ -73,8 +73,8 @@ Public Class Component_DivideCurveDeviation
 
     ''' <summary>
     ''' A chord between the curve points at t0 and t1. Distance is the maximum distance that
-    ''' GetDistancesBetweenCurves reports between base and that chord, at 1e-4 tolerance. The
-    ''' minimum values and all parameters are discarded.
+    ''' GetDistancesBetweenCurves reports between base from t0 to t1 and that chord, at 1e-4
+    ''' tolerance. The minimum values and all parameters are discarded.
     ''' </summary>
     Private Class Segment
         Public ReadOnly Parameter0 As Double, Parameter1 As Double
@@ -96,7 +96,7 @@ Public Class Component_DivideCurveDeviation
             Dim minParameter0 As Double = 0.0
             Dim minParameter1 As Double = 0.0
 
-            Curve.GetDistancesBetweenCurves(base, line, tolerance, max, maxParameter0,
+            Curve.GetDistancesBetweenCurves(base.Trim(t0, t1), line, tolerance, max, maxParameter0,
                                             maxParameter1, min, minParameter0, minParameter1)
             Me.Distance = max
         End Sub
