@@ -98,6 +98,10 @@ namespace CSharp.Tests
             corners = new[] { "A=0,0,0", "B=4,0,0", "C=1,3,0" };
             Near("{2,1,0}", Run("TriangleCircumcentre", corners).Out("c", 0).Single());
             Near("{1,1,0}", Run("TriangleOrthocentre", corners).Out("c", 0).Single());
+            // A right triangle: two bisectors run parallel to a leg and end on the hypotenuse.
+            var right = Run("TriangleCircumcentre", "A=0,0,0", "B=4,0,0", "C=0,3,0");
+            Near("{2,1.5,0}", right.Out("c", 0).Single());
+            Assert.Equal("Line (L:1.5)", right.Out("c", 1).Single());
         }
 
         [Fact]

@@ -85,17 +85,17 @@ namespace XformComponents
     protected Line Extend(Line ray, Line boundary0, Line boundary1)
     {
       double o, l0, t;
-      Rhino.Geometry.Intersect.Intersection.LineLine(ray, boundary0, out o, out l0);
+      bool hit0 = Rhino.Geometry.Intersect.Intersection.LineLine(ray, boundary0, out o, out l0);
 
       double l1;
-      Rhino.Geometry.Intersect.Intersection.LineLine(ray, boundary1, out t, out l1);
+      bool hit1 = Rhino.Geometry.Intersect.Intersection.LineLine(ray, boundary1, out t, out l1);
 
       var boundary0Intersection = ray.PointAt(o);
       var boundary1Intersection = ray.PointAt(t);
       var ro = ray.From.DistanceTo(boundary0Intersection);
       var ot = ray.From.DistanceTo(boundary1Intersection);
 
-      if (ro < ot)
+      if (!hit1 || hit0 && ro < ot)
         return new Line(ray.From, boundary0Intersection);
 
       return new Line(ray.From, boundary1Intersection);
