@@ -187,6 +187,25 @@ namespace CSharp.Tests
             Assert.Equal(25, tpl);
         }
 
+        [Fact]
+        public void ComponentByCatalogNameWithOnePointAsInput()
+        {
+            var run = Run("place p Param_Point", "set p 100,200,0", "place i AllaTo.Components.ComponentInputComponent", "wire p i.0");
+            run.Do(Place("k", "CreateComponentComponent")).Do("set k.0 LayoutPointPlugin", "wire i.0 k.3");
+            var input = Made<Component>(run, "k").Single().GetComponentInput().Cast<InputItem>().Single();
+            var point = (Tekla.Structures.Geometry3d.Point)input.GetData();
+            Assert.Equal((InputItem.InputTypeEnum.INPUT_1_POINT, 100.0, 200.0), (input.GetInputType(), point.X, point.Y));
+        }
+
+        [Fact]
+        public void DetailOnAColumnAtAPointReadsBackItsMainPartAndPoint()
+        {
+            var run = Run(Place("c", "CreateSteelColumnComponent")).Do("set c.0 0,0,0,0,0,3000");
+            run.Do(Place("d", "CreateComponentComponent")).Do("set d.N BasePlate", "set d.P 0,0,0", "wire c.0 d.M");
+            run.Do("place x AllaTo.Components.DeconstructComponentComponent", "wire d.0 x.0");
+            Assert.Equal(new[] { "Column", "{0, 0, 0}" }, run.Out("x", 5));
+        }
+
         [Theory]
         [InlineData("ProfileCatalogComponent", "HEA400")]
         [InlineData("MaterialCatalogComponent", "S355")]

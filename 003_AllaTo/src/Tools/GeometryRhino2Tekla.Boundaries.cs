@@ -15,7 +15,7 @@ namespace AllaTo.Tools
   {
     /// <summary>
     /// One point loop per curve, line, circle, arc, rectangle or brep face; points given one by one
-    /// join into a single loop. Loops with too few distinct points (two where a single open loop is
+    /// join into a single loop. Loops with too few distinct points (one where a single open loop is
     /// allowed, else three) are dropped.
     /// </summary>
     public static IList<IList<Point>> GetBoundaryPoints(IEnumerable<IGH_GeometricGoo> boundaries, bool openLoops, int maxVertexCount, bool openSingleLoop, bool circlesAsFullPolygons)
@@ -36,7 +36,7 @@ namespace AllaTo.Tools
         }
       }
       if (loosePoints.Count > 0) loops.Add(loosePoints);
-      int minimum = openSingleLoop ? 2 : 3;
+      int minimum = openSingleLoop ? 1 : 3;
       return loops.Select(l => FilterLoosePoints(l, openLoops, maxVertexCount, minimum)).Where(l => l.Count > 0).ToList();
     }
 

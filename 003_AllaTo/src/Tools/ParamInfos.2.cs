@@ -1833,7 +1833,7 @@ namespace AllaTo.Tools
         };
         public readonly static GH_InstanceDescription InputNPoints = new GH_InstanceDescription
         {
-            Name = @"点",
+            Name = @"N 点",
             NickName = @"P",
             Description = @"多个输入点-如果每个插入的Tekla组件需要多个输入点，则使用此输入。在他们自己的列表中提供每组分数。",
         };
