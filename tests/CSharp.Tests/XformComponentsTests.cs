@@ -51,6 +51,15 @@ namespace CSharp.Tests
         }
 
         [Fact]
+        public void ScalingABoxScalesItsSizeAndANonUniformScaleMakesACircleAnEllipse()
+        {
+            var run = new HostRun().Do("place bx Param_Box", "set bx 0,0,0,1,1,1", "place s Component_Scale", "wire bx s.G", "set s.F 2",
+                "place ci Param_Circle", "set ci 0,0,0,1", "place nu Component_ScaleNU", "wire ci nu.G", "set nu.X 2");
+            Assert.Equal("Box (V:8)", run.Out("s", 0).Single());
+            Assert.StartsWith("Nurbs Curve (L:9.68844", run.Out("nu", 0).Single());
+        }
+
+        [Fact]
         public void CompoundInverseSplitAndApplyWorkOnTransforms()
         {
             var run = new HostRun().Do("place m1 Component_Move", "set m1.G 0,0,0", "set m1.T 1,0,0", "place m2 Component_Move", "set m2.G 0,0,0",

@@ -30,8 +30,18 @@ namespace Grasshopper.Kernel.Types
         public override string ToString() => "Circle (R:" + GH_Format.FormatDouble(m_value.Radius) + ")";
         public override BoundingBox Boundingbox => m_value.BoundingBox;
         public override IGH_GeometricGoo DuplicateGeometry() => new GH_Circle(m_value);
-        public override BoundingBox GetBoundingBox(Transform xform) { var c = m_value; c.Transform(xform); return c.BoundingBox; }
-        public override IGH_GeometricGoo Transform(Transform xform) { var c = m_value; c.Transform(xform); return new GH_Circle(c); }
+        public override BoundingBox GetBoundingBox(Transform xform) => Transform(xform).Boundingbox;
+        /// <summary>A circle while the transform keeps its plane's axes square and of one length, else its NURBS form moved.</summary>
+        public override IGH_GeometricGoo Transform(Transform xform)
+        {
+            Vector3d x = m_value.Plane.XAxis, y = m_value.Plane.YAxis; x.Transform(xform); y.Transform(xform);
+            if (System.Math.Abs(x * y) + System.Math.Abs(x * x - y * y) > Rhino.RhinoMath.SqrtEpsilon * (x * x + y * y))
+            {
+                var n = m_value.ToNurbsCurve(); n.Transform(xform);
+                return new GH_Curve(n);
+            }
+            var c = m_value; c.Transform(xform); return new GH_Circle(c);
+        }
         public override bool CastFrom(object source)
         {
             if (source is IGH_Goo goo && !(source is GH_Circle)) source = goo.ScriptVariable();
@@ -111,12 +121,17 @@ namespace Grasshopper.Kernel.Types
         public override string ToString() => "Box (V:" + GH_Format.FormatDouble(m_value.Volume) + ")";
         public override BoundingBox Boundingbox => m_value.BoundingBox;
         public override IGH_GeometricGoo DuplicateGeometry() => new GH_Box(m_value);
-        public override BoundingBox GetBoundingBox(Transform xform) => ((GH_Box)Transform(xform)).Value.BoundingBox;
-        /// <summary>Moves the box's plane: right for rigid and uniform transforms.</summary>
+        public override BoundingBox GetBoundingBox(Transform xform) => Transform(xform).Boundingbox;
+        /// <summary>A box spanning the moved corners while the transform keeps its edges square, else a Brep through them.</summary>
         public override IGH_GeometricGoo Transform(Transform xform)
         {
+            var c = m_value.GetCorners(); for (int i = 0; i < 8; i++) c[i].Transform(xform);
+            Vector3d x = c[1] - c[0], y = c[3] - c[0], z = c[4] - c[0];
+            if (System.Math.Abs(x * y) + System.Math.Abs(y * z) + System.Math.Abs(z * x) > Rhino.RhinoMath.SqrtEpsilon * (x * x + y * y + z * z))
+                return new GH_Brep(Brep.CreateFromBox(c));
             var p = m_value.Plane; p.Transform(xform);
-            return new GH_Box(new Box(p, m_value.X, m_value.Y, m_value.Z));
+            Interval Span(Vector3d a) => new Interval(c.Min(q => (q - p.Origin) * a), c.Max(q => (q - p.Origin) * a));
+            return new GH_Box(new Box(p, Span(p.XAxis), Span(p.YAxis), Span(p.ZAxis)));
         }
         public override bool CastFrom(object source)
         {
