@@ -30,6 +30,15 @@ namespace CSharp.Tests
         }
 
         [Fact]
+        public void DataInputReadsBackALine()
+        {
+            var file = HostRun.TempFile("l.ghdata");
+            var run = new HostRun().Do("place ln Param_Line", "set ln 0,0,0,3,4,0", "place out IOComponents.DataOutputComponent", "insert out input", "wire ln out.0",
+                "answer " + file, "menu out 目的地(D)", "place in IOComponents.DataInputComponent", "answer " + file, "menu in 来源(S)");
+            Assert.Equal(new[] { "Line (L:5)" }, run.Out("in", 0));
+        }
+
+        [Fact]
         public void DataOutputWarnsWithoutDestinationAndSkipsUnnamedInputs()
         {
             var run = new HostRun().Do("place out IOComponents.DataOutputComponent", "set out.0 1");

@@ -71,10 +71,10 @@ namespace Grasshopper.Kernel.Types
         internal static bool ParseDouble(string s, out double d) =>
             double.TryParse(s.Trim(), NumberStyles.Float, CultureInfo.InvariantCulture, out d);
 
-        /// <summary>Reads "{x, y, z}", "x,y,z" or "x y z" (two numbers give z = 0).</summary>
+        /// <summary>Reads "{x, y, z}", "x,y,z" or "x y z" (two numbers give z = 0), and runs of them like "{x, y, z},{x, y, z}".</summary>
         internal static double[] ParseNumbers(string s)
         {
-            var parts = s.Trim().Trim('{', '}', '(', ')').Split(new[] { ',', ';', ' ' }, StringSplitOptions.RemoveEmptyEntries);
+            var parts = s.Trim().Split(new[] { ',', ';', ' ', '{', '}', '(', ')' }, StringSplitOptions.RemoveEmptyEntries);
             var values = new double[parts.Length];
             for (int i = 0; i < parts.Length; i++)
                 if (!ParseDouble(parts[i], out values[i])) return null;
