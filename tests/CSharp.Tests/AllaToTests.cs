@@ -237,13 +237,13 @@ namespace CSharp.Tests
         [Fact]
         public void UdasBuiltAsTextReadBackWithTheirTypes()
         {
-            var run = Run("place u AllaTo.Components.ConstructUDAComponent", "set u.0 COMMENT | WIDTH",
-                "set u.1 top flange | 12.5", "menu u 合并UDAs");
+            var run = Run("place u AllaTo.Components.ConstructUDAComponent", "set u.0 COMMENT | WIDTH | COUNT",
+                "set u.1 top flange | 12.5 | 7", "menu u 合并UDAs");
             run.Do("place x AllaTo.Components.ExpandUDAsComponent").Host.Param("x.0", false).AddSource(run["u"].Params.Output[0]);
-            run.Do("set u.1 top flange | 12.5");
-            Assert.Equal(new[] { "COMMENT", "WIDTH" }, run.Out("x", 0));
-            Assert.Equal(new[] { "top flange", "12.5" }, run.Out("x", 1));
-            Assert.Equal(new[] { "string", "float" }, run.Out("x", 2));
+            run.Do("set u.1 top flange | 12.5 | 7");
+            Assert.Equal(new[] { "COMMENT", "WIDTH", "COUNT" }, run.Out("x", 0));
+            Assert.Equal(new[] { "top flange", "12.5", "7" }, run.Out("x", 1));
+            Assert.Equal(new[] { "string", "float", "int" }, run.Out("x", 2));
         }
 
         // Inputs the code rejects give its messages and make nothing.

@@ -101,7 +101,7 @@ namespace Grasshopper.Kernel.Types
         }
         public override bool CastTo<Q>(ref Q target)
         {
-            if (typeof(Q) == typeof(string)) { target = (Q)(object)m_value; return true; }
+            if (typeof(Q).IsAssignableFrom(typeof(string))) { target = (Q)(object)m_value; return true; }
             var number = new GH_Number();
             if (number.CastFrom(this) && number.CastTo(ref target)) return true;
             return base.CastTo(ref target);
