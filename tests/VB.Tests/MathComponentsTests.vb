@@ -486,6 +486,14 @@ Public Class MathComponentsTests
     End Sub
 
     <Fact>
+    Public Sub InterpolateAndRangeOfDateTimes()
+        Dim r = Run("place i Component_InterpolateDate", "set i.0 2020-01-01 00:00:00", "set i.1 2020-01-03 00:00:00", "set i.2 0.25",
+                    "place g Component_DateRange", "set g.0 2020-01-01 00:00:00", "set g.1 2020-01-02 00:00:00", "set g.2 3")
+        Assert.Equal({"2020-01-01 12:00:00"}, r.Out("i", 0))
+        Assert.Equal({"2020-01-01 00:00:00", "2020-01-01 12:00:00", "2020-01-02 00:00:00"}, r.Out("g", 0))
+    End Sub
+
+    <Fact>
     Public Sub ExoticCalendarsAndCalendarObject()
         Dim r = Run("place x Component_CreateDateExotic", "set x.0 5780", "set x.1 6", "set x.2 4", "menu x 希伯来历(&H)")
         Assert.Equal({"2020-02-29"}, r.Out("x", 0))

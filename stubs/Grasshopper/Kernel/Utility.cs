@@ -42,7 +42,7 @@ namespace Grasshopper.Kernel
         }
     }
 
-    public enum GH_TimeKind { Neither, Time, Date }
+    public enum GH_TimeKind { Neither, Time, Date, DateAndTime }
 
     public static partial class GH_Convert
     {

@@ -65,7 +65,7 @@ namespace Grasshopper.Kernel
         }
         public static GH_TimeKind GetTimeKind(DateTime d) =>
             d.Ticks < TimeSpan.TicksPerDay && d.Ticks % TicksPerMicro == 2 ? GH_TimeKind.Time
-            : d.TimeOfDay.Ticks == 1 ? GH_TimeKind.Date : GH_TimeKind.Neither;
+            : d.TimeOfDay.Ticks == 1 ? GH_TimeKind.Date : GH_TimeKind.DateAndTime;
         /// <summary>The kind two values share, else Neither.</summary>
         public static GH_TimeKind GetTimeKind(DateTime a, DateTime b)
         {
