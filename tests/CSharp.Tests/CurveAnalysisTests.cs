@@ -92,6 +92,14 @@ namespace CSharp.Tests
             Assert.Empty(run.Messages("c", GH_RuntimeMessageLevel.Error));
             Assert.Equal(expected, Outputs(run, expected));
         }
+
+        [Fact]
+        public void CurveNearestObjectFindsTheNearestPointOfABrep()
+        {
+            const string expected = "{4, 4, 0} ; {6, 2, 0} ; 0";
+            var run = Job("AnalysisComponents.Component_CurveNearestObject", "C 0,0,0,10,10,0").Do("place b Param_Brep", "set b 6,0,-1,8,2,1", "wire b c.G");
+            Assert.Equal(expected, Outputs(run, expected));
+        }
         [Theory]
         [InlineData("AnalysisComponents.Component_PointInRegion", "P 1,1,0; C {0,0,0} {2,0,0} {2,2,0}", GH_RuntimeMessageLevel.Warning, "曲线点关系不能确定。")]
         [InlineData("AnalysisComponents.Component_PointInRegion_OBSOLETE", "P 1,1,0; C {0,0,0} {2,0,0} {2,2,0}", GH_RuntimeMessageLevel.Warning, "曲线点关系不能确定。")]

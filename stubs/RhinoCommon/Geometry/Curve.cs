@@ -150,7 +150,7 @@ namespace Rhino.Geometry
             for (int i = 0; i < 50; i++) { bs = otherCurve.Refine(PointAt(bt), bs); bt = Refine(otherCurve.PointAt(bs), bt); }
             pointOnThisCurve = PointAt(bt); pointOnOtherCurve = otherCurve.PointAt(bs); return true;
         }
-        // curves and points only; other geometry needs the kernel's closest point and is skipped
+        // curves, points and Breps (by the Brep's own closest point); other geometry needs the kernel's closest point and is skipped
         public bool ClosestPoints(IEnumerable<GeometryBase> geometry, out Point3d pointOnCurve, out Point3d pointOnObject, out int whichGeometry)
         {
             pointOnCurve = pointOnObject = Point3d.Unset; whichGeometry = -1; double best = double.MaxValue; int i = -1;
@@ -159,10 +159,20 @@ namespace Rhino.Geometry
                 i++; Point3d a, b;
                 if (g is Curve c) ClosestPoints(c, out a, out b);
                 else if (g is Point pt) { b = pt.Location; ClosestPoint(b, out double t); a = PointAt(t); }
+                else if (g is Brep br) { a = PointAt(NearestTo(br.ClosestPoint)); b = br.ClosestPoint(a); }
                 else continue;
                 if (a.DistanceTo(b) < best) { best = a.DistanceTo(b); pointOnCurve = a; pointOnObject = b; whichGeometry = i; }
             }
             return whichGeometry >= 0;
+        }
+        // the parameter nearest to a set given by its closest point: the nearest sample, then bisection of (C - q).C' = 0 beside it
+        double NearestTo(Func<Point3d, Point3d> closest)
+        {
+            var s = Samples(16).ToArray(); var d = s.Select(t => PointAt(t).DistanceTo(closest(PointAt(t)))).ToList(); int k = d.IndexOf(d.Min());
+            double Slope(double t) { var e = Eval(t, 1, false); return (e[0] - (Vector3d)closest((Point3d)e[0])) * e[1]; }
+            double lo = s[Math.Max(k - 1, 0)], hi = s[Math.Min(k + 1, s.Length - 1)];
+            for (int i = 0; i < 60; i++) { double m = 0.5 * (lo + hi); if (Slope(m) > 0) hi = m; else lo = m; }
+            return 0.5 * (lo + hi);
         }
 
         // division
