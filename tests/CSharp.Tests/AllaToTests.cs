@@ -109,6 +109,14 @@ namespace CSharp.Tests
         }
 
         [Fact]
+        public void AnItemFromABoxHasAClosedMesh()
+        {
+            var run = Run("place bx Param_Box", "set bx 0,0,0,1000,200,300").Do(Place("i", "CreateSteelItemComponent")).Do("wire bx i.G", "set i.L 0,0,0,0,0,1000");
+            Assert.NotEmpty(run.Out("i", 0));
+            Assert.DoesNotContain(run.Messages("i", GH_RuntimeMessageLevel.Warning), m => m.Contains("Mesh not closed"));
+        }
+
+        [Fact]
         public void AReopenedComponentFindsItsBeamsThroughItsSavedGuidsAndModifiesThem()
         {
             var run = Run(Place("b", "CreateSteelBeam2PtComponent")).Do("set b.0 0,0,0", "set b.1 6000,0,0");

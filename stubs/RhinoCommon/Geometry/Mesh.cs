@@ -39,9 +39,17 @@ namespace Rhino.Geometry
         public MeshVertexNormalList Normals { get; }
         public MeshVertexColorList VertexColors { get; }
         public override bool IsValid => Vertices.Count > 0 && Faces.Count > 0 && Faces.All(f => f.Corners.All(i => i >= 0 && i < Vertices.Count));
-        // closed when every edge has two faces
-        public bool IsClosed => Faces.Count > 0 && Edges().GroupBy(e => e).All(g => g.Count() == 2);
-        IEnumerable<(int, int)> Edges() => Faces.SelectMany(f => { var c = f.Corners; return c.Select((v, i) => (Math.Min(v, c[(i + 1) % c.Length]), Math.Max(v, c[(i + 1) % c.Length]))); });
+        // closed when every edge has two faces; vertices at one position count as one, so unwelded seams close
+        public bool IsClosed
+        {
+            get
+            {
+                var at = new Dictionary<Point3f, int>(); var id = Vertices.Select(v => at.TryGetValue(v, out int k) ? k : at[v] = at.Count).ToArray();
+                return Faces.Count > 0 && Edges(i => (uint)i < id.Length ? id[i] : i).GroupBy(e => e).All(g => g.Count() == 2);
+            }
+        }
+        IEnumerable<(int, int)> Edges(Func<int, int> id = null) =>
+            Faces.SelectMany(f => { var c = f.Corners.Select(id ?? (i => i)).ToArray(); return c.Select((v, i) => (Math.Min(v, c[(i + 1) % c.Length]), Math.Max(v, c[(i + 1) % c.Length]))); });
         public override BoundingBox GetBoundingBox(bool accurate) => new BoundingBox(Vertices.Select(p => (Point3d)p));
         public override bool Transform(Transform xform)
         {
