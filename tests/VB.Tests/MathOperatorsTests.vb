@@ -141,7 +141,7 @@ Public Class MathOperatorsTests
   <InlineData("place c ~ColourComponents.Component_ColourHSV;set c.1 0.3333333333", 0, "255,0,255,0")>
   <InlineData("place c ~ColourComponents.Component_ColourXYZ;set c.1 0.9505;set c.2 1;set c.3 1.089", 0, "255,255,255,255")>
   <InlineData("place c ~ColourComponents.Component_ColourCMYK;set c.1 1;set c.2 1", 0, "255,255,0,0")>
-  <InlineData("place c ~ColourComponents.Component_ColourLAB;set c.1 1;set c.2 0;set c.3 0", 0, "255,255,255,255")>
+  <InlineData("place c ~ColourComponents.Component_ColourLAB;set c.1 1;set c.2 0.5;set c.3 0.5", 0, "255,255,255,255")>
   <InlineData("place c ~ColourComponents.Component_ColourLCH;set c.1 0.5;set c.2 0", 0, "255,119,119,119")>
   <InlineData("place k ~ColourComponents.Component_ColourRGB;set k.1 255;set k.2 128;place c ~ColourComponents.Component_ColourSplitAHSL;wire k c.0", 1, "0.08366013072")>
   <InlineData("place k ~ColourComponents.Component_ColourRGB;set k.1 255;set k.2 128;place c ~ColourComponents.Component_ColourSplitAHSV;wire k c.0", 3, "1")>
