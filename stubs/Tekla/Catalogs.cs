@@ -10,12 +10,13 @@ using Tekla.Structures.Geometry3d;
 
 namespace Tekla.Structures.Catalogs
 {
-    // The data file beside the assembly: "PROFILE name height width" and "MATERIAL name" lines.
+    // The data file beside the assembly: "PROFILE name height width" and "MATERIAL name [CONCRETE]" lines.
     internal static class CatalogData
     {
         internal static readonly object Sync = new object();
         internal static readonly Dictionary<string, double[]> Profiles = new Dictionary<string, double[]>(StringComparer.OrdinalIgnoreCase);
         internal static readonly List<string> Materials = new List<string>();
+        internal static readonly HashSet<string> Concrete = new HashSet<string>();
         internal static readonly List<ShapeItem> Shapes = new List<ShapeItem>();
         internal static readonly List<ComponentItem> Components = new List<ComponentItem>();
 
@@ -26,7 +27,7 @@ namespace Tekla.Structures.Catalogs
             foreach (var f in File.ReadAllLines(file).Select(l => l.Split(new[] { ' ', '\t' }, StringSplitOptions.RemoveEmptyEntries)))
             {
                 if (f.Length == 4 && f[0] == "PROFILE") Profiles[f[1]] = new[] { double.Parse(f[2], CultureInfo.InvariantCulture), double.Parse(f[3], CultureInfo.InvariantCulture) };
-                else if (f.Length == 2 && f[0] == "MATERIAL") Materials.Add(f[1]);
+                else if (f.Length >= 2 && f[0] == "MATERIAL") { Materials.Add(f[1]); if (f.Length == 3 && f[2] == "CONCRETE") Concrete.Add(f[1]); }
                 else if (f.Length >= 4 && f[0] == "COMPONENT")
                     Components.Add(new ComponentItem { Name = f[1], Number = int.Parse(f[2], CultureInfo.InvariantCulture), Type = (ComponentItem.ComponentTypeEnum)Enum.Parse(typeof(ComponentItem.ComponentTypeEnum), f[3]), UIName = string.Join(" ", f.Skip(4)) });
             }

@@ -174,7 +174,6 @@ namespace Tekla.Structures.Model
         public enum AssemblyTypeEnum { ASSEMBLY, CAST_UNIT, BOLT_ASSEMBLY }
         public string Name { get; set; } = "";
         public NumberingSeries AssemblyNumber { get; set; } = new NumberingSeries();
-        internal AssemblyTypeEnum Kind;
 
         // Membership lives in the store: assembly id -> main part, secondary parts, sub-assemblies.
         sealed class Members { public int Main, Parent; public readonly List<int> Parts = new List<int>(), Subs = new List<int>(); }
@@ -223,7 +222,9 @@ namespace Tekla.Structures.Model
         public ArrayList GetSecondaries() { lock (Model.Sync) return Data == null ? new ArrayList() : Load(Data.Parts.ToList()); }
         public ArrayList GetSubAssemblies() { lock (Model.Sync) return Data == null ? new ArrayList() : Load(Data.Subs.ToList()); }
         public Assembly GetAssembly() { lock (Model.Sync) return Data == null || Data.Parent == 0 ? null : Model.Load(Data.Parent) as Assembly; }
-        public AssemblyTypeEnum GetAssemblyType() => Kind;
+        // a main part of a concrete material makes a cast unit
+        public AssemblyTypeEnum GetAssemblyType() =>
+            GetMainPart() is Part p && Catalogs.CatalogData.Concrete.Contains(p.Material.MaterialString) ? AssemblyTypeEnum.CAST_UNIT : AssemblyTypeEnum.ASSEMBLY;
 
         public bool Add(IAssemblable part)
         {

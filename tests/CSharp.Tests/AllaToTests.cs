@@ -175,6 +175,15 @@ namespace CSharp.Tests
             Assert.Equal(beams[0], assembly.GetMainPart().Identifier.ID);
             Assert.Equal(new[] { beams[1] }, assembly.GetSecondaries().Cast<ModelObject>().Select(x => x.Identifier.ID));
             Assert.Equal((1, 2), (run.Out("d", 3).Length, run.Out("d", 4).Length));
+            Assert.Equal(new[] { "ASSEMBLY" }, run.Out("d", 1));
+        }
+
+        [Fact]
+        public void ACastUnitOfConcreteColumnsIsOfTheCastUnitType()
+        {
+            var run = Run(Place("c", "CreateConcreteColumnComponent")).Do("set c.0 0,0,0,0,0,3000 | 5000,0,0,5000,0,3000");
+            run.Do(Place("u", "CreateCastUnitComponent")).Do("wire c.0 u.0", "place d AllaTo.Components.DeconstructAssemblyComponent", "wire u.0 d.0");
+            Assert.Equal(new[] { "CAST_UNIT" }, run.Out("d", 1));
         }
 
         [Fact]
