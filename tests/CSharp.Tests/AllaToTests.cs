@@ -109,6 +109,14 @@ namespace CSharp.Tests
         }
 
         [Fact]
+        public void AnItemFromABoxHasAClosedMesh()
+        {
+            var run = Run("place bx Param_Box", "set bx 0,0,0,1000,200,300").Do(Place("i", "CreateSteelItemComponent")).Do("wire bx i.G", "set i.L 0,0,0,0,0,1000");
+            Assert.NotEmpty(run.Out("i", 0));
+            Assert.DoesNotContain(run.Messages("i", GH_RuntimeMessageLevel.Warning), m => m.Contains("Mesh not closed"));
+        }
+
+        [Fact]
         public void AReopenedComponentFindsItsBeamsThroughItsSavedGuidsAndModifiesThem()
         {
             var run = Run(Place("b", "CreateSteelBeam2PtComponent")).Do("set b.0 0,0,0", "set b.1 6000,0,0");
@@ -167,6 +175,15 @@ namespace CSharp.Tests
             Assert.Equal(beams[0], assembly.GetMainPart().Identifier.ID);
             Assert.Equal(new[] { beams[1] }, assembly.GetSecondaries().Cast<ModelObject>().Select(x => x.Identifier.ID));
             Assert.Equal((1, 2), (run.Out("d", 3).Length, run.Out("d", 4).Length));
+            Assert.Equal(new[] { "ASSEMBLY" }, run.Out("d", 1));
+        }
+
+        [Fact]
+        public void ACastUnitOfConcreteColumnsIsOfTheCastUnitType()
+        {
+            var run = Run(Place("c", "CreateConcreteColumnComponent")).Do("set c.0 0,0,0,0,0,3000 | 5000,0,0,5000,0,3000");
+            run.Do(Place("u", "CreateCastUnitComponent")).Do("wire c.0 u.0", "place d AllaTo.Components.DeconstructAssemblyComponent", "wire u.0 d.0");
+            Assert.Equal(new[] { "CAST_UNIT" }, run.Out("d", 1));
         }
 
         [Fact]
@@ -256,13 +273,13 @@ namespace CSharp.Tests
         [Fact]
         public void UdasBuiltAsTextReadBackWithTheirTypes()
         {
-            var run = Run("place u AllaTo.Components.ConstructUDAComponent", "set u.0 COMMENT | WIDTH",
-                "set u.1 top flange | 12.5", "menu u 合并UDAs");
+            var run = Run("place u AllaTo.Components.ConstructUDAComponent", "set u.0 COMMENT | WIDTH | COUNT",
+                "set u.1 top flange | 12.5 | 7", "menu u 合并UDAs");
             run.Do("place x AllaTo.Components.ExpandUDAsComponent").Host.Param("x.0", false).AddSource(run["u"].Params.Output[0]);
-            run.Do("set u.1 top flange | 12.5");
-            Assert.Equal(new[] { "COMMENT", "WIDTH" }, run.Out("x", 0));
-            Assert.Equal(new[] { "top flange", "12.5" }, run.Out("x", 1));
-            Assert.Equal(new[] { "string", "float" }, run.Out("x", 2));
+            run.Do("set u.1 top flange | 12.5 | 7");
+            Assert.Equal(new[] { "COMMENT", "WIDTH", "COUNT" }, run.Out("x", 0));
+            Assert.Equal(new[] { "top flange", "12.5", "7" }, run.Out("x", 1));
+            Assert.Equal(new[] { "string", "float", "int" }, run.Out("x", 2));
         }
 
         // Inputs the code rejects give its messages and make nothing.

@@ -71,10 +71,10 @@ namespace Grasshopper.Kernel.Types
         internal static bool ParseDouble(string s, out double d) =>
             double.TryParse(s.Trim(), NumberStyles.Float, CultureInfo.InvariantCulture, out d);
 
-        /// <summary>Reads "{x, y, z}", "x,y,z" or "x y z" (two numbers give z = 0).</summary>
+        /// <summary>Reads "{x, y, z}", "x,y,z" or "x y z" (two numbers give z = 0), and runs of them like "{x, y, z},{x, y, z}".</summary>
         internal static double[] ParseNumbers(string s)
         {
-            var parts = s.Trim().Trim('{', '}', '(', ')').Split(new[] { ',', ';', ' ' }, StringSplitOptions.RemoveEmptyEntries);
+            var parts = s.Trim().Split(new[] { ',', ';', ' ', '{', '}', '(', ')' }, StringSplitOptions.RemoveEmptyEntries);
             var values = new double[parts.Length];
             for (int i = 0; i < parts.Length; i++)
                 if (!ParseDouble(parts[i], out values[i])) return null;
@@ -101,7 +101,7 @@ namespace Grasshopper.Kernel.Types
         }
         public override bool CastTo<Q>(ref Q target)
         {
-            if (typeof(Q) == typeof(string)) { target = (Q)(object)m_value; return true; }
+            if (typeof(Q).IsAssignableFrom(typeof(string))) { target = (Q)(object)m_value; return true; }
             var number = new GH_Number();
             if (number.CastFrom(this) && number.CastTo(ref target)) return true;
             return base.CastTo(ref target);
