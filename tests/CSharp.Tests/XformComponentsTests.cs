@@ -51,12 +51,21 @@ namespace CSharp.Tests
         }
 
         [Fact]
-        public void ScalingABoxScalesItsSizeAndANonUniformScaleMakesACircleAnEllipse()
+        public void ScalingABoxScalesItsSizeAndANonUniformScaleMakesACircleOrArcAnEllipseAndATurnedRectangleAParallelogram()
         {
             var run = new HostRun().Do("place bx Param_Box", "set bx 0,0,0,1,1,1", "place s Component_Scale", "wire bx s.G", "set s.F 2",
-                "place ci Param_Circle", "set ci 0,0,0,1", "place nu Component_ScaleNU", "wire ci nu.G", "set nu.X 2");
+                "place ci Param_Circle", "set ci 0,0,0,1", "place nu Component_ScaleNU", "wire ci nu.G", "set nu.X 2",
+                "place ar CurveComponents.Component_Arc3Pt", "set ar.A 1,0,0", "set ar.B 0,1,0", "set ar.C -1,0,0",
+                "place na Component_ScaleNU", "wire ar.A na.G", "set na.X 2",
+                "place r Param_Rectangle", "set r 2,1", "place sr Component_ScaleNU", "wire r sr.G", "set sr.X 2",
+                "place ro LinearXForms.Component_Rotate", "wire r ro.G", "set ro.A 0.785398163397448",
+                "place nr Component_ScaleNU", "wire ro.G nr.G", "set nr.X 2", "place cp AnalysisComponents.Component_ControlPoints", "wire nr.G cp.C");
             Assert.Equal("Box (V:8)", run.Out("s", 0).Single());
             Assert.StartsWith("Nurbs Curve (L:9.68844", run.Out("nu", 0).Single());
+            Assert.StartsWith("Nurbs Curve (L:4.84422", run.Out("na", 0).Single());
+            Assert.Equal("Rectangle (4 x 1)", run.Out("sr", 0).Single());
+            Near("{1.414213562,2.121320344,0}", run.Out("cp", 0)[2]);
+            Near("{-1.414213562,0.7071067812,0}", run.Out("cp", 0)[3]);
         }
 
         [Fact]

@@ -18,6 +18,12 @@ namespace Grasshopper.Kernel.Types
             return new Plane(new Point3d(n[0], n[1], n[2]), new Vector3d(n[3], n[4], n[5]), new Vector3d(n[6], n[7], n[8]));
         }
         internal static string Numbers(params double[] v) => string.Join(",", v.Select(x => x.ToString("R", CultureInfo.InvariantCulture)));
+        /// <summary>Whether the transform keeps the plane's axes square (and, for circles and arcs, of one length).</summary>
+        internal static bool KeepsSquare(Plane p, Transform xform, bool sameLength)
+        {
+            Vector3d x = p.XAxis, y = p.YAxis; x.Transform(xform); y.Transform(xform);
+            return System.Math.Abs(x * y) + (sameLength ? System.Math.Abs(x * x - y * y) : 0) <= Rhino.RhinoMath.SqrtEpsilon * (x * x + y * y);
+        }
     }
 
     public partial class GH_Circle : GH_GeometricGoo<Circle>
@@ -34,8 +40,7 @@ namespace Grasshopper.Kernel.Types
         /// <summary>A circle while the transform keeps its plane's axes square and of one length, else its NURBS form moved.</summary>
         public override IGH_GeometricGoo Transform(Transform xform)
         {
-            Vector3d x = m_value.Plane.XAxis, y = m_value.Plane.YAxis; x.Transform(xform); y.Transform(xform);
-            if (System.Math.Abs(x * y) + System.Math.Abs(x * x - y * y) > Rhino.RhinoMath.SqrtEpsilon * (x * x + y * y))
+            if (!ShapeText.KeepsSquare(m_value.Plane, xform, true))
             {
                 var n = m_value.ToNurbsCurve(); n.Transform(xform);
                 return new GH_Curve(n);
@@ -77,8 +82,13 @@ namespace Grasshopper.Kernel.Types
         public override string ToString() => "Arc (R:" + GH_Format.FormatDouble(m_value.Radius) + ", A:" + GH_Format.FormatDouble(m_value.Angle) + ")";
         public override BoundingBox Boundingbox => m_value.BoundingBox();
         public override IGH_GeometricGoo DuplicateGeometry() => new GH_Arc(m_value);
-        public override BoundingBox GetBoundingBox(Transform xform) { var a = m_value; a.Transform(xform); return a.BoundingBox(); }
-        public override IGH_GeometricGoo Transform(Transform xform) { var a = m_value; a.Transform(xform); return new GH_Arc(a); }
+        public override BoundingBox GetBoundingBox(Transform xform) => Transform(xform).Boundingbox;
+        /// <summary>An arc while the transform keeps its plane's axes square and of one length, else its NURBS form moved.</summary>
+        public override IGH_GeometricGoo Transform(Transform xform)
+        {
+            if (!ShapeText.KeepsSquare(m_value.Plane, xform, true)) { var n = m_value.ToNurbsCurve(); n.Transform(xform); return new GH_Curve(n); }
+            var a = m_value; a.Transform(xform); return new GH_Arc(a);
+        }
         public override bool CastFrom(object source)
         {
             if (source is IGH_Goo goo && !(source is GH_Arc)) source = goo.ScriptVariable();
@@ -178,8 +188,13 @@ namespace Grasshopper.Kernel.Types
         public override string ToString() => "Rectangle (" + GH_Format.FormatDouble(m_value.Width) + " x " + GH_Format.FormatDouble(m_value.Height) + ")";
         public override BoundingBox Boundingbox => m_value.BoundingBox;
         public override IGH_GeometricGoo DuplicateGeometry() => new GH_Rectangle(m_value);
-        public override BoundingBox GetBoundingBox(Transform xform) { var r = m_value; r.Transform(xform); return r.BoundingBox; }
-        public override IGH_GeometricGoo Transform(Transform xform) { var r = m_value; r.Transform(xform); return new GH_Rectangle(r); }
+        public override BoundingBox GetBoundingBox(Transform xform) => Transform(xform).Boundingbox;
+        /// <summary>A rectangle while the transform keeps its edges square, else its polyline curve moved.</summary>
+        public override IGH_GeometricGoo Transform(Transform xform)
+        {
+            if (!ShapeText.KeepsSquare(m_value.Plane, xform, false)) { var c = new PolylineCurve(m_value.ToPolyline()); c.Transform(xform); return new GH_Curve(c); }
+            var r = m_value; r.Transform(xform); return new GH_Rectangle(r);
+        }
         public override bool CastFrom(object source)
         {
             if (source is IGH_Goo goo && !(source is GH_Rectangle)) source = goo.ScriptVariable();
