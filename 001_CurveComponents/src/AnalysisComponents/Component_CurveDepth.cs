@@ -147,14 +147,14 @@ namespace AnalysisComponents
         // Starting the ray 0.02 off the curve stops it from hitting at the sampled point itself.
         var line = new Line(p + 0.02*v, p + span*v);
         var curveInt = Intersection.CurveCurve(curve, new LineCurve(line), 0.01, 0.02);
-        if (curveInt.Count != 0)
-          _depth = Math.Min(_depth, curveInt[0].PointA.DistanceTo(p));
+        foreach (var ci in curveInt)
+          _depth = Math.Min(_depth, ci.PointA.DistanceTo(p));
 
         v.Rotate(Math.PI, plane.ZAxis);
         line = new Line(p + 0.02*v, p + span*v);
         curveInt = Intersection.CurveCurve(curve, new LineCurve(line), 0.01, 0.02);
-        if (curveInt.Count != 0)
-          _depth = Math.Min(_depth, curveInt[0].PointA.DistanceTo(p));
+        foreach (var ci in curveInt)
+          _depth = Math.Min(_depth, ci.PointA.DistanceTo(p));
       }
 
       public double Depth
