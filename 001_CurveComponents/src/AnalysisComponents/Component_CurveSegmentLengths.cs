@@ -62,6 +62,7 @@ namespace AnalysisComponents
             double ang = Rhino.RhinoDoc.ActiveDoc.ModelAngleToleranceRadians;
 
             var continuityParameters = new List<double>();
+            bool smoothSeam = false;
             // On a closed curve the seam is a break only if the start and end tangents disagree. A
             // smooth closed curve with no inner kinks therefore yields no segments and no outputs.
             if (crv.IsClosed)
@@ -73,6 +74,8 @@ namespace AnalysisComponents
                     continuityParameters.Add(domainSt);
                     continuityParameters.Add(domainEnd);
                 }
+                else
+                    smoothSeam = true;
             }
             else
             {
@@ -130,6 +133,27 @@ namespace AnalysisComponents
                 {
                     longest = crvLen;
                     longDomain = div;
+                }
+            }
+
+            // With a smooth seam the last and first kinks bound one segment that runs across the seam.
+            if (smoothSeam && continuityParameters.Count > 0)
+            {
+                double first = continuityParameters[0];
+                double last = continuityParameters[continuityParameters.Count - 1];
+                double seamLen = crv.GetLength(new Interval(last, crv.Domain.Max)) + crv.GetLength(new Interval(crv.Domain.Min, first));
+                Interval seamDomain = new Interval(last, first);
+
+                if (seamLen < shortest)
+                {
+                    shortest = seamLen;
+                    shortDomain = seamDomain;
+                }
+
+                if (seamLen > longest)
+                {
+                    longest = seamLen;
+                    longDomain = seamDomain;
                 }
             }
             // <-- Solve process
