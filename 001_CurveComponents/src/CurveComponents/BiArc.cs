@@ -90,8 +90,8 @@ namespace CurveComponents
                 segment1 = Component_PolyArc.ARC_SED(pB, pA, -tB);
                 curve = Component_PolyArc.Curve_SED(pB, pA, -tB);
                 segment1.Reverse();
-                curve.Reverse();
-                return true;
+                curve?.Reverse();
+                return curve != null;
             }
             // With no end tangent, or a factor at the high end, a single arc from pA with tangent
             // tA is used.
@@ -213,7 +213,7 @@ namespace CurveComponents
             Vector3d direction = end - start;
             // If the tangent points along the chord, the two points are joined by a straight line
             // rather than arcs.
-            if (tangent.IsParallelTo(direction, 1E-08) == -1)
+            if (tangent.IsParallelTo(direction, 1E-08) == 1)
             {
                 segment0 = Arc.Unset;
                 segment1 = Arc.Unset;
@@ -229,7 +229,7 @@ namespace CurveComponents
             segment1 = Component_PolyArc.ARC_SED(end, joint, -tangent);
             segment1.Reverse();
             curve = JoinArcs(segment0, segment1);
-            return true;
+            return curve != null;
         }
     }
 }
