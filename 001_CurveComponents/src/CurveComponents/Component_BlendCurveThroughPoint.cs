@@ -166,7 +166,7 @@ namespace CurveComponents
                 }
             }
 
-            if (minIndex == 0)
+            if (minIndex <= 0)
             {
                 range.T0 = f[0];
                 range.T1 = f[1];
