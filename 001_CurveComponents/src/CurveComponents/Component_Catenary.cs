@@ -117,8 +117,11 @@ namespace CurveComponents
                 //当相连的方向错误时通常这种方式会发生。
                 if (GH_Document.IsEscapeKeyDown()) return null;
                 // Swaps the endpoints so that B lies at positive X. The original untransformed
-                // points are passed, so the recursion starts over from scratch.
-                return SolveCatenary(B1, A1, G, length);
+                // points are passed, so the recursion starts over from scratch; its result runs
+                // from B to A and is reversed.
+                Polyline swapped = SolveCatenary(B1, A1, G, length);
+                if (swapped != null) swapped.Reverse();
+                return swapped;
             }
 
             //Rotate around Gravity until A and B have the same Y.
@@ -156,7 +159,7 @@ namespace CurveComponents
             // equation cannot be solved. The simple chain is used instead.
             if (Math.Abs(A.X - B.X) < 1.0e-2 * Grasshopper.Kernel.GH_Component.DocumentTolerance())
             {
-                Polyline p = SimpleChain(A, B, G, length);
+                Polyline p = SimpleChain(A, B, RotateGravity * G, length);
                 p.Transform(AllInverted);
                 return p;
             }
@@ -170,7 +173,7 @@ namespace CurveComponents
                 var C = Catenary(A.X, A.Z, B.X, B.Z, length, 1.0e-1 * GH_Component.DocumentTolerance());
                 if (C == null)
                 {
-                    Polyline P = SimpleChain(A, B, G, length);
+                    Polyline P = SimpleChain(A, B, RotateGravity * G, length);
                     P.Transform(AllInverted);
                     return P;
                 }
@@ -189,7 +192,7 @@ namespace CurveComponents
 
                 // The result should run from A to B. If the first sample lies nearer B, the
                 // polyline is reversed.
-                if (poly[0].DistanceTo(A) > poly[0].DistanceTo(B)) poly.Reverse();
+                if (poly[0].DistanceTo(A1) > poly[0].DistanceTo(B1)) poly.Reverse();
 
                 return poly;
             }
