@@ -103,6 +103,10 @@ namespace CurveComponents
           crvs[i].IncreaseDegree(degree);
         }
 
+      count = 0;
+      for (int i = 0; i < crvs.Length; i++)
+        count = Math.Max(count, crvs[i].Points.Count);
+
       // Contol Points
       for (int i = 0; i < crvs.Length; i++)
         if (crvs[i].Points.Count < count)
