@@ -73,8 +73,8 @@ namespace CurveComponents
         Curve crvA = null;
         Curve crvB = null;
 
-        if (!DA.GetData(0, ref crvA)) return;
-        if (!DA.GetData(1, ref crvB)) return;
+        if (!DA.GetData(0, ref crvA)) { TaskList.Add(null); return; }
+        if (!DA.GetData(1, ref crvB)) { TaskList.Add(null); return; }
 
         Task<SolveResults> task = null;
         if (DA.GetData(0, ref crvA))
