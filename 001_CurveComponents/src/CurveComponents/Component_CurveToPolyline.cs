@@ -60,10 +60,10 @@ namespace CurveComponents
       if (!DA.GetData(1, ref tol)) return;
       if (!DA.GetData(2, ref atol)) return;
       DA.GetData(3, ref min);
-      // Max defaults to min, so setting only E- gives max == min and passes the max < min check
+      // Max defaults to zero (unbounded) when E+ is not set, and only a set max is checked against min
       // below.
-      max = min;
-      DA.GetData(4, ref max);
+      max = 0.0;
+      bool hasMax = DA.GetData(4, ref max);
 
       if (m_degrees)
       {
@@ -78,7 +78,7 @@ namespace CurveComponents
 
       // This is checked after clamping, so a negative max with a positive min becomes 0 and fails
       // here.
-      if (max < min)
+      if (hasMax && max < min)
       {
         AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "最大边长必须大于最小边长。");
         return;
