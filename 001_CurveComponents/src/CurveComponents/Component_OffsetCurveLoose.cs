@@ -94,7 +94,7 @@ namespace CurveComponents
 			Polyline cp = crv.Points.ControlPolygon();
 			// Fewer than two points or a zero-length control polygon cannot supply tangent
 			// directions.
-			if (null == cp || cp.Length < 2.0) { return false; }
+			if (null == cp || cp.Count < 2 || cp.Length <= 0.0) { return false; }
 
 			// Note, control point counts for periodic (closed) curves
 			// usually have degree extra control points, so the first and last
