@@ -350,7 +350,7 @@ namespace CurveComponents
         return 0;
 
       if (!curve.IsPeriodic)
-        return curve.Points.Count - 1;
+        return curve.Points.Count - 2;
 
       return curve.Points.Count - (curve.Degree + 1);
     }
