@@ -93,12 +93,20 @@ namespace CurveComponents
 
             Curve Ci = null;
             int start = 0;
-            // An unset tangent here unitizes to an invalid vector, so the first segment's shape
-            // depends on Curve_SED's parallel test.
-            Ci = Curve_SED(V[0].Value, V[1].Value, tan);
+            // Without a start tangent the first segment is the arc or line through the first
+            // three points.
+            if (!tan.IsValid)
+            {
+                Ci = Curve3Pt(V[0].Value, V[1].Value, V[2].Value);
+                start = 3;
+            }
+            else
+            {
+                Ci = Curve_SED(V[0].Value, V[1].Value, tan);
+                start = 2;
+            }
             if (Ci == null)
                 return;
-            start = 2;
             pl.Append(Ci);
 
             // Each segment takes the end tangent of the previous one, so the chain is G1
