@@ -70,7 +70,7 @@ namespace CurveComponents
             if (!RhinoMath.IsValidDouble(radius)) { return; }
 
             double distance_between_planes = A.Plane.DistanceTo(B.Center);
-            if (distance_between_planes > 1e-6)
+            if (Math.Abs(distance_between_planes) > 1e-6)
             {
                 AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "输入的圆必须共面");
                 return;
