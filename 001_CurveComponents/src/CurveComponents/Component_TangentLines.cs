@@ -56,7 +56,7 @@ namespace CurveComponents
             double distanceToPlane = circle.Plane.DistanceTo(point);
             // Points off the circle's plane are rejected; the solve measures only the in-plane
             // angle.
-            if (distanceToPlane > .0001)
+            if (Math.Abs(distanceToPlane) > .0001)
             {
                 AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "点必须与圆共面");
                 return;
