@@ -55,7 +55,7 @@ namespace CurveComponents
             if (!circle1.IsValid) { return; }
 
             double distanceToPlane = circle0.Plane.DistanceTo(circle1.Center);
-            if (distanceToPlane > .0001)
+            if (Math.Abs(distanceToPlane) > .0001)
             {
                 AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "输入的圆必须共面");
                 return;
