@@ -2,6 +2,7 @@ using Grasshopper;
 using System;
 using System.Collections.Generic;
 using System.Drawing;
+using System.Globalization;
 using System.Linq;
 using System.Windows.Forms;
 using Rhino.Geometry;
@@ -404,9 +405,9 @@ namespace CurveComponents
         {
             try
             {
-                // Parsing uses the current culture, while SaveState uses round-trip format, which
-                // can differ in decimal separator.
-                if (double.TryParse(state, out var t)) _parameter = t;
+                // SaveState writes round-trip format in the saving machine's culture; a comma is
+                // read as the decimal separator, since a fraction carries no thousands grouping.
+                if (double.TryParse(state.Replace(',', '.'), NumberStyles.Float, CultureInfo.InvariantCulture, out var t)) _parameter = t;
                 else throw new Exception("无法解析数值: " + state);
             }
             catch (Exception ex)
