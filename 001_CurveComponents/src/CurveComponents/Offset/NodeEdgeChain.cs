@@ -104,8 +104,8 @@ namespace CurveComponents.Offset
                 var t1 = new Node(p1, t1NodeType);
 
                 // Reusing the previous piece's end node keeps the pieces connected by reference.
-                if (i > 0)
-                    t0 = shatteredEdges[i - 1].Node1;
+                if (shatteredEdges.Count > 0)
+                    t0 = shatteredEdges[shatteredEdges.Count - 1].Node1;
 
                 shatteredEdges.Add(new Edge(t0, t1, Validity));
             }
@@ -413,7 +413,7 @@ namespace CurveComponents.Offset
                             break;
 
                         index = FindNextEdge(index, subchains);
-                    } while (index >= 0);
+                    } while (index >= 0 && subchains[index] == -1);
 
                 }
                 if (!found) break;
