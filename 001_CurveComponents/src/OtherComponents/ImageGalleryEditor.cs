@@ -136,7 +136,10 @@ namespace OtherComponents
             if (paths.Count > 0)
             {
                 foreach (var path in paths)
-                { AddImageToList(new Bitmap(path), System.IO.Path.GetFileName(path)); }
+                {
+                    try { AddImageToList(new Bitmap(path), System.IO.Path.GetFileName(path)); }
+                    catch (Exception) { }
+                }
             }
         }
 
