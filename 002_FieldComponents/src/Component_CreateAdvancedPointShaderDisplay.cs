@@ -169,8 +169,8 @@ namespace FieldComponents
                 rotation = RhinoMath.ToRadians(rotation);
 
             var symbol = SymbolStyle.图钉;
-            try { symbol = (SymbolStyle)style; }
-            catch (Exception) { AddRuntimeMessage(GH_RuntimeMessageLevel.Warning, "无有效的符号样式"); }
+            if (Enum.IsDefined(typeof(SymbolStyle), style)) symbol = (SymbolStyle)style;
+            else AddRuntimeMessage(GH_RuntimeMessageLevel.Warning, "无有效的符号样式");
             // Sizes, width and rotation are narrowed from double to float here. Extra precision is
             // dropped.
             var symbolDisplay = new SymbolDisplay

@@ -483,22 +483,22 @@ namespace FieldComponents
       if (WorldSpace)
       {
         items.Add("世界空间");
-        items.Add(string.Format("尺寸:{0:0.###}", PrimaryRadius));
+        items.Add(string.Format(System.Globalization.CultureInfo.InvariantCulture, "尺寸:{0:0.###}", PrimaryRadius));
         if (!SecondaryRadius.Equals(0))
-          items.Add(string.Format("孔洞:{0:0.###}", SecondaryRadius));
+          items.Add(string.Format(System.Globalization.CultureInfo.InvariantCulture, "孔洞:{0:0.###}", SecondaryRadius));
 
-        items.Add(string.Format("描边:{0:0.###}", EdgeWidth));
+        items.Add(string.Format(System.Globalization.CultureInfo.InvariantCulture, "描边:{0:0.###}", EdgeWidth));
       }
       else
       {
-        items.Add(string.Format("尺寸:{0:0.#}", PrimaryRadius));
+        items.Add(string.Format(System.Globalization.CultureInfo.InvariantCulture, "尺寸:{0:0.#}", PrimaryRadius));
         if (!SecondaryRadius.Equals(0))
-          items.Add(string.Format("孔洞:{0:0.#}", SecondaryRadius));
+          items.Add(string.Format(System.Globalization.CultureInfo.InvariantCulture, "孔洞:{0:0.#}", SecondaryRadius));
 
-        items.Add(string.Format("描边:{0:0.#}", EdgeWidth));
+        items.Add(string.Format(System.Globalization.CultureInfo.InvariantCulture, "描边:{0:0.#}", EdgeWidth));
       }
       if (!Rotation.Equals(0))
-        items.Add(string.Format("角度:{0:0.#}°", RhinoMath.ToDegrees(Rotation)));
+        items.Add(string.Format(System.Globalization.CultureInfo.InvariantCulture, "角度:{0:0.#}°", RhinoMath.ToDegrees(Rotation)));
 
       items.Add(string.Format("填充:{0}", ColorTranslator.ToHtml(FillColour)));
       items.Add(string.Format("边:{0}", ColorTranslator.ToHtml(EdgeColour)));
@@ -780,6 +780,8 @@ namespace FieldComponents
       SymbolStyle style = SymbolStyle.图钉;
       try
       {
+        if (!Enum.IsDefined(typeof(SymbolStyle), type))
+          throw new ArgumentOutOfRangeException("type");
         style = (SymbolStyle)type;
       }
       catch (Exception)
