@@ -165,7 +165,14 @@ namespace AllaTo.Catalog
                             if (SelectionDone != null && !canceled)
                             {
                                 // Raise SelectionDone on the UI thread, since we are in a background thread.
-                                this.Invoke(new MethodInvoker(() => SelectionDone.Invoke(sender, args)));
+                                try
+                                {
+                                    this.Invoke(new MethodInvoker(() => SelectionDone.Invoke(sender, args)));
+                                }
+                                catch (InvalidOperationException)
+                                {
+                                    // The control or its handle is gone, so there is no UI thread to notify.
+                                }
                             }
                         }
                         catch (IOException)
