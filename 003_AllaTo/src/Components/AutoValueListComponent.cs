@@ -43,19 +43,18 @@ namespace AllaTo.Components
         }
 
         /// <summary>
-        /// Subscribes to the active canvas document when there is one, otherwise the given
-        /// document; removal unsubscribes using the same choice.
+        /// Subscribes to the given document; removal unsubscribes from the same document.
         /// </summary>
         public override void AddedToDocument(GH_Document document)
         {
             base.AddedToDocument(document);
-            (Instances.ActiveCanvas?.Document ?? document).SolutionStart += Document_SolutionStart;
+            document.SolutionStart += Document_SolutionStart;
         }
 
         public override void RemovedFromDocument(GH_Document document)
         {
             base.RemovedFromDocument(document);
-            (Instances.ActiveCanvas?.Document ?? document).SolutionStart -= Document_SolutionStart;
+            document.SolutionStart -= Document_SolutionStart;
         }
 
         private void Document_SolutionStart(object sender, GH_SolutionEventArgs e)
