@@ -524,7 +524,7 @@ namespace AllaTo.Components
             {
                 pointGroups = rawPoints.Select(p => new List<Point>() { GeometryHelper.GetTeklaPoint(p.Value) }).ToList();
             }
-            else if (rawPoints2 != null)
+            else if (rawPoints2 != null && rawPoints2.DataCount > 0)
             {
                 pointGroups = rawPoints2.Branches.Select(b => b.Select(p => GeometryHelper.GetTeklaPoint(p.Value)).ToList()).ToList();
 

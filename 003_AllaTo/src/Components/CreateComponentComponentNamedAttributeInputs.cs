@@ -514,7 +514,7 @@ namespace AllaTo.Components
             }
             else if (inputPoints.Any())
                 pointGroups = inputPoints.Select(p => new List<Point> { GeometryHelper.GetTeklaPoint(p.Value) }).ToList();
-            else if (inputPointsTree != null)
+            else if (inputPointsTree != null && inputPointsTree.DataCount > 0)
             {
                 pointGroups = inputPointsTree.Branches.Select(b => b.Select(p => GeometryHelper.GetTeklaPoint(p.Value)).ToList()).ToList();
                 foreach (var pointGroup in pointGroups)

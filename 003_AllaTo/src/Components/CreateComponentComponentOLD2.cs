@@ -464,7 +464,7 @@ namespace AllaTo.Components
                 // Input point or lines, NOT point lists
                 pointGroups = inputPointsParam.Select(p => new List<Point> { GeometryHelper.GetTeklaPoint(p.Value) }).ToList();
             }
-            else if (input2PointsTree != null)
+            else if (input2PointsTree != null && input2PointsTree.DataCount > 0)
             {
                 // Input point or lines, NOT point lists
                 pointGroups = input2PointsTree.Branches.Select(b => b.Select(p => GeometryHelper.GetTeklaPoint(p.Value)).ToList()).ToList();
