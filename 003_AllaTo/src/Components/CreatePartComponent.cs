@@ -134,7 +134,7 @@ namespace AllaTo.Components
         {
             if (!DA.GetDataTree(ParamInfos.Profile.Name, out GH_Structure<GH_String> paTree) || paTree.IsEmpty)
                 return null;
-            List<string> profiles = paTree.Select(p => p.Value).ToList();
+            List<string> profiles = paTree.Select(p => p?.Value).ToList();
             // A blank first profile clears the whole list, leaving the empty list that triggers
             // the default below.
             if (string.IsNullOrWhiteSpace(profiles.FirstOrDefault())) profiles.Clear();
