@@ -71,7 +71,7 @@ namespace AllaTo.Components
             }
             // Null entries in the part tree become null here rather than being skipped, so each
             // list position still lines up with the boundary branch at the same index.
-            List<TModel.Part> fatherParts = teklaPartInput.Select(b => b.Value as TModel.Part).ToList();
+            List<TModel.Part> fatherParts = teklaPartInput.Select(b => b == null ? null : b.Value as TModel.Part).ToList();
 
 
             GH_Structure<IGH_GeometricGoo> boundaryInput;
