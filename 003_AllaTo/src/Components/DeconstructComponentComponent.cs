@@ -235,7 +235,7 @@ namespace AllaTo.Components
 
                 // One attributes string is appended per component, so the attributes list lines up
                 // with names and descriptions by index.
-                attributes.Append(new GH_String(a.ToString(true)));
+                attributes.Append(new GH_String(a.ToString(true)), new GH_Path(solutionIndex, i));
             }
 
             DA.SetDataList(ParamInfos.ComponentItem.Name, names);
