@@ -165,7 +165,7 @@ namespace AllaTo.Components
                     {
                         values[p.Name] = o != null ? p.GetValue(o) : null;
                     }
-                    catch { }
+                    catch { values[p.Name] = null; }
                 }
 
                 // The first object defines the key set; any later object with a key outside that
@@ -298,10 +298,10 @@ namespace AllaTo.Components
             {
                 if (item is System.Collections.IEnumerable && !(item is String))
                 {
-                    // A nested enumerable goes into the current path, and the last index then
-                    // moves up one so the next sibling gets its own branch.
-                    ToDataTree(item, ref Tree, listPath);
-                    listPath[listPath.Count - 1]++;
+                    // A nested enumerable goes into its own sub-branch under the current path,
+                    // numbered by its position among the nested siblings.
+                    ToDataTree(item, ref Tree, listPath.Concat(new[] { treeIndex }));
+                    treeIndex++;
                     continue;
                 }
 
