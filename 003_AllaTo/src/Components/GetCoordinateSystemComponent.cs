@@ -5,6 +5,7 @@ using AllaTo.Types;
 using Rhino.Geometry;
 using Tekla.Structures.Geometry3d;
 using Tekla.Structures.Model;
+using Point = Tekla.Structures.Geometry3d.Point;
 
 namespace AllaTo.Components
 {
