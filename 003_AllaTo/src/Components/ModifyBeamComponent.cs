@@ -7,7 +7,7 @@ using Tekla.Structures.Model;
 
 namespace AllaTo.Components
 {
-    public abstract class ModifyBeamComponent : CreateBeamBaseComponent
+    public class ModifyBeamComponent : CreateBeamBaseComponent
     {
         /// <summary>
         /// The base receives no second argument and a fixed BEAM type, so this component only ever
