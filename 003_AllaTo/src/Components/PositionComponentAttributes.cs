@@ -117,9 +117,9 @@ namespace AllaTo.Components
             // Stores whether the grid is visible at the current zoom; mouse handling reads this so
             // hidden buttons cannot be clicked.
             _positionControlVisible = GH_Canvas.ZoomFadeLow > 0;
-            // Draws only in the Wires channel so the buttons are painted once per frame rather
-            // than once per channel.
-            if (channel != GH_CanvasChannel.Wires || !_positionControlVisible) return;
+            // Draws only in the Objects channel, after the body, so the buttons are painted once
+            // per frame rather than once per channel.
+            if (channel != GH_CanvasChannel.Objects || !_positionControlVisible) return;
             foreach (var kvPairs in _positionsDict)
             {
                 // Exact equality, so only the single combined flag value stored in CurrentPosition
