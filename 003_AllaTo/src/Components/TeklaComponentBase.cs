@@ -194,7 +194,7 @@ namespace AllaTo.Components
             // user supplied.
             SetOutputStructure(pt_tree, false);
 
-            List<Point> startPts = pt_tree.Select(p => GeometryHelper.GetTeklaPoint(p.Value)).ToList();
+            List<Point> startPts = pt_tree.Select(p => p == null ? null : GeometryHelper.GetTeklaPoint(p.Value)).ToList();
             GH_Structure<GH_Point> pt2_tree;
             DA.GetDataTree(ParamInfos.EndPoint.Name, out pt2_tree);
             List<Point> endPoints;
@@ -205,20 +205,22 @@ namespace AllaTo.Components
                 endPoints = new List<Point>();
                 foreach (var ptList in pt_tree.Branches)
                 {
-                    if (ptList.Any())
+                    if (ptList.Any(p => p != null))
                     {
                         // When no end points are given, each branch's points are rotated by one so
                         // every point connects to the next and the last wraps back to the first,
                         // closing the loop. Example: branch A,B,C gives beams A-B, B-C, C-A.
-                        var teklaPts = new Queue(ptList);
+                        var teklaPts = new Queue(ptList.Where(p => p != null).ToList());
                         teklaPts.Enqueue(teklaPts.Dequeue());
                         endPoints.AddRange(teklaPts.Cast<GH_Point>().Select(p => GeometryHelper.GetTeklaPoint(p.Value)));
                     }
                 }
+                // A chain skips its null points and joins their neighbours.
+                startPts.RemoveAll(p => p == null);
             }
             else
             {
-                endPoints = pt2_tree.Select(p => GeometryHelper.GetTeklaPoint(p.Value)).ToList();
+                endPoints = pt2_tree.Select(p => p == null ? null : GeometryHelper.GetTeklaPoint(p.Value)).ToList();
             }
             
             // Counts can differ when both inputs are given. Extra start points are dropped; extra
@@ -230,6 +232,11 @@ namespace AllaTo.Components
 
                 AddRuntimeMessage(GH_RuntimeMessageLevel.Warning, "Number of start- and end points not matching");
             }
+            // A pair with a null point makes no beam, and unpaired end points go; the other pairs keep
+            // their partners.
+            var pairs = Enumerable.Range(0, startPts.Count).Where(i => startPts[i] != null && endPoints[i] != null).ToList();
+            startPts = pairs.Select(i => startPts[i]).ToList();
+            endPoints = pairs.Select(i => endPoints[i]).ToList();
 
             var solverInput_ = new BeamSolverInput { StartPoints = startPts, EndPoints = endPoints };
             SetPartSolverInputAttributes(DA, solverInput_);
