@@ -85,12 +85,17 @@ namespace AllaTo.Tools
         {
             try
             {
-                while (_actionQueue.TryDequeue(out ActionWithExceptionHandling item))
+                while (TryDequeueOrFinish(out ActionWithExceptionHandling item))
                 {
                     // Cancellation is checked only between actions; an action that is already
                     // running is never interrupted.
                     if (_cancellationPending)
                     {
+                        if (item.OnCancel != null)
+                        {
+                            Task.Run(item.OnCancel).Wait();
+                        }
+
                         ClearQueue();
                         break;
                     }
@@ -138,6 +143,16 @@ namespace AllaTo.Tools
                 {
                     ProcessActionQueue(true);
                 }
+            }
+        }
+
+        private bool TryDequeueOrFinish(out ActionWithExceptionHandling item)
+        {
+            lock (_lockObject)
+            {
+                if (_actionQueue.TryDequeue(out item)) return true;
+                _actionRunner = Task.FromResult<bool>(false);
+                return false;
             }
         }
 
