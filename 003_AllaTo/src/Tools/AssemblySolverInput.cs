@@ -141,6 +141,8 @@ namespace AllaTo.Tools
 
                 if (ass == null || !ass.Identifier.IsValid() || !ass.Select())
                 {
+                    if (ass == null)
+                        modelObjects[i] = ass = new TSMA();
                     InitializeAssemblyUsingDummyPart(ass);
                     recreatedAssemblies = true;
                 }
