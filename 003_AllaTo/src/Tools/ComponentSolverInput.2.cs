@@ -77,7 +77,7 @@ namespace AllaTo.Tools
                 // ElementAtOrLast reuses the last main object when there are fewer main objects
                 // than planes.
                 boltGroup.PartToBoltTo = this.MainObjects.ElementAtOrLast(i);
-                foreach (Part part in boltGroup.OtherPartsToBolt)
+                foreach (Part part in new ArrayList(boltGroup.OtherPartsToBolt))
                 {
                     boltGroup.RemoveOtherPartToBolt(part);
                 }
