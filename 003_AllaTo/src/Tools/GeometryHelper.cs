@@ -39,13 +39,13 @@ namespace AllaTo.Tools
         private static void RhinoApp_AppSettingsChanged(object sender, EventArgs e)
         {
             if (SetScale(RhinoDoc.ActiveDoc))
-                Grasshopper.Instances.ActiveCanvas.Document.NewSolution(true); // recompute all
+                Grasshopper.Instances.ActiveCanvas?.Document?.NewSolution(true); // recompute all
         }
 
         private static void RhinoDoc_EndOpenDocument(object sender, DocumentOpenEventArgs e)
         {
             if (SetScale(e.Document))
-                Grasshopper.Instances.ActiveCanvas.Document.NewSolution(true); // recompute all
+                Grasshopper.Instances.ActiveCanvas?.Document?.NewSolution(true); // recompute all
         }
         public static double Scale { get; private set; }
         public static double InvertedScale { get; private set; }
@@ -746,6 +746,7 @@ namespace AllaTo.Tools
         {
             var baseVec = new Vector(0.0, 0.0, 1.0);
             var normal = GetTeklaVector(plane.Normal);
+            normal.Normalize();
             Vector xDir;
             Vector yDir;
             if (Math.Abs(normal.Dot(baseVec)) > 0.999998)
@@ -808,7 +809,7 @@ namespace AllaTo.Tools
                         var cutterBrep = GetCutterBrep(orientedPoints);
                         // Only the first split piece is kept, and if the split fails the unsplit
                         // face is kept.
-                        var splitBrep = faceBrep.Split(cutterBrep, 1).FirstOrDefault();
+                        var splitBrep = faceBrep.Split(cutterBrep, 1 * InvertedScale).FirstOrDefault();
                         faceBrep = splitBrep ?? faceBrep;
                     }
                     isOuter = false;
@@ -836,7 +837,7 @@ namespace AllaTo.Tools
                         if (faceBrep != null)
                         {
                             var cutterBrep = GetCutterBrep(GetClosedRhinoPolyline(h.Vertices));
-                            var splitBrep = faceBrep.Split(cutterBrep, 1).FirstOrDefault();
+                            var splitBrep = faceBrep.Split(cutterBrep, 1 * InvertedScale).FirstOrDefault();
                             faceBrep = splitBrep ?? faceBrep;
                         }
                     }
@@ -874,10 +875,10 @@ namespace AllaTo.Tools
                         // A four-corner face is a five-point closed polyline, and reducing it to
                         // two triangles keeps simple quads minimal.
                         faceMesh = Mesh.CreateFromClosedPolyline(new Rhino.Geometry.Polyline(orientedPoints));
-                        if (orientedPoints.Count == 5)
+                        if (faceMesh != null && orientedPoints.Count == 5)
                             faceMesh.Reduce(2, true,0, false);                       
                     }
-                    else
+                    else if (faceMesh != null)
                         faceMesh = CutMesh(faceMesh, orientedPoints) ?? faceMesh;
 
                     isOuter = false;
