@@ -150,7 +150,7 @@ namespace AllaTo.Tools
         private void ApplyProfile(int i, T part)
         {
             // Apply profile at last since some profiles cannot be applied before other options are adjusted
-            if (Profiles != null && Profiles.Any())
+            if (Profiles != null && Profiles.Any() && Profiles.ElementAtOrLast(i) != null)
                 part.Profile.ProfileString = Profiles.ElementAtOrLast(i).Trim();
         }
     }
