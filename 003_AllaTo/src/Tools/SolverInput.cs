@@ -147,6 +147,11 @@ namespace AllaTo.Tools
                                         obj.Modify();
                                     }
                                 }
+                                else
+                                {
+                                    string msg = $"Failed to insert {obj.GetType().ToShortString()} # {i}";
+                                    errorMessages.Add(msg);
+                                }
                             }
                             catch (ArgumentException e)
                             {
