@@ -25,7 +25,7 @@ namespace AllaTo.Tools
             lock (_modelCommitLock)
             {
                 GrasshopperUIModifier.SetTeklaMenuText(GrasshopperUIModifier.TeklaMenuText + " ⭮");
-                _runningSolversCount++;
+                Interlocked.Increment(ref _runningSolversCount);
             }
         }
 
@@ -59,7 +59,7 @@ namespace AllaTo.Tools
             finally
             {
                 // count is decremented regardless if the commit changes succeeded or not
-                _runningSolversCount--;
+                Interlocked.Decrement(ref _runningSolversCount);
                 // Exit only when the lock was actually taken, since a cancelled wait returns
                 // without it.
                 if (lockTaken) Monitor.Exit(_modelCommitLock);
