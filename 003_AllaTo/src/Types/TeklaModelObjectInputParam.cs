@@ -109,15 +109,6 @@ namespace AllaTo.Types
 				return result;
 			}
 
-			// The model name is written only when the first two lists hold GUIDs, and only if a
-			// name was recorded.
-			if (_savedGuidsT1.Any() || _savedGuidsT2.Any())
-			{
-				if (!string.IsNullOrEmpty(_savedModelID))
-				{
-					writer.SetString("ModelID", _savedModelID);
-				}
-			}
 			IEnumerable<ModelObject> inputObjects = VolatileData.AllData(true).Select(d => ((TeklaModelObjectGoo)d).Value);
 			SetObjects<T1>(writer, inputObjects, _savedGuidsT1);
 			if (typeof(T2) != typeof(T1))
@@ -131,6 +122,15 @@ namespace AllaTo.Types
 			if (typeof(T4) != typeof(T3))
 			{
 				SetObjects<T4>(writer, inputObjects, _savedGuidsT4);
+			}
+			// The model name is written only when any list holds GUIDs, and only if a
+			// name was recorded.
+			if (_savedGuidsT1.Any() || _savedGuidsT2.Any() || _savedGuidsT3.Any() || _savedGuidsT4.Any())
+			{
+				if (!string.IsNullOrEmpty(_savedModelID))
+				{
+					writer.SetString("ModelID", _savedModelID);
+				}
 			}
 			return result;
 		}
