@@ -185,7 +185,10 @@ namespace AllaTo.Types
 				var mo = GetSavedObjects(reader, _savedObjects, wrongModel);
 				SetPersistentData(mo.Select(b1 => new TeklaModelObjectGoo(b1)));
 			}
-			catch { }
+			catch (Exception ex)
+			{
+				_promptMessages.Add(new RuntimeMessage(GH_RuntimeMessageLevel.Error, "Error reading saved object references. " + ex.Message));
+			}
 			return b;
 		}
 		private List<ModelObject> GetSavedObjects(GH_IO.Serialization.GH_IReader reader, List<MOInfo> moInfos, bool wrongModel)
@@ -236,18 +239,11 @@ namespace AllaTo.Types
 			{
 				return b;
 			}
-			// Writes the previous model ID, which goes with the infos previously held.
-			if (_savedObjects.Any() &&
-				!string.IsNullOrEmpty(_savedModelID))
-			{
-				writer.SetString("ModelID", _savedModelID);
-			}
 			try
 			{
 				var refMOs = GetReferencedModelObjects();
 				if (refMOs.Any())
 				{
-					_savedModelID = ModelInteractor.Model.GetInfo().ModelName;
 					var newInfos = new List<MOInfo>();
 					foreach (var mo in refMOs)
 					{
@@ -267,6 +263,9 @@ namespace AllaTo.Types
 							newInfos.Add(new MOInfo(mo));
 						}
 					}
+					// The kept earlier infos keep their model ID.
+					if (newInfos != _savedObjects)
+						_savedModelID = ModelInteractor.Model.GetInfo().ModelName;
 					_savedObjects = newInfos;
 				}
 			}
@@ -277,6 +276,12 @@ namespace AllaTo.Types
 			catch (Exception ex)
 			{
 				AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "Error saving new object references. Please restart Rhino and reference in new objects again. " + ex.Message);
+			}
+			// Writes the model ID, which goes with the infos written below.
+			if (_savedObjects.Any() &&
+				!string.IsNullOrEmpty(_savedModelID))
+			{
+				writer.SetString("ModelID", _savedModelID);
 			}
 			// Entries are written as indexed strings so GetSavedObjects can read them back in
 			// order until the first gap.
