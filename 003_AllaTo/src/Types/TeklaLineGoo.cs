@@ -65,31 +65,31 @@ namespace AllaTo.Types
             // ControlLine whenever CastTo is called.
             var p1 = GeometryHelper.GetRhinoPoint((Value as ControlLine).Line.StartPoint);
             var p2 = GeometryHelper.GetRhinoPoint((Value as ControlLine).Line.EndPoint);
-            if (target is GH_Line)
+            if (typeof(GH_Line).IsAssignableFrom(typeof(Q)))
             {
                 target = (Q)(object)(new GH_Line(new Line(p1, p2)));
                 return true;
             }
-            if (target is GH_Vector)
+            if (typeof(GH_Vector).IsAssignableFrom(typeof(Q)))
             {
                 // The vector runs from the start point to the end point, so its length equals the
                 // length of the line.
                 target = (Q)(object)(new GH_Vector(new Vector3d(p2 - p1)));
                 return true;
             }
-            if (target is GH_Curve)
+            if (typeof(GH_Curve).IsAssignableFrom(typeof(Q)))
             {
                 target = (Q)(object)(new GH_Curve(new Line(p1, p2).ToNurbsCurve()));
                 return true;
             }
-            if (target is GH_Plane)
+            if (typeof(GH_Plane).IsAssignableFrom(typeof(Q)))
             {
                 // The plane passes through the start point, with its normal along the direction of
                 // the line.
                 target = (Q)(object)(new GH_Plane(new Plane(p1, new Vector3d(p2 - p1))));
                 return true;
             }
-            if (target is IGH_GeometricGoo)
+            if (typeof(IGH_GeometricGoo).IsAssignableFrom(typeof(Q)))
             {
                 // Any other geometric target receives a GH_Line; if the conversion throws, the
                 // base class cast is tried instead.

@@ -47,7 +47,7 @@ namespace AllaTo.Types
         {
             // Each control type is first turned into a matching Grasshopper goo, then the target
             // is filled either from that goo or by the target casting from it.
-            if (target is IGH_Goo)
+            if (typeof(IGH_Goo).IsAssignableFrom(typeof(Q)))
             {
                 IGH_Goo goo = null;
                 if (Value is Tekla.Structures.Model.ControlArc)
@@ -55,32 +55,32 @@ namespace AllaTo.Types
                     goo = new GH_Arc((Value as Tekla.Structures.Model.ControlArc).Geometry.GetRhinoArc());
                     // The right side only runs if the first cast fails, so a target that already
                     // accepts the goo is never cast twice.
-                    return (goo as IGH_Goo).CastTo(out target) || (target as IGH_Goo).CastFrom(goo);
+                    return (goo as IGH_Goo).CastTo(out target) || (target as IGH_Goo)?.CastFrom(goo) == true;
                 }
                 if (Value is Tekla.Structures.Model.ControlCircle)
                 {
                     goo = new GH_Circle((Value as Tekla.Structures.Model.ControlCircle).GetRhinoCircle());
-                    return (goo as IGH_Goo).CastTo(out target) || (target as IGH_Goo).CastFrom(goo);
+                    return (goo as IGH_Goo).CastTo(out target) || (target as IGH_Goo)?.CastFrom(goo) == true;
                 }
                 if (Value is Tekla.Structures.Model.ControlLine)
                 {
                     goo = new GH_Line((Value as Tekla.Structures.Model.ControlLine).Line.GetRhinoLine());
-                    return (goo as IGH_Goo).CastTo(out target) || (target as IGH_Goo).CastFrom(goo);
+                    return (goo as IGH_Goo).CastTo(out target) || (target as IGH_Goo)?.CastFrom(goo) == true;
                 }
                 if (Value is Tekla.Structures.Model.ControlPlane)
                 {
                     goo = new GH_Plane((Value as Tekla.Structures.Model.ControlPlane).Plane.GetRhinoPlane());
-                    return (goo as IGH_Goo).CastTo(out target) || (target as IGH_Goo).CastFrom(goo);
+                    return (goo as IGH_Goo).CastTo(out target) || (target as IGH_Goo)?.CastFrom(goo) == true;
                 }
                 if (Value is Tekla.Structures.Model.ControlPoint)
                 {
                     goo = new GH_Point((Value as Tekla.Structures.Model.ControlPoint).Point.GetRhinoPoint());
-                    return (goo as IGH_Goo).CastTo(out target) || (target as IGH_Goo).CastFrom(goo);
+                    return (goo as IGH_Goo).CastTo(out target) || (target as IGH_Goo)?.CastFrom(goo) == true;
                 }
                 if (Value is Tekla.Structures.Model.ControlPolycurve)
                 {
                     goo = new GH_Curve((Value as Tekla.Structures.Model.ControlPolycurve).Geometry.GetRhinoPolyCurve());
-                    return (goo as IGH_Goo).CastTo(out target) || (target as IGH_Goo).CastFrom(goo);
+                    return (goo as IGH_Goo).CastTo(out target) || (target as IGH_Goo)?.CastFrom(goo) == true;
                 }
             }
             // Parts, assemblies and other non-control objects, and non-goo targets, fall through

@@ -58,15 +58,14 @@ namespace AllaTo.Types
         {
             // This check must come before IGH_GeometricGoo because GH_Plane also matches that
             // interface; the plane is world-Z aligned through the point.
-            if (target is GH_Plane)
+            if (typeof(GH_Plane).IsAssignableFrom(typeof(Q)))
             {
                 target = (Q)(object)new GH_Plane(new Rhino.Geometry.Plane(((Value as Tekla.Structures.Model.ControlPoint).Point).GetRhinoPoint(),
                     new Rhino.Geometry.Vector3d(0, 0, 1)));
                 return true;
             }
-            // Any other geometric target receives the point, which Grasshopper may convert
-            // further.
-            if (target is IGH_GeometricGoo)
+            // Any other geometric target that can hold a GH_Point receives the point.
+            if (typeof(IGH_GeometricGoo).IsAssignableFrom(typeof(Q)) && typeof(Q).IsAssignableFrom(typeof(Grasshopper.Kernel.Types.GH_Point)))
             {
                 target = (Q)(object)new Grasshopper.Kernel.Types.GH_Point(((Value as Tekla.Structures.Model.ControlPoint).Point).GetRhinoPoint());
                 return true;
