@@ -116,24 +116,25 @@ namespace AllaTo.Types
         {
             List<Rhino.Geometry.Point3d> points;
 
-            // Anything not a ControlPolycurve is treated as a ControlLine, giving exactly two
-            // points.
-            if (!(Value is TeklaModel.ControlPolycurve))
+            // A ControlLine gives exactly two points; any other value is left to the base cast.
+            if (Value is TeklaModel.ControlLine)
                 points = new TeklaGeometry.Point[] { (Value as TeklaModel.ControlLine).Line.StartPoint, (Value as TeklaModel.ControlLine).Line.EndPoint }
                     .Select(p => GeometryHelper.GetRhinoPoint(p)).ToList();
-            else
+            else if (Value is TeklaModel.ControlPolycurve)
                 points = GeometryHelper.GetPolylinePoints((Value as TeklaModel.ControlPolycurve).Geometry)
                     .Select(p => GeometryHelper.GetRhinoPoint(p)).ToList();
+            else
+                return base.CastTo<Q>(ref target);
 
             // GH_Line
-            if (target is GH_Line && points.Count == 2)
+            if (typeof(GH_Line).IsAssignableFrom(typeof(Q)) && points.Count == 2)
             {
                 target = (Q)(object)new GH_Line(new Rhino.Geometry.Line(points[0], points[1]));
                 return true;
             }
 
             // GH_Vector
-            if (target is GH_Vector && points.Count == 2)
+            if (typeof(GH_Vector).IsAssignableFrom(typeof(Q)) && points.Count == 2)
             {
                 // The vector points from end to start, e.g. start (0,0,0) and end (1000,0,0) give
                 // (-1000,0,0).
@@ -142,13 +143,13 @@ namespace AllaTo.Types
             }
 
             //GH_Curve (as Polyline)
-            if (target is GH_Curve)
+            if (typeof(GH_Curve).IsAssignableFrom(typeof(Q)))
             {
                 target = (Q)(object)new GH_Curve(new Rhino.Geometry.Polyline(points).ToNurbsCurve());
                 return true;
             }
 
-            if (target is Grasshopper.Kernel.Types.GH_Plane)
+            if (typeof(Grasshopper.Kernel.Types.GH_Plane).IsAssignableFrom(typeof(Q)))
             {
                 // Only planar polylines yield a plane; otherwise the base cast is tried.
                 if (new Rhino.Geometry.Polyline(points).ToNurbsCurve().TryGetPlane(out Plane plane))
@@ -159,7 +160,7 @@ namespace AllaTo.Types
             }
 
             //IGH_GeometricGoo (As Polyline Curve)
-            if (target is IGH_GeometricGoo)
+            if (typeof(IGH_GeometricGoo).IsAssignableFrom(typeof(Q)))
             {
                 try
                 {
@@ -177,9 +178,10 @@ namespace AllaTo.Types
         public override string ToString()
         {
             if (Value == null) return "No value";
-            if (!(Value is TeklaModel.ControlPolycurve))
+            if (Value is TeklaModel.ControlLine)
                 return "Line(L:" + (Value as TeklaModel.ControlLine).Line.Length().ToString("0.##") + " mm)";
-            else return "Polyline curve";
+            else if (Value is TeklaModel.ControlPolycurve) return "Polyline curve";
+            else return base.ToString();
         }
 
         public override string TypeDescription
