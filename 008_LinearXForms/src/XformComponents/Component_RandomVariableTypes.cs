@@ -274,9 +274,22 @@ namespace XformComponents
 
     public override bool Read(GH_IO.Serialization.GH_IReader reader)
     {
-      // Only the field is set, with no parameter swap; the base read restores the stored
-      // parameters, which already have the matching type.
+      // The field is set and the parameters are swapped to the matching type without an undo
+      // record; the base read then restores the stored parameter data.
       _type = (RandomType) reader.GetInt32("RandomType");
+      switch (_type)
+      {
+        case RandomType.Integer:
+          SwapParameters<Param_Integer>();
+          break;
+        case RandomType.Double:
+          SwapParameters<Param_Number>();
+          break;
+        case RandomType.Point:
+          SwapParameters<Param_Point>();
+          break;
+      }
+      UpdateMessage();
       return base.Read(reader);
     }
 
