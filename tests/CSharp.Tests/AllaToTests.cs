@@ -144,6 +144,16 @@ namespace CSharp.Tests
         }
 
         [Fact]
+        public void ANullStartPointMakesNoBeamAndTheOtherPairsKeepTheirEnds()
+        {
+            var run = Run(Place("b", "CreateSteelBeam2PtComponent"));
+            Feed(run, "b.0", new Param_Point(), new Point3d(0, 0, 0), null, new Point3d(0, 6000, 0));
+            Feed(run, "b.1", new Param_Point(), new Point3d(6000, 0, 0), new Point3d(6000, 3000, 0), new Point3d(6000, 6000, 0));
+            run.Host.Document.NewSolution(true);
+            Assert.Equal(new[] { (0.0, 0.0), (6000.0, 6000.0) }, Made<Beam>(run, "b").Select(x => (x.StartPoint.Y, x.EndPoint.Y)));
+        }
+
+        [Fact]
         public void SingleRebarAndRebarGroupInAConcreteBeam()
         {
             var run = Run(Place("b", "CreateConcreteBeamComponent"));
@@ -221,6 +231,14 @@ namespace CSharp.Tests
             run.Do(Place("d", "CreateComponentComponent")).Do("set d.N BasePlate", "set d.P 0,0,0", "wire c.0 d.M");
             run.Do("place x AllaTo.Components.DeconstructComponentComponent", "wire d.0 x.0");
             Assert.Equal(new[] { "Column", "{0, 0, 0}" }, run.Out("x", 5));
+        }
+
+        [Fact]
+        public void SeamOnABeamTakesItsPointsFromTheNPointsInput()
+        {
+            var run = Run(Place("b", "CreateSteelBeamComponent")).Do("set b.C 0,0,0,6000,0,0");
+            run.Do(Place("s", "CreateComponentComponent")).Do("set s.N StiffenerSeam", "wire b.B s.M", "set s.P 1000,0,0 | 2000,0,0 | 3000,0,0");
+            Assert.Equal(3, Made<Seam>(run, "s").Single().GetInputPolygon().Points.Count);
         }
 
         [Theory]

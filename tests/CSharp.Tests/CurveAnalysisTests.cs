@@ -59,6 +59,7 @@ namespace CSharp.Tests
         [InlineData("AnalysisComponents.Component_CurveDiscontinuity", "C " + Square + "; L 2", "{2, 0, 0} | {2, 2, 0} | {0, 2, 0} ; 1 | 2 | 3")]
         [InlineData("AnalysisComponents.Component_CurveDomain", "C 0,0,0,3,4,0", "Line Curve (L:5) {0, 0, 0} to {3, 4, 0} ; 0 To 5")]
         [InlineData("AnalysisComponents.Component_CurveSegmentLengths", "C {0,0,0} {2,0,0} {2,3,0} {0,3,0}", "2 ; 0 To 1 ; 3 ; 1 To 2")]
+        [InlineData("AnalysisComponents.Component_CurveSegmentLengths", "C {2,0,0} {5,0,0} {4,2,0} {1,2,0} {0,0,0} {2,0,0}", "2.236067977 ; 1 To 2 ; 5 ; 4 To 1")]
         [InlineData("AnalysisComponents.Component_LengthDomain", "C 0,0,0,3,4,0; D 1 To 3", "2")]
         [InlineData("AnalysisComponents.Component_LengthDomain", "C 0,0,0,3,4,0; D 3 To 1", "-2")]
         [InlineData("AnalysisComponents.Component_LengthParameter", "C 0,0,0,3,4,0; P 1", "1 ; 4")]
