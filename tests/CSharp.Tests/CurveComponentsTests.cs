@@ -79,6 +79,7 @@ namespace CSharp.Tests
         [InlineData("place x Component_Polyline; set x.V 0,0,0 | 1,0,0 | 1,1,0; set x.C true", 0, "L3.414214 0,0,0>0,0,0 closed")]
         [InlineData("place x Component_KinkyCurve; set x.V 0,0,0 | 1,0,0 | 1,1,0 | 2,1,0", 0, "L3 0,0,0>2,1,0")]
         [InlineData("place x Component_PolyArc; set x.V 0,0,0 | 2,0,0 | 2,2,0; set x.T 0,-1,0", 0, "L5.141593 0,0,0>2,2,0")]
+        [InlineData("place x Component_PolyArc; set x.V 0,0,0 | 1,1,0 | 2,0,0 | 3,-1,0", 0, "L4.712389 0,0,0>3,-1,0")]
         [InlineData("place x Component_InterpCurveWithTangents; set x.V 0,0,0 | 1,0,0 | 2,0,0; set x.Ts 1,0,0; set x.Te 1,0,0", 1, "2")]
         [InlineData("place x Component_InterpTangentialCurve; set x.V 0,0,0 | 1,0,0 | 2,0,0; set x.T 1,0,0 | 1,0,0 | 1,0,0", 0, "L2 0,0,0>2,0,0")]
         [InlineData("place x Component_SubCurve; set x.C 0,0,0,2,0,0; set x.D 0.5 To 1", 0, "L0.5 0.5,0,0>1,0,0")]

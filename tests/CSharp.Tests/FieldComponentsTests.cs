@@ -228,6 +228,16 @@ namespace CSharp.Tests
             run.Do("copy e d");
             var copy = ((Parameter_SymbolDisplayProperties)run["e"].Params.Input[1]).PersistentData.AllData(false).Single();
             Assert.Equal(0, symbol.CompareTo((SymbolDisplay)copy));
+            // The text form reads back under a culture with a decimal comma.
+            var culture = System.Globalization.CultureInfo.CurrentCulture;
+            try
+            {
+                System.Globalization.CultureInfo.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+                symbol.PrimaryRadius = 2.5f;
+                Assert.True(SymbolDisplay.ParseString(symbol.ToString(), out var text));
+                Assert.Equal(2.5f, text.PrimaryRadius);
+            }
+            finally { System.Globalization.CultureInfo.CurrentCulture = culture; }
         }
     }
 }

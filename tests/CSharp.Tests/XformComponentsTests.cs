@@ -150,6 +150,9 @@ namespace CSharp.Tests
             Assert.Equal(XformComponents.Component_RandomVariableTypes.RandomType.Point, ((XformComponents.Component_RandomVariableTypes)run["c2"]).Type);
             run.Do("set c.L0 0,0,0", "set c.L1 1,1,1");
             Assert.Equal(3, run.Out("c", 0).Count(p => p.StartsWith("{")));
+            run.Do("set c2.N 2", "set c2.L0 0,0,0", "set c2.L1 1,1,1");
+            Assert.Equal("点", run["c2"].Message);
+            Assert.Equal(2, run.Out("c2", 0).Count(p => p.StartsWith("{")));
             run.Do("place m Component_Move", "set m.G 0,0,0", "set m.T 1,2,3", "place t TransformMatrix", "wire m.X t", "menu t 5 小数位", "copy t2 t");
             Assert.Equal(5, ((XformComponents.TransformMatrix)run.Host.Objects["t2"]).Digits);
             Assert.Equal(3.0, ((XformComponents.TransformMatrix)run.Host.Objects["t"]).DisplayTransform.M23);
