@@ -67,6 +67,22 @@ namespace CSharp.Tests
         }
 
         [Fact]
+        public void AnActionQueuedJustAsTheBackgroundRunnerFinishesStillRuns()
+        {
+            var actions = new AllaTo.Tools.ActionHandler();
+            for (int i = 0; i < 2000; i++)
+            {
+                var first = new System.Threading.ManualResetEventSlim();
+                var second = new System.Threading.ManualResetEventSlim();
+                actions.Run(() => first.Set());
+                bool ran = first.Wait(2000);
+                // Queued while the runner that ran the first action is finishing.
+                actions.Run(() => second.Set());
+                Assert.True(ran && second.Wait(2000), "action " + i + " never ran");
+            }
+        }
+
+        [Fact]
         public void InTheBackgroundTheBeamArrivesWithTheNextSolution()
         {
             var run = Run("place b AllaTo.Components.CreateSteelBeamComponent");
