@@ -46,36 +46,35 @@ namespace AnalysisComponents
             pl.Origin = bbox.Center;
 
             //计算正北和正南
-            Plane pTop = pl;
-            Plane pBot = pl;
+            Plane planeBelow = pl;
+            Plane planeAbove = pl;
             // Twice the diagonal keeps both planes outside the curve, e.g. a diagonal of 10 puts
             // them 20 units from the centre.
-            pTop.Translate(2.0 * bbox.Diagonal.Length * -pl.ZAxis);
-            pBot.Translate(2.0 * bbox.Diagonal.Length * pl.ZAxis);
+            planeBelow.Translate(2.0 * bbox.Diagonal.Length * -pl.ZAxis);
+            planeAbove.Translate(2.0 * bbox.Diagonal.Length * pl.ZAxis);
 
             //计算项目列表
-            Curve Ctop = C.DuplicateCurve();
-            Curve Cbot = C.DuplicateCurve();
-            // Ctop sits below the curve along -Z, so its closest point on C is the lowest; Cbot
-            // gives the highest.
-            Ctop.Transform(Transform.PlanarProjection(pTop));
-            Cbot.Transform(Transform.PlanarProjection(pBot));
+            Curve curveBelow = C.DuplicateCurve();
+            Curve curveAbove = C.DuplicateCurve();
+            // The curve projected below gives the lowest point; the one projected above, the highest.
+            curveBelow.Transform(Transform.PlanarProjection(planeBelow));
+            curveAbove.Transform(Transform.PlanarProjection(planeAbove));
 
-            Point3d ptTopOnCrvReal;
-            Point3d ptTopReal;
+            Point3d lowestPoint;
+            Point3d lowestOnProjection;
             // The return value is ignored; if this fails the out points are passed on unchecked.
-            C.ClosestPoints(Ctop, out ptTopOnCrvReal, out ptTopReal);
+            C.ClosestPoints(curveBelow, out lowestPoint, out lowestOnProjection);
 
-            Point3d ptBotOnCrvReal;
-            Point3d ptBotReal;
-            C.ClosestPoints(Cbot, out ptBotOnCrvReal, out ptBotReal);
+            Point3d highestPoint;
+            Point3d highestOnProjection;
+            C.ClosestPoints(curveAbove, out highestPoint, out highestOnProjection);
             #endregion
 
             #region output
             // Output 1 is the lowest point and comes from the plane below; output 0 is the highest
             // and comes from the plane above.
-            DA.SetData(1, ptTopOnCrvReal); //最低 == 最上 投影南
-            DA.SetData(0, ptBotOnCrvReal); //最高 == 最下 投影北
+            DA.SetData(1, lowestPoint); //最低 == 最上 投影南
+            DA.SetData(0, highestPoint); //最高 == 最下 投影北
             #endregion
         }
 
