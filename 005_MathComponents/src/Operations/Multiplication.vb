@@ -36,13 +36,13 @@ Public Class Multiplication
     End Function
 
     ''' <summary>
-    ''' Despite the name, a is the number and b the integer. The result is always a number.
+    ''' The result is always a number.
     ''' </summary>
-    Public Shared Function IntegerFloat(ByVal a As GH_Number, ByVal b As GH_Integer) As GH_Number
+    Public Shared Function FloatInteger(ByVal a As GH_Number, ByVal b As GH_Integer) As GH_Number
         Return New GH_Number(a.Value * b.Value)
     End Function
 
-    Public Shared Function IntegerComplex(ByVal a As GH_ComplexNumber, ByVal b As GH_Integer) As GH_ComplexNumber
+    Public Shared Function ComplexInteger(ByVal a As GH_ComplexNumber, ByVal b As GH_Integer) As GH_ComplexNumber
         ' The integer is lifted to a complex with zero imaginary part.
         Return New GH_ComplexNumber(a.Value * New Grasshopper.Kernel.Types.Complex(b.Value, 0))
     End Function
@@ -271,30 +271,25 @@ Public Class Multiplication
 
         '8-bit ARGB to float
         Dim r1 As Double = a.Value.R / 255
-        ' g1/g2 hold the B channel and b1/b2 hold G. The names are swapped back when passed to
-        ' ColourFromARGB, so each channel still multiplies with itself.
-        Dim g1 As Double = a.Value.B / 255
-        Dim b1 As Double = a.Value.G / 255
+        Dim b1 As Double = a.Value.B / 255
+        Dim g1 As Double = a.Value.G / 255
         Dim alpha1 As Double = a.Value.A / 255
         Dim r2 As Double = b.Value.R / 255
-        Dim g2 As Double = b.Value.B / 255
-        Dim b2 As Double = b.Value.G / 255
+        Dim b2 As Double = b.Value.B / 255
+        Dim g2 As Double = b.Value.G / 255
         Dim alpha2 As Double = b.Value.A / 255
 
         'Multiply as floats
         Dim blend As Double = (alpha1 * alpha2)
         Dim red As Double = (r1 * r2)
-        Dim blue As Double = (g1 * g2)
-        Dim green As Double = (b1 * b2)
+        Dim blue As Double = (b1 * b2)
+        Dim green As Double = (g1 * g2)
 
         'float to 8-bit ARGB
         Dim rc As Integer = Convert.ToInt32(255 * red)
         Dim bc As Integer = Convert.ToInt32(255 * blue)
         Dim gc As Integer = Convert.ToInt32(255 * green)
-        Dim result As GH_Colour = ColourComponents.ColourUtil.ColourFromARGB(Convert.ToInt32(255 * blend), rc, gc, bc)
-
-        'Return
-        Return result
+        Return ColourComponents.ColourUtil.ColourFromARGB(Convert.ToInt32(255 * blend), rc, gc, bc)
     End Function
 
     ''' <summary>
@@ -310,10 +305,7 @@ Public Class Multiplication
         Dim rc As Integer = Convert.ToInt32(red)
         Dim bc As Integer = Convert.ToInt32(blue)
         Dim gc As Integer = Convert.ToInt32(green)
-        Dim result As GH_Colour = ColourComponents.ColourUtil.ColourFromARGB(a.Value.A, rc, gc, bc)
-
-        'Return
-        Return result
+        Return ColourComponents.ColourUtil.ColourFromARGB(a.Value.A, rc, gc, bc)
     End Function
 
     ''' <summary>
@@ -325,10 +317,7 @@ Public Class Multiplication
         Dim red As Integer = (a.Value.R * b.Value)
         Dim blue As Integer = (a.Value.B * b.Value)
         Dim green As Integer = (a.Value.G * b.Value)
-        Dim result As GH_Colour = ColourComponents.ColourUtil.ColourFromARGB(a.Value.A, red, green, blue)
-
-        'Return
-        Return result
+        Return ColourComponents.ColourUtil.ColourFromARGB(a.Value.A, red, green, blue)
     End Function
 
 End Class
