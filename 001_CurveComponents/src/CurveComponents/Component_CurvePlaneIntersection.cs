@@ -123,12 +123,12 @@ namespace CurveComponents
                 return false;
 
             var d = curve.Domain;
-            double min = Math.Min(Math.Abs(d.T0 - t0), Math.Abs(d.T1 - t0));
-            double max = Math.Min(Math.Abs(d.T0 - t1), Math.Abs(d.T1 - t1));
+            double t0SeamDistance = Math.Min(Math.Abs(d.T0 - t0), Math.Abs(d.T1 - t0));
+            double t1SeamDistance = Math.Min(Math.Abs(d.T0 - t1), Math.Abs(d.T1 - t1));
 
             const double epsilon = 1.0e-12;
-            if (min > epsilon) { return false; }
-            if (max > epsilon) { return false; }
+            if (t0SeamDistance > epsilon) { return false; }
+            if (t1SeamDistance > epsilon) { return false; }
             return true;
         }
 

@@ -198,13 +198,13 @@ namespace FilletEdgeComponents
       
       for (var i = 0; i < segmentCount; i++)
       {
-        // Despite the name this is the next index, wrapping the last segment back to vertex 0.
-        var previous = (i + 1) % segmentCount;
+        // The last segment wraps back to vertex 0.
+        var next = (i + 1) % segmentCount;
 
         var pt0 = cutEdges[i].From;
         var pt1 = cutEdges[i].To;
-        var pt2 = cutEdges[previous].To;
-        var pt3 = cutEdges[previous].From;
+        var pt2 = cutEdges[next].To;
+        var pt3 = cutEdges[next].From;
 
         var face = NurbsSurface.CreateFromCorners(pt0, pt1, pt2, pt3);
 

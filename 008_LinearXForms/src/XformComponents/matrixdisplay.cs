@@ -184,17 +184,17 @@ namespace XformComponents
         }
         
         /// <summary>
-        /// Despite the names, x is the row and y is the column, as in _cells[x, y].
+        /// The rectangle of the cell at the given row and column of _cells.
         /// </summary>
-        System.Drawing.Rectangle MatrixCell(int x, int y)
+        System.Drawing.Rectangle MatrixCell(int row, int column)
 
         {
-            if (x < 0 || x > 3)
+            if (row < 0 || row > 3)
 
             {
                 throw new IndexOutOfRangeException("x");
             }
-            if (y < 0 || y > 3)
+            if (column < 0 || column > 3)
 
             {
                 throw new IndexOutOfRangeException("y");
@@ -211,7 +211,7 @@ namespace XformComponents
             {
                 return Rectangle.Empty;
             }
-            return _cells[x, y];
+            return _cells[row, column];
         }
 
         void RenderMatrixCells(Graphics G)
