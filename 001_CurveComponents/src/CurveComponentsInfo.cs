@@ -25,7 +25,7 @@ internal static class RhinoBuildConstants
     /// <summary>
     /// Built from the major version, so the key ends in "\6.0".
     /// </summary>
-    public static string RegistryRoot{ get { return "Software\\TelteRa\\Rhinoceros\\" + 6 + ".0"; }}
+    public static string RegistryRoot{ get { return "Software\\TelteRa\\Rhinoceros\\" + MAJOR_VERSION + ".0"; }}
     public static readonly Guid LICENSE_GUID_WINDOWS_WIP = new Guid("06BB1079-5A56-47A1-AD6D-0B45183D894B");
     public static readonly Guid LICENSE_GUID_COMMERCIAL = new Guid("55500D41-3A41-4474-99B3-684032A4F4DF");
     public static readonly Guid LICENSE_GUID_MAC_WIP = new Guid("647CE25D-B13A-4D7C-8C66-F08C9BFA41DB");

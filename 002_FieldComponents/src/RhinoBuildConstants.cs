@@ -18,14 +18,13 @@ internal static class RhinoBuildConstants
 	public const bool USE_COMMERCIAL_LICENSE = true;
 	public const string GoogleAnalyticsRhinoTrackingID = "YOUR_ANALYTICS_TRACKING_ID";
 	/// <summary>
-	/// The major version is passed as the literal 6 rather than read from MAJOR_VERSION, so the two
-	/// must be kept in step by hand.
+	/// Built from the major version, so the key ends in "\6.0".
 	/// </summary>
 	public static string RegistryRoot
 	{
 		get
 		{
-			return string.Format("Software\\TelteRa\\Rhinoceros\\{0}.0", 6);
+			return string.Format("Software\\TelteRa\\Rhinoceros\\{0}.0", MAJOR_VERSION);
 		}
 	}
 	public static readonly System.Guid LICENSE_GUID_WINDOWS_WIP = new System.Guid("06BB1079-5A56-47A1-AD6D-0B45183D894B");

@@ -112,7 +112,7 @@ Inherits Component_AbstractFunction
 	Protected Overrides Function PerformOperation(ByVal x As Double) As Double
 		' Powers of e in doubles: 1 gives e. Inputs above about 709.78, such as 710, overflow to
 		' +Infinity, which is output.
-		Return 2.718281828459045 ^ x
+		Return Math.E ^ x
 	End Function
 
 	Protected Overrides ReadOnly Property Icon() As Bitmap

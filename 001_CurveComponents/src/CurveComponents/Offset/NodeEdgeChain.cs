@@ -455,7 +455,7 @@ namespace CurveComponents.Offset
                     if (map[k] == -1 && _edges[k].Node0.Type == NodeType.Cross)
                     {
                         var distance = edge.Node1.Point.DistanceTo(_edges[k].Node0.Point);
-                        if (distance <= 1e-8)
+                        if (distance <= Node.CoincidenceTolerance)
                         {
                             RhinoApp.WriteLine("连接边{0}至{1}.", index, k);
                             return k;
