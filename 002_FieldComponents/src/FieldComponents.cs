@@ -169,8 +169,8 @@ namespace FieldComponents
 
       // Cells use normalised parameters, so w=4 gives column spans 0-0.25, 0.25-0.5 and so on,
       // whatever the rectangle's size or interval direction.
-      double spanU = 1.0 / (double)w;
-      double spanV = 1.0 / (double)h;
+      double spanU = 1.0 / w;
+      double spanV = 1.0 / h;
       for (int i = 0; i < w; i++)
       {
         double u0 = R.X.ParameterAt((i + 0) * spanU);

@@ -34,8 +34,8 @@ Public Class Component_IsNullOrInvalid_OBSOLETE
 
     ' The outputs are written straight into the output parameters' volatile data instead of going
     ' through DA. That is how the output trees can copy the input tree's paths.
-    Dim tree1 As GH_Structure(Of GH_Boolean) = DirectCast(DirectCast(Params.Output(0).VolatileData, Object), GH_Structure(Of GH_Boolean))
-    Dim tree2 As GH_Structure(Of GH_Boolean) = DirectCast(DirectCast(Params.Output(1).VolatileData, Object), GH_Structure(Of GH_Boolean))
+    Dim tree1 As GH_Structure(Of GH_Boolean) = DirectCast(Params.Output(0).VolatileData, GH_Structure(Of GH_Boolean))
+    Dim tree2 As GH_Structure(Of GH_Boolean) = DirectCast(Params.Output(1).VolatileData, GH_Structure(Of GH_Boolean))
 
     ' These trees are appended to below, so they are cleared first.
     tree1.Clear()
@@ -43,7 +43,7 @@ Public Class Component_IsNullOrInvalid_OBSOLETE
 
     For i As Integer = 0 To itms.PathCount - 1
       Dim p As GH_Path = itms.Path(i)
-      Dim branch As List(Of IGH_Goo) = DirectCast(DirectCast(itms.Branch(p), Object), List(Of IGH_Goo))
+      Dim branch As List(Of IGH_Goo) = itms.Branch(p)
       ' xr holds the null flags that go to output N, and nl holds the invalid flags that go to
       ' output X.
       Dim xr As New List(Of GH_Boolean)(branch.Count)

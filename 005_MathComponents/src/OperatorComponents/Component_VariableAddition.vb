@@ -76,7 +76,7 @@ Public Class Component_VariableAddition
         If _emptyPaths.Count > 0 Then
             ' The cast relies on output 0 being the generic parameter registered in
             ' RegisterOutputParams.
-            Dim outputStructure = DirectCast(DirectCast(Params.Output(0), Param_GenericObject).VolatileData, GH_Structure(Of IGH_Goo))
+            Dim outputStructure = DirectCast(Params.Output(0), Param_GenericObject).VolatileData
             For Each missingPath As GH_Path In _emptyPaths
                 outputStructure.EnsurePath(missingPath)
             Next
