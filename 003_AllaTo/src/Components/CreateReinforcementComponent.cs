@@ -68,8 +68,7 @@ namespace AllaTo.Components
             {
                 return null;
             }
-            var tsFatherObjects = ghFatherObjects.Select(b => { return b.Value; }).ToList();
-            return tsFatherObjects;
+            return ghFatherObjects.Select(b => b.Value).ToList();
         }
 
         private List<RebarAttributes> GetRebarAttributes(Grasshopper.Kernel.IGH_DataAccess DA)

@@ -40,8 +40,7 @@ namespace AllaTo.Tools
 
         public override ModelObject NewModelObject()
         {
-            var beam = new Beam();
-            return beam;
+            return new Beam();
         }
 
         protected override void PreModifyObject(int i, Beam beam)

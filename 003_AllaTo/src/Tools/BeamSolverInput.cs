@@ -48,7 +48,7 @@ namespace AllaTo.Tools
             beam.StartPoint = StartPoints[i];
             beam.EndPoint = EndPoints[i];
 
-            // Fix for issue from Beams component
+            // A start and end at one point would make a zero-length beam, so the end is moved up.
             if (beam.StartPoint == beam.EndPoint) beam.EndPoint += new Point(0, 0, 100000);
 
             base.PreModifyObject(i, beam);
