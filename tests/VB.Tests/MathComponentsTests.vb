@@ -43,7 +43,7 @@ Public Class MathComponentsTests
         Assert.Equal("重复最后", r("m").Message)
         Assert.Equal({"1", "2", "3", "3", "3", "3", "3"}, r.Out("m", 1))
         Dim modes = {"重复最先(&R)", "内插(&I)", "换行(&W)", "翻转(&F)"}
-        Dim expected = {"1,1,1,1,1,2,3", "1,1,1,2,3,3,3", "1,2,3,1,2,3,1", "1,2,3,2,1,2,3"}
+        Dim expected = {"1,1,1,1,1,2,3", "1,1,1,2,2,3,3", "1,2,3,1,2,3,1", "1,2,3,2,1,2,3"}
         For i = 0 To modes.Length - 1
             r.Do("menu m " & modes(i))
             Assert.Equal(expected(i), String.Join(",", r.Out("m", 1)))

@@ -122,13 +122,12 @@ Namespace ArrayComponents
               For t As Integer = 0 To maxDataCount - 1
                 ' Maps output position t onto the source list. A shorter non-empty list exists
                 ' here, so maxDataCount is at least 2 and the divisor is never zero.
-                ' Convert.ToInt32 rounds halves to even. For 2 items padded to 4, t = 0..3 gives
-                ' -0.5, 0.17, 0.83, 1.5, which round to 0, 0, 1, 2. The clamp turns 2 into 1,
+                ' Integer division rounds down, and since arg.Count is below maxDataCount every
+                ' source item is used. For 2 items padded to 4, t = 0..3 gives 0, 0, 1, 1,
                 ' giving A, A, B, B.
-                Dim index As Integer = Convert.ToInt32((t / (maxDataCount - 1)) * (arg.Count) - 0.5)
+                Dim index As Integer = (t * arg.Count) \ maxDataCount
 
-                ' The first t always yields -0.5 and the last always yields arg.Count - 0.5, which
-                ' can round to arg.Count, so both ends need clamping.
+                ' The result already lies between 0 and arg.Count - 1; the clamp keeps it there.
                 If index < 0 Then
                   index = 0
                 ElseIf index >= arg.Count Then
