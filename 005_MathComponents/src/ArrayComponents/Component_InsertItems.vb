@@ -98,6 +98,10 @@ Namespace ArrayComponents
                     index = GH_MathUtil.WrapInteger(index, (list.Count + 1))
                     indices(i) = index
                   Else
+                    If (index < 0) Then
+                      Me.AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "不允许负指数")
+                      Return
+                    End If
                     Me.EnsureIndex(list, indices(i))
                   End If
                 End If
