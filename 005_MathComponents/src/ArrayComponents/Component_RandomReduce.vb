@@ -66,6 +66,7 @@ Namespace ArrayComponents
                         _RandomSource(i) = i
                     Next
                     System.Array.Sort(_RandomRanks, _RandomSource)
+                    System.Array.Sort(_RandomSource, 0, _DestCount)
                     Dim _NewList As New List(Of IGH_Goo)(_DestCount)
                     For i As Integer = 0 To _DestCount - 1
                         _NewList.Add(_List(_RandomSource(i)))
