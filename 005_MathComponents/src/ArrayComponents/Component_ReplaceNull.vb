@@ -98,6 +98,7 @@ Public Class Component_ReplaceNull
     ' The undo record has to be made before the flag flips, so that undo restores the old value.
     RecordUndoEvent("替换无效")
     m_replaceInvalids = Not m_replaceInvalids
+    UpdateMessage()
     ExpireSolution(True)
   End Sub
   Private Sub UpdateMessage()
