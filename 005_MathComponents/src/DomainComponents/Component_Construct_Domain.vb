@@ -364,6 +364,7 @@ Public Class Component_NumericBounds2D
             Dim maxx As Double = Double.MinValue
             Dim miny As Double = Double.MaxValue
             Dim maxy As Double = Double.MinValue
+            Dim hasData As Boolean = False
 
             For Each coord As GH_Point In coords
 
@@ -376,10 +377,16 @@ Public Class Component_NumericBounds2D
                     maxx = System.Math.Max(maxx, coord.Value.X)
                     miny = System.Math.Min(miny, coord.Value.Y)
                     maxy = System.Math.Max(maxy, coord.Value.Y)
+                    hasData = True
 
                 End If
 
             Next
+
+            If Not hasData Then
+                DA.SetData(0, New UVInterval(Rhino.Geometry.Interval.Unset, Rhino.Geometry.Interval.Unset))
+                Return
+            End If
 
             ' The result is a pair of intervals, the first over X and the second over Y.
             Dim uvinterval As New UVInterval(New Rhino.Geometry.Interval(minx, maxx), New Rhino.Geometry.Interval(miny, maxy))
@@ -553,7 +560,7 @@ Public Class Component_RemapNumbers_OBSOLETE
                     End If
 
                     Dim sd As Double = 1.0 / source.Length
-                    Dim td As Double = 1.0 / target.Length
+                    Dim td As Double = target.Length
 
                     For i As Integer = 0 To values.Count - 1
                         Dim val As Double = (values(i) - source.T0) * sd
