@@ -249,8 +249,9 @@ Public Class MathOperatorsTests
   Public Sub MistakesTheComponentsCheckGiveTheirMessages()
     Assert.Equal({"除数为零"}, Script("place c ~OperatorComponents.Operator_Division;set c.0 1;set c.1 0").Messages("c", Err))
     Assert.Equal({"Factorial resulted in mathematical overflow (21!)"}, Script("place c ~FunctionComponents.Component_Factorial_OBSOLETE;set c.0 21").Messages("c", Err))
-    ' Past 12! the factorial is a number; past 170! it is infinite, without an error.
-    Assert.Equal({"6227020800", "Infinity"}, {Script("place c ~FunctionComponents.Component_Factorial;set c.0 13").Out("c", 0)(0), Script("place c ~FunctionComponents.Component_Factorial;set c.0 171").Out("c", 0)(0)})
+    ' Past 12! the factorial is a number; past 170! it is too large, with an error.
+    Assert.Equal({"6227020800"}, Script("place c ~FunctionComponents.Component_Factorial;set c.0 13").Out("c", 0))
+    Assert.Equal({"因子太大导致无法被计算(171!)"}, Script("place c ~FunctionComponents.Component_Factorial;set c.0 171").Messages("c", Err))
     Dim m = Script("place c ~OperatorComponents.Component_MassAddition;set c.0 1|abc|2")
     Assert.Equal({"并非全部输入数据类型都被支持"}, m.Messages("c", Err))
     Assert.Equal({"3"}, m.Out("c", 0))

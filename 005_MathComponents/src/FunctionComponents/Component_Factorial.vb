@@ -75,14 +75,16 @@ Namespace FunctionComponents
 
                     ' Reached only after the Int32 attempt threw, so N is 13 or more here.
                     Dim dblResult As Double = Me.DoubleFactorial(argSize)
-                    DA.SetData(0, New GH_Number(dblResult))
-                    Return
+                    If (Not Double.IsInfinity(dblResult)) Then
+                        DA.SetData(0, New GH_Number(dblResult))
+                        Return
+                    End If
 
                 Catch ex As Exception
 
                 End Try
 
-                ' Reached only when both attempts threw.
+                ' Reached only when both attempts failed.
                 Me.AddRuntimeMessage(GH_RuntimeMessageLevel.Error, String.Format("因子太大导致无法被计算({0}!)", argSize))
             End If
         End Sub
