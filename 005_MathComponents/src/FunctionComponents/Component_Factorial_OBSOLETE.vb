@@ -54,23 +54,23 @@ Namespace FunctionComponents
                         Return
                     End If
 
-                    ' A Long holds up to 20! (2432902008176640000). 21! exceeds Long, and with
+                    ' An Integer holds up to 12! (479001600). 13! exceeds Integer, and with
                     ' VB's default overflow checking the multiplication throws, which the Catch
                     ' reports.
-                    Dim result As Long = argSize
+                    Dim result As Integer = argSize
 
                     Try
 
                         If (result > 0) Then
 
                             ' For N = 4 this gives 4*3*2*1 = 24.
-                            For i As Long = result - 1 To 1 Step -1
+                            For i As Integer = result - 1 To 1 Step -1
 
                                 result *= i
                             Next
                         Else
 
-                            For i As Long = result + 1 To -1
+                            For i As Integer = result + 1 To -1
 
                                 result *= i
                             Next
