@@ -32,8 +32,10 @@ Namespace FunctionComponents
         End Property
 
         Protected Overrides Function Func_Int(ByVal x As Integer) As Object
-            ' Integer arithmetic throughout, so the output type matches the input: 3 gives 27.
-            Return x * x * x
+            ' The output type matches the input when the cube fits in an Integer: 3 gives 27.
+            Dim cube As Double = CDbl(x) * x * x
+            If cube >= Integer.MinValue AndAlso cube <= Integer.MaxValue Then Return CInt(cube)
+            Return cube
         End Function
 
         Protected Overrides Function Func_Num(ByVal x As Double) As Object
