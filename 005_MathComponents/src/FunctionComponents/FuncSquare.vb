@@ -32,9 +32,11 @@ Namespace FunctionComponents
         End Property
 
         Protected Overrides Function Func_Int(ByVal x As Integer) As Object
-            ' Integer times Integer stays Integer, so integer input gives an integer output: 7
-            ' gives 49.
-            Return x * x
+            ' A square that fits an Integer stays Integer, so integer input gives an integer output: 7
+            ' gives 49. A larger square comes out as a Double.
+            Dim sq As Long = CLng(x) * x
+            If sq <= Integer.MaxValue Then Return CInt(sq)
+            Return CDbl(sq)
         End Function
 
         Protected Overrides Function Func_Num(ByVal x As Double) As Object
