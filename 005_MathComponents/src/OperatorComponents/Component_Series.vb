@@ -457,6 +457,8 @@ Namespace OperatorComponents
                 For t As Integer = array.Length - 1 To 0 Step -1
                     Me._series.Push(-array(t))
                 Next
+
+                Me._sum = -Me._sum
             End Sub
 
 #End Region
