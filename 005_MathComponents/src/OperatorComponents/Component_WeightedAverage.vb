@@ -103,7 +103,7 @@ Public Class Component_WeightedAverage
         weight += weights(i)
       Next
 
-      If weight = 0 Then AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "全部值的附加权重等于零,这是无效的")
+      If weight = 0 Then AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "全部值的附加权重等于零,这是无效的") : Return
       DA.SetData(0, _av / weight)
       Return
 
@@ -116,7 +116,7 @@ Public Class Component_WeightedAverage
         weight += weights(i)
       Next
 
-      If weight = 0 Then AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "全部值的附加权重等于零,这是无效的")
+      If weight = 0 Then AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "全部值的附加权重等于零,这是无效的") : Return
       DA.SetData(0, _av / weight)
       Return
 
@@ -129,7 +129,7 @@ Public Class Component_WeightedAverage
         weight += weights(i)
       Next
 
-      If weight = 0 Then AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "全部值的附加权重等于零,这是无效的")
+      If weight = 0 Then AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "全部值的附加权重等于零,这是无效的") : Return
       DA.SetData(0, _av / weight)
       Return
 
@@ -142,7 +142,7 @@ Public Class Component_WeightedAverage
         weight += weights(i)
       Next
 
-      If weight = 0 Then AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "全部值的附加权重等于零,这是无效的")
+      If weight = 0 Then AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "全部值的附加权重等于零,这是无效的") : Return
       DA.SetData(0, _av / weight)
       Return
 
@@ -166,7 +166,7 @@ Public Class Component_WeightedAverage
         weight += weights(i)
       Next
 
-      If weight = 0 Then AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "全部值的附加权重等于零,这是无效的")
+      If weight = 0 Then AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "全部值的附加权重等于零,这是无效的") : Return
       ' Convert.ToInt32 rounds halves to the even neighbour. Red channels of 0 and 255 with equal
       ' weights give 127.5, which becomes 128.
       DA.SetData(0, MathComponents.ColourComponents.ColourUtil.ColourFromARGB(Convert.ToInt32(_a / weight), Convert.ToInt32(_r / weight), Convert.ToInt32(_g / weight), Convert.ToInt32(_b / weight)))
