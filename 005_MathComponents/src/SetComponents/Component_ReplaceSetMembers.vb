@@ -66,7 +66,7 @@ Public Class Component_ReplaceSetMembers
                     ' is dropped.
                     Dim called As Boolean = True
                     For j As Integer = 0 To Find.Count - 1
-                        If OldSet(i).QC_CompareTo(Find(j)) = 0 Then
+                        If OldSet(i) IsNot Nothing AndAlso Find(j) IsNot Nothing AndAlso OldSet(i).QC_CompareTo(Find(j)) = 0 Then
                             called = False : Exit For
                         End If
                     Next
@@ -87,7 +87,7 @@ Public Class Component_ReplaceSetMembers
                     Dim Item = OldSet(i)
                     ' The first matching F item wins, and later duplicates in F are never used.
                     For j As Integer = 0 To Find.Count - 1
-                        If Item.QC_CompareTo(Find(j)) = 0 Then
+                        If Item IsNot Nothing AndAlso Find(j) IsNot Nothing AndAlso Item.QC_CompareTo(Find(j)) = 0 Then
                             Item = Replace(j) : Exit For
                         End If
                     Next
