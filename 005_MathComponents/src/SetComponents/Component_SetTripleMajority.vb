@@ -49,10 +49,11 @@ Public Class Component_SetTripleMajority
 
         ' If any of the three list reads fails, no output is set.
         If DA.GetDataList(0, SetA) AndAlso DA.GetDataList(1, SetB) AndAlso DA.GetDataList(2, SetC) Then
-            ' T1 collects every distinct member seen so far. T2 collects members already written
-            ' to GR, so each member appears in the result only once.
+            ' T1 collects the distinct members of A and TB those of B. T2 collects members already
+            ' written to GR, so each member appears in the result only once.
             Dim T1 As New IGH_QuickCastTable
             Dim T2 As New IGH_QuickCastTable
+            Dim TB As New IGH_QuickCastTable
 
             Dim GR As New List(Of IGH_QuickCast)
 
@@ -71,22 +72,20 @@ Public Class Component_SetTripleMajority
                             GR.Add(SetB(i))
                         End If
                     Else
-                        ' B members are added to T1 as well, so a C member matching anything from
+                        ' B members are recorded in TB, so a C member matching anything from
                         ' A or B qualifies.
-                        T1.AddItem(SetB(i))
+                        If Not TB.IsDefined(SetB(i)) Then TB.AddItem(SetB(i))
                     End If
                 End If
             Next
 
             For i As Integer = 0 To SetC.Count - 1
                 If SetC(i) IsNot Nothing Then
-                    If T1.IsDefined(SetC(i)) Then
+                    If T1.IsDefined(SetC(i)) OrElse TB.IsDefined(SetC(i)) Then
                         If Not T2.IsDefined(SetC(i)) Then
                             T2.AddItem(SetC(i))
                             GR.Add(SetC(i))
                         End If
-                    Else
-                        T1.AddItem(SetC(i))
                     End If
                 End If
             Next
