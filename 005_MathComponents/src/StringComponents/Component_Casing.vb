@@ -43,7 +43,7 @@ Namespace StringComponents
         Protected Overrides Sub SolveInstance(DA As IGH_DataAccess)
             Dim t As String = Nothing
             Dim c As CultureInfo = Nothing
-            If (Not DA.GetData(0, t)) Then Return
+            If (Not DA.GetData(0, t)) OrElse (t Is Nothing) Then Return
             If (Not DA.GetData(1, c)) Then Return
 
             ' Case mapping follows culture c. Under Turkish rules 'i' uppercases to 'İ', unlike
