@@ -55,6 +55,7 @@ Namespace StringComponents
             If (Not DA.GetData(0, str)) Then Return
 
             Dim data = New List(Of Object)()
+            Dim filled As Integer = 0
             ' Input k+1 feeds argument {k}, matching the nicknames set in
             ' VariableParameterMaintenance.
             For i As Integer = 1 To Me.Params.Input.Count - 1
@@ -72,8 +73,13 @@ Namespace StringComponents
                             data.Add(val)
                         End If
                     End If
+                    filled = data.Count
+                Else
+                    data.Add(Nothing)
                 End If
             Next
+            ' Empty inputs after the last one with data give no argument, so their tags still throw.
+            data.RemoveRange(filled, data.Count - filled)
 
             ' A malformed format, or a reference such as {5} with fewer arguments, throws. The
             ' message is shown on the component and no text is output.
