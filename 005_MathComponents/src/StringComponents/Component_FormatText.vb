@@ -82,6 +82,7 @@ Public Class Component_FormatText
     If Not DA.GetData(1, culture) Then Return
 
     Dim args As New List(Of Object)
+    Dim filled As Integer = 0
 
     ' Data inputs start at index 2 because the two fixed inputs come first.
     For x As Integer = 2 To Params.Input.Count - 1
@@ -110,10 +111,15 @@ Public Class Component_FormatText
           End If
 
         End If
+        filled = args.Count
 
+      Else
+        args.Add(Nothing)
       End If
 
     Next
+    ' Empty inputs after the last one with data give no argument, so their placeholders still throw.
+    args.RemoveRange(filled, args.Count - filled)
 
     Try
       ' String.Format throws on a malformed format or on a placeholder with no matching argument.
