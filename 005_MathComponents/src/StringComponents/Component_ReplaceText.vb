@@ -110,8 +110,9 @@ Public Class Component_ReplaceText
       If current_len = new_len Then Exit Do
       current_len = new_len
 
-      ' In non-recursive mode the loop exits after one pass that changed the text.
-      If Not Me.RecursiveReplace Then
+      ' In non-recursive mode, or when the replacement contains the search text (so every pass
+      ' would recreate a match), the loop exits after one pass that changed the text.
+      If Not Me.RecursiveReplace OrElse replace.Contains(find) Then
         Exit Do
       End If
 
