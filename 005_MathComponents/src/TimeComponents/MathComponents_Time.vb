@@ -53,8 +53,8 @@ Namespace TimeComponents
       ' = 54,000,000,000.
       Dim ns As Long = (36000000000L * H) + (600000000L * M) + (10000000L * S)
       ' Parts may be negative or beyond their usual range; only the combined total is checked, and
-      ' the output below is still set.
-      If ns < 0 Then AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "时分秒的全局数值必须添加到一个正的时间")
+      ' a negative total sets no output.
+      If ns < 0 Then AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "时分秒的全局数值必须添加到一个正的时间") : Exit Sub
 
       Dim tm As DateTime = GH_Convert.CreatePureTime(H, M, S)
       DA.SetData(0, tm)
