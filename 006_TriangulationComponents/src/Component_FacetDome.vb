@@ -148,7 +148,10 @@ Public Class Component_FacetDome
         Dim xform As Transform = Transform.ChangeBasis(Plane.WorldXY, planes(index))
 
         '生成多面的主要区块，将它们通过泰森单元切成块
-        Dim _cell As New Cell2(New Node2(0, 0), Component_PlanarVoronoi_OBSOLETE.BoxPlaneBoundary(box, pln).InternalList)
+        Dim boundary As Node2List = Component_PlanarVoronoi_OBSOLETE.BoxPlaneBoundary(box, pln)
+        ' A tangent plane that misses the box, or only touches it, gives no facet.
+        If (boundary Is Nothing) Then Return Nothing
+        Dim _cell As New Cell2(New Node2(0, 0), boundary.InternalList)
         For i As Integer = 0 To planes.Count - 1
             If (i = index) Then Continue For
 

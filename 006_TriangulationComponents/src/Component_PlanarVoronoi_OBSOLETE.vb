@@ -151,7 +151,8 @@ Public Class Component_PlanarVoronoi_OBSOLETE
   End Sub
   ''' <summary>
   ''' Intersects the box's 12 edges with the plane, keeps hits inside each edge, converts them to
-  ''' plane (u,v), and returns their convex hull as the boundary polygon.
+  ''' plane (u,v), and returns their convex hull as the boundary polygon, or Nothing when the
+  ''' plane misses the box or meets it only in a point or an edge.
   ''' </summary>
   Public Shared Function BoxPlaneBoundary(box As Box, plane As Plane) As Kernel.Geometry.Node2List
     '获取盒子边缘曲线
@@ -195,11 +196,20 @@ Public Class Component_PlanarVoronoi_OBSOLETE
     Dim hull As List(Of Integer) = New List(Of Integer)()
     ' The hits arrive in edge order, not around the polygon, and the hull orders them into a
     ' convex loop.
+    If (plane_pts.Count < 3) Then Return Nothing
     Grasshopper.Kernel.Geometry.ConvexHull.Solver.Compute(plane_pts, hull)
+    If (hull.Count < 3) Then Return Nothing
     Dim hull_pts = New Kernel.Geometry.Node2List()
     For i = 0 To hull.Count - 1
       hull_pts.Append(plane_pts.Node(hull(i)))
     Next
+    Dim area As Double = 0.0
+    For i = 0 To hull_pts.Count - 1
+      Dim na As Kernel.Geometry.Node2 = hull_pts.Node(i)
+      Dim nb As Kernel.Geometry.Node2 = hull_pts.Node((i + 1) Mod hull_pts.Count)
+      area += na.x * nb.y - nb.x * na.y
+    Next
+    If (Math.Abs(area) <= RhinoMath.ZeroTolerance) Then Return Nothing
     Return hull_pts
   End Function
 
