@@ -82,8 +82,9 @@ Public Class Component_VoronoiCell
             If (_bounds IsNot Nothing) Then
                 bounds = _bounds.Value
             Else
-                ' The default box spans the neighbours only, not the seed.
+                ' The default box spans the neighbours and the seed.
                 Dim p As New Point3dList(_nbrs)
+                p.Add(_seed)
                 bounds = New Box(p.BoundingBox)
                 ' A flat box, for example from coplanar neighbours, is inflated by 0.01 on each
                 ' axis so it has volume.
