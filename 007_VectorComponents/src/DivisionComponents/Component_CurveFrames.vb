@@ -46,9 +46,9 @@ Public Class Component_CurveFrames
                     Else
                         Dim tan As Vector3d = crv.TangentAt(t)
                         Dim y As New Vector3d(0, 0, 1)
-                        ' This test is exact vector equality. Only a tangent exactly equal to
-                        ' world Z switches the reference to world X.
-                        If y = tan Then
+                        ' This test checks for a tangent parallel or antiparallel to world Z.
+                        ' Such a tangent switches the reference to world X.
+                        If tan.IsParallelTo(y) <> 0 Then
                             y = New Vector3d(1, 0, 0)
                         End If
                         y = Vector3d.CrossProduct(tan, y)
