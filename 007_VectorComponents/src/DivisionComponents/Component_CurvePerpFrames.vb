@@ -65,6 +65,10 @@ Namespace DivisionComponents
             If bAlign Then
                 ' Perp frames. Align these.
                 Dim PerpFrames() As Plane = iCurve.GetPerpendicularFrames(ts)
+                If PerpFrames Is Nothing Then
+                    AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "垂直框架无法被解算")
+                    Return
+                End If
 
                 If iCurve.IsClosed Then
                     ' align the first and last tangent
@@ -83,9 +87,10 @@ Namespace DivisionComponents
                     Dim dist As Double
                     dist = Math.Sqrt(dsq)
                     ' For unit vectors, a chord length d gives the angle as 2·asin(d/2). At 90
-                    ' degrees d is √2 and asin(0.707) is 45 degrees, so the angle is 90. The
-                    ' result is unsigned, from 0 to π.
+                    ' degrees d is √2 and asin(0.707) is 45 degrees, so the angle is 90. It takes
+                    ' the sign of the turn from the last X axis to the first about the first Z axis.
                     Dim angle As Double = 2 * Math.Asin(0.5 * dist)
+                    If Vector3d.CrossProduct(T2, F1.XAxis) * F1.ZAxis < 0 Then angle = -angle
 
                     For i As Integer = 1 To PerpFrames.Length - 1
                         ' Frame i turns by i/Length of the mismatch, and frame 0 stays put. With
