@@ -44,6 +44,10 @@ Public Class Component_DivideCurveDeviation
             ' Ends are included. Each consecutive pair of parameters becomes one segment, so there
             ' is one segment fewer than parameters.
             Dim cs() As Double = curve.DivideByCount(count, True)
+            If cs Is Nothing Then
+                Me.AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "Curve could not be divided")
+                Return
+            End If
             Dim segments As New List(Of Segment)(cs.Length)
             For i As Integer = 0 To cs.Length - 2
                 segments.Add(New Segment(curve, cs(i), cs(i + 1)))
