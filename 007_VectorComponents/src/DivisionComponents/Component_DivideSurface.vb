@@ -86,6 +86,7 @@ Namespace DivisionComponents
                         plist.Add(Nothing)
                         nlist.Add(Nothing)
                         qlist.Add(Nothing)
+                        Continue For
                     Else
                         plist.Add(New GH_Point(ptree))
 
