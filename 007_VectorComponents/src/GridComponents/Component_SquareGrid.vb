@@ -51,7 +51,7 @@ Public Class Component_SquareGrid
     End Sub
 
     Protected Overrides Sub RegisterOutputParams(ByVal pManager As Grasshopper.Kernel.GH_Component.GH_OutputParamManager)
-        pManager.AddRectangleParameter("单元", "C", "栅格单元的轮廓线", GH_ParamAccess.item)
+        pManager.AddRectangleParameter("单元", "C", "栅格单元的轮廓线", GH_ParamAccess.tree)
         pManager.AddPointParameter("点", "P", "栅格角处的点", GH_ParamAccess.tree)
         ' The corner points are hidden from the preview by default.
         pManager.HideParameter(1)
