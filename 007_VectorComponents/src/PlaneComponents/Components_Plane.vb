@@ -527,7 +527,12 @@ Namespace PlaneComponents
       ' Only B's direction is used here. The origin and X axis come from A, and B's direction
       ' decides which side of X the Y axis faces, so moving B without turning it leaves the plane
       ' unchanged.
-      DA.SetData(0, New Plane(LnA.From, LnA.Direction, LnB.Direction))
+      Dim PlaneAB As New Plane(LnA.From, LnA.Direction, LnB.Direction)
+      If Not (PlaneAB.IsValid) Then
+        AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "两直线平行，平面方向不明确。")
+        Return
+      End If
+      DA.SetData(0, PlaneAB)
     End Sub
 
     Protected Overrides ReadOnly Property Icon() As System.Drawing.Bitmap
