@@ -93,6 +93,7 @@ Namespace PointComponents
           End While
         Else
           AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "你必须提供相同量的颜色和点")
+          Return
         End If
       End If
 
