@@ -84,6 +84,8 @@ Namespace PointComponents
       ' Exit early on single point input
       If coreList.Count = 1 Then
         DA.SetDataList(0, {coreList(0).Point})
+        DA.SetDataList(1, {coreList(0).Index})
+        DA.SetDataList(2, {coreList(0).Weight})
         Return
       End If
 
