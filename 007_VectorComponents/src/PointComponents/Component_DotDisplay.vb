@@ -95,8 +95,8 @@ Namespace PointComponents
       If Not DA.GetData(0, point) Then Return
       If Not DA.GetData(1, colour) Then Return
       If Not DA.GetData(2, sz) Then Return
-      ' Zero is accepted; only negative sizes are rejected.
-      If sz < 0.0 Then
+      ' Zero and negative sizes are rejected.
+      If sz <= 0.0 Then
         AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "尺寸必须大于零。")
         Return
       End If
@@ -124,8 +124,10 @@ Namespace PointComponents
         Dim meshes(sourceData.Count - 1) As Rhino.Geometry.Mesh
         For i = 0 To sourceData.Count - 1
           Dim dot = sourceData(i)
-          If m_processId <> id And mesh IsNot Nothing Then
-            mesh.Dispose()
+          If m_processId <> id Then
+            For j = 0 To i - 1
+              If meshes(j) IsNot Nothing Then meshes(j).Dispose()
+            Next
             Return
           End If
           Dim sphere As New Rhino.Geometry.Sphere(dot.Point, dot.Size)
@@ -136,6 +138,11 @@ Namespace PointComponents
         Next
         mesh = New Rhino.Geometry.Mesh()
         mesh.Append(meshes)
+      End If
+      ' A solution that started after the last check must keep its own mesh.
+      If m_processId <> id Then
+        If mesh IsNot Nothing Then mesh.Dispose()
+        Return
       End If
       m_displayMesh = mesh
 
