@@ -83,8 +83,9 @@ Namespace PointComponents
 
       Dim comboList As New List(Of PointIndexCombo)(points.Count)
       For i As Integer = 0 To points.Count - 1
-        ' Every entry is kept, invalid points included, so both outputs have as many items as the
-        ' input.
+        ' Null entries are skipped; every other entry is kept, invalid points included, so both
+        ' outputs have as many items as the input has non-null items.
+        If points(i) Is Nothing Then Continue For
         comboList.Add(New PointIndexCombo(points(i).Value, i))
       Next
       ' List.Sort is not stable, so identical points may not keep their input order.
