@@ -337,13 +337,13 @@ Public Class Component_VectorDisplay
     ' When all lengths are equal, including the case of a single vector, the interval has zero
     ' width and cannot normalise. Every arrow then takes the middle colour.
     If rangeVector.IsSingleton Then
-      Dim singletonColour As Color = m_gradient.ColourAt(0.5)
+      Dim singletonColour As Color = Gradient.ColourAt(0.5)
       For i As Integer = 0 To vectorLen.Count - 1
         m_colours.Add(singletonColour)
       Next
     Else
       For i As Integer = 0 To vectorLen.Count - 1
-        m_colours.Add(m_gradient.ColourAt(rangeVector.NormalizedParameterAt(vectorLen(i))))
+        m_colours.Add(Gradient.ColourAt(rangeVector.NormalizedParameterAt(vectorLen(i))))
       Next
     End If
   End Sub
