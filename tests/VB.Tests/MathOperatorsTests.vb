@@ -18,7 +18,7 @@ Public Class MathOperatorsTests
   <Theory>
   <InlineData("place c ~FunctionComponents.Component_Series;set c.0 1;set c.1 2;set c.2 4", 0, "1|3|5|7")>
   <InlineData("place c ~FunctionComponents.Component_Range;set c.0 0 To 10;set c.1 5", 0, "0|2|4|6|8|10")>
-  <InlineData("place c ~FunctionComponents.Component_Fibonacci;set c.0 0;set c.1 1;set c.2 5", 0, "0|1|1|2|3|5|8")>
+  <InlineData("place c ~FunctionComponents.Component_Fibonacci;set c.0 0;set c.1 1;set c.2 5", 0, "0|1|1|2|3")>
   <InlineData("place c ~FunctionComponents.Component_Factorial;set c.0 5", 0, "120")>
   <InlineData("place c ~FunctionComponents.Component_Factorial_OBSOLETE;set c.0 4", 0, "24")>
   <InlineData("place c ~FunctionComponents.Component_Sequence;set c.0 [N-1]+[N-2];set c.1 8;set c.2 1|1", 0, "1|1|2|3|5|8|13|21")>

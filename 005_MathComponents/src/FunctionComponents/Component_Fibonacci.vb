@@ -72,12 +72,12 @@ Namespace FunctionComponents
                 Dim field1 As Double = seed1
                 Dim list As New List(Of GH_Number)
 
-                ' Both seeds are always emitted before the loop, so count N yields N+2 values. For
-                ' example, A = 0, B = 1, N = 10 gives 0, 1, 1, 2, 3, 5, 8, 13, 21, 34, 55, 89.
+                ' The seeds are emitted before the loop (the second only when N > 1), so count N yields N values. For
+                ' example, A = 0, B = 1, N = 10 gives 0, 1, 1, 2, 3, 5, 8, 13, 21, 34.
                 list.Add(New GH_Number(field0))
-                list.Add(New GH_Number(field1))
+                If (count > 1) Then list.Add(New GH_Number(field1))
 
-                For iter As Integer = 1 To count
+                For iter As Integer = 3 To count
 
                     ' This step needs no temporary: field1 becomes a+b, and then field0 = (a+b)−a
                     ' recovers the old b. The two lines must stay in this order.
