@@ -143,8 +143,12 @@ Public Class MathComponentsTests
         Dim r = Run("place s Component_SiftPattern", "set s.0 a | b | c | d", "set s.1 0 | 1",
                     "place rn Component_ReplaceNull", "wire s.0 rn.0", "set rn.1 X | Y",
                     "place nul Component_IsNullOrInvalid", "wire s.0 nul.0",
-                    "place c Component_CombineNonNulls", "wire s.0 c.0", "wire s.1 c.1")
+                    "place c Component_CombineNonNulls", "wire s.0 c.0", "wire s.1 c.1",
+                    "place rs Component_ReplaceSetMembers", "wire s.0 rs.0", "set rs.1 a", "set rs.2 X",
+                    "place rf Component_ReplaceSetMembers", "set rf.0 a | b", "wire s.1 rf.1")
         Assert.Equal({"a", Nothing, "c", Nothing}, r.Out("s", 0))
+        Assert.Equal({"X", Nothing, "c", Nothing}, r.Out("rs", 0))
+        Assert.Equal({"a"}, r.Out("rf", 0))
         Assert.Equal({"a", "X", "c", "Y"}, r.Out("rn", 0))
         Assert.Equal({"2"}, r.Out("rn", 1))
         Assert.Equal({"False", "True", "False", "True"}, r.Out("nul", 0))
@@ -187,6 +191,7 @@ Public Class MathComponentsTests
         Dim r = Run("place rr Component_RandomReduce", "set rr.0 a | b | c | d | e", "set rr.1 2")
         Assert.Equal(3, r.Out("rr", 0).Length)
         Assert.Equal(3, r.Out("rr", 0).Distinct().Count())
+        Assert.Equal(r.Out("rr", 0).OrderBy(Function(s) s).ToArray(), r.Out("rr", 0))
         r.Do("set rr.1 0")
         Assert.Equal({"a", "b", "c", "d", "e"}, r.Out("rr", 0))
         r.Do("set rr.1 -1")
@@ -243,12 +248,14 @@ Public Class MathComponentsTests
                     "place d Component_SetDifference", "set d.0 1 | 2 | 3", "set d.1 2",
                     "place x Component_SetSymmetricDifference", "set x.0 1 | 2", "set x.1 2 | 3",
                     "place m Component_SetTripleMajority", "set m.0 a | b", "set m.1 b | c", "set m.2 c | d | a",
+                    "place m2 Component_SetTripleMajority", "set m2.0 a", "set m2.1 b | b", "set m2.2 c | c",
                     "place io Component_SetIntersection_OBSOLETE", "set io.0 1 | 2 | 3", "set io.1 3 | 2 | 2")
         Assert.Equal({"1", "2", "3"}, r.Out("u", 0))
         Assert.Equal({"2", "3"}, r.Out("i", 0))
         Assert.Equal({"1", "3"}, r.Out("d", 0))
         Assert.Equal({"1", "3"}, r.Out("x", 0))
         Assert.Equal({"b", "c", "a"}, r.Out("m", 0))
+        Assert.Empty(r.Out("m2", 0))
         Assert.Equal({"3", "2", "2"}, r.Out("io", 0))
         ' Numbers from a number output and the same numbers typed as text are one member.
         r.Do("place k Component_SortList", "set k.0 2 | 1", "wire k.0 u.1", "insert u input", "set u.2 3")
@@ -322,6 +329,8 @@ Public Class MathComponentsTests
                     "place co Component_Casing_OBSOLETE", "set co.0 aB",
                     "place f Component_FormatText", "set f.0 {0:0.00} and {1}", "place k Component_SortList", "set k.0 3.14159", "wire k.0 f.2", "set f.3 x",
                     "place fo Component_FormatString_OBSOLETE", "set fo.0 {1}{0}", "set fo.1 a", "set fo.2 b",
+                    "place f2 Component_FormatText", "set f2.0 <{0}/{1}>", "set f2.3 q",
+                    "place fo2 Component_FormatString_OBSOLETE", "set fo2.0 <{0}/{1}>", "set fo2.2 q",
                     "place cc Component_Concatenate", "set cc.0 a", "set cc.1 b", "menu cc 分隔符(&S) > +",
                     "place c2 Component_Concatenate_OBSOLETE", "set c2.0 a", "set c2.1 b")
         Assert.Equal({"STRAßE İ"}, r.Out("c", 0))
@@ -329,6 +338,8 @@ Public Class MathComponentsTests
         Assert.Equal({"ab"}, r.Out("co", 1))
         Assert.Equal({"3.14 and x"}, r.Out("f", 0))
         Assert.Equal({"ba"}, r.Out("fo", 0))
+        Assert.Equal({"</q>"}, r.Out("f2", 0))
+        Assert.Equal({"</q>"}, r.Out("fo2", 0))
         Assert.Equal({"a+b"}, r.Out("cc", 0))
         Assert.Equal({"ab"}, r.Out("c2", 0))
         r.Do("copy cc2 cc", "set cc2.0 x", "set cc2.1 y", "set f.1 de-DE", "set f.0 {5}")
@@ -356,6 +367,8 @@ Public Class MathComponentsTests
         Assert.Contains("你必须提供相同量的键值和值", Errors(r, "so"))
         r.Do("copy rt2 rt", "set rt2.0 bbbb", "set rt2.1 bb", "set rt2.2 b", "set d.2 false")
         Assert.Equal({"b"}, r.Out("rt2", 0))
+        r.Do("set rt2.0 banana", "set rt2.1 a", "set rt2.2 aa")
+        Assert.Equal({"baanaanaa"}, r.Out("rt2", 0))
         Assert.Equal({"0"}, r.Out("d", 0))
     End Sub
 #End Region
@@ -408,6 +421,7 @@ Public Class MathComponentsTests
         Dim r = Run("place o Component_RemapNumbers_OBSOLETE", "set o.0 2 | 4 | 6", "set o.2 0 To 1",
                     "place o2 Component_RemapNumbers_OBSOLETE_AS_WELL", "set o2.0 5", "set o2.1 0 To 10", "set o2.2 0 To 2")
         Assert.Equal({"0", "0.5", "1"}, r.Out("o", 0))
+        Assert.Equal({"0", "5", "10"}, r.Do("set o.2 0 To 10").Out("o", 0))
         Assert.Equal({"1"}, r.Out("o2", 0))
         Dim up = DirectCast(New MathComponents.DomainComponents.RemapNumberUpgrader().Upgrade(r("o2"), r.Host.Document), IGH_Component)
         r.Host.Objects("o2") = up
@@ -469,6 +483,7 @@ Public Class MathComponentsTests
         Assert.Contains("月份数必须在1到12之间", Errors(r, "c"))
         r.Do("set t.0 -2")
         Assert.Contains("时分秒的全局数值必须添加到一个正的时间", Errors(r, "t"))
+        Assert.Equal(New String() {Nothing}, r.Out("t", 0))
     End Sub
 
     <Fact>

@@ -39,8 +39,10 @@ Public Class MathOperatorsTests
   <InlineData("place c ~FunctionComponents.FuncCoTangent;set c.0 0.7853981633974483", 0, "1")>
   <InlineData("place c ~FunctionComponents.FuncSinc;set c.0 0", 0, "1")>
   <InlineData("place c ~FunctionComponents.FuncSquare;set c.0 3", 0, "9")>
+  <InlineData("place c ~FunctionComponents.FuncSquare;set c.0 -50000", 0, "2500000000")>
   <InlineData("place c ~FunctionComponents.FuncSquareRoot;set c.0 16", 0, "4")>
   <InlineData("place c ~FunctionComponents.FuncCube;set c.0 2", 0, "8")>
+  <InlineData("place c ~FunctionComponents.FuncCube;set c.0 -2000", 0, "-8000000000")>
   <InlineData("place c ~FunctionComponents.FuncCubeRoot;set c.0 27", 0, "3")>
   <InlineData("place c ~FunctionComponents.FuncExponential;set c.0 1", 0, "2.718281828")>
   <InlineData("place c ~FunctionComponents.FuncLog;set c.0 1", 0, "0")>
@@ -249,12 +251,16 @@ Public Class MathOperatorsTests
   Public Sub MistakesTheComponentsCheckGiveTheirMessages()
     Assert.Equal({"除数为零"}, Script("place c ~OperatorComponents.Operator_Division;set c.0 1;set c.1 0").Messages("c", Err))
     Assert.Equal({"Factorial resulted in mathematical overflow (21!)"}, Script("place c ~FunctionComponents.Component_Factorial_OBSOLETE;set c.0 21").Messages("c", Err))
+    Assert.Equal({"Factorial resulted in mathematical overflow (13!)"}, Script("place c ~FunctionComponents.Component_Factorial_OBSOLETE;set c.0 13").Messages("c", Err))
     ' Past 12! the factorial is a number; past 170! it is too large, with an error.
     Assert.Equal({"6227020800"}, Script("place c ~FunctionComponents.Component_Factorial;set c.0 13").Out("c", 0))
     Assert.Equal({"因子太大导致无法被计算(171!)"}, Script("place c ~FunctionComponents.Component_Factorial;set c.0 171").Messages("c", Err))
     Dim m = Script("place c ~OperatorComponents.Component_MassAddition;set c.0 1|abc|2")
     Assert.Equal({"并非全部输入数据类型都被支持"}, m.Messages("c", Err))
     Assert.Equal({"3"}, m.Out("c", 0))
+    Dim w = Script("place c ~OperatorComponents.Component_WeightedAverage;set c.0 1|3;set c.1 1|-1")
+    Assert.Equal({"全部值的附加权重等于零,这是无效的"}, w.Messages("c", Err))
+    Assert.Equal(New String() {Nothing}, w.Out("c", 0))
     Assert.Equal({"偏差只能计算整数、数值、点和向量"}, Script("place c ~OperatorComponents.Component_RelativeDifferences;set c.0 1|2").Messages("c", Err))
     Assert.Equal({"截断需要纯非复数值列表"}, Script("place c ~OperatorComponents.Component_Truncate;set c.0 1|{1,2,3};set c.1 0.2").Messages("c", Err))
   End Sub

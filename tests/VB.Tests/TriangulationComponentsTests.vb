@@ -155,6 +155,9 @@ Public Class TriangulationComponentsTests
     Public Sub ObsoletePlanarVoronoiSplitsInsideTheBoxAroundThePoints()
         Dim run = Place("Component_PlanarVoronoi_OBSOLETE", "o", "set o.P 0,0,0 | 2,0,0")
         Assert.Equal({"1,-2", "4,-2", "4,2", "1,2", "1,-2"}, Corners(run, "o", 0)(1))
+        ' A box that the plane does not cut leaves the box around the points as the boundary.
+        run.Do("set o.B 0,0,5,4,4,6")
+        Assert.Equal({"1,-2", "4,-2", "4,2", "1,2", "1,-2"}, Corners(run, "o", 0)(1))
         run.Do("set o.R 0")
         Assert.Contains("半径太小。", run.Messages("o", GH_RuntimeMessageLevel.Warning))
     End Sub
@@ -193,6 +196,10 @@ Public Class TriangulationComponentsTests
         Assert.True(cell.IsSolid)
         Assert.Equal(6, cell.Faces.Count)
         Assert.Equal(New Point3d(1, 1, 1), cell.GetBoundingBox(True).Max)
+        ' With no box, the default box holds the seed too, also when it lies outside its neighbours' box:
+        ' the box 0..2 cut by four bisectors keeps three of its sides.
+        run.Do("set c.N 2,0,0 | 2,2,0 | 2,0,2 | 2,2,2")
+        Assert.Equal({"Closed Brep (F:7 E:14)"}, run.Out("c", 0))
         run.Do("set c.N 0,0,0")
         Assert.Contains("在索引0处找到重合点。", run.Messages("c", GH_RuntimeMessageLevel.Warning))
         Assert.Contains("必须至少提供一个有效的相邻", run.Messages("c", GH_RuntimeMessageLevel.Error))
@@ -220,6 +227,10 @@ Public Class TriangulationComponentsTests
         ' A radius rounds the facets.
         run.Do("set d.R 0.2")
         Assert.IsType(Of PolyCurve)(Geo(Of GH_Curve)(run, "d", 0).Value)
+        ' A box below the top tangent plane leaves that facet out and keeps the others.
+        run.Do("set d.B -2,-2,-2,2,2,0.5")
+        Assert.Null(run.Out("d", 0)(0))
+        Assert.Equal(4, run.Out("d", 0).Count(Function(c) c IsNot Nothing))
         run.Do("set d.P 0,0,1 | 1,0,0 | -1,0,0")
         Assert.Contains("用于图案的点不足。你至少需要四个。", run.Messages("d", GH_RuntimeMessageLevel.Error))
     End Sub

@@ -103,6 +103,7 @@ Public Class VectorComponentsTests
     Assert.Equal({"{5, 0, 0}"}, r.Out("c", 0))
     Assert.Equal({"{5, 0, 0}"}, r.Out("d", 0))
     Assert.Equal({"{1, 1, 1}"}, r.Do("set c.P 1,1,1").Out("c", 0))
+    Assert.Equal({"0", "1"}, {r.Out("c", 1).Single(), r.Out("c", 2).Single()})
   End Sub
 
   <Fact>
@@ -128,6 +129,9 @@ Public Class VectorComponentsTests
     Assert.Contains("Cloud needs to have at least 2 particles", r.Do("set c.N 1").Messages("c", Err))
     r = Run("Component_SortPoints", "P=3,0,0 | 1,5,0 | 1,2,0")
     Assert.Equal({"2", "1", "0"}, r.Out("c", 1))
+    ' The zero divisor leaves a null item in the middle, which the sort skips.
+    r = New HostRun().Do("place v Component_VectorDivide", "set v.V 3,0,0 | 1,0,0 | 2,0,0", "set v.F 1 | 0 | 1", "place c Component_SortPoints", "wire v.0 c.P")
+    Assert.Equal({"{2, 0, 0}", "{3, 0, 0}", "2", "0"}, r.Out("c", 0).Concat(r.Out("c", 1)))
   End Sub
 
   <Fact>
@@ -207,6 +211,7 @@ Public Class VectorComponentsTests
     Assert.Contains("直线和点共线，平面方向不明确。", Run("Component_PlaneLinePoint", "L=0,0,0,2,0,0", "P=5,0,0").Messages("c", Err))
     Same(-Vector3d.YAxis, Pl(Run("Component_PlaneLineLine", "A=0,0,0,1,0,0", "B=0,0,0,0,0,1")).ZAxis)
     Assert.Contains("两直线共线，平面方向不明确。", Run("Component_PlaneLineLine", "A=0,0,0,1,0,0", "B=0,0,0,3,0,0").Messages("c", Err))
+    Assert.Contains("两直线平行，平面方向不明确。", Run("Component_PlaneLineLine", "A=0,0,0,1,1,0.3", "B=0,5,0,3,8,0.9").Messages("c", Err))
     Assert.Equal({"{1, 2, 1}", "{1, 2, 0}", "2"}, Run("Component_PlaneClosestPoint", "S=1,2,3", "P=0,0,1").Outs())
   End Sub
 
@@ -233,6 +238,9 @@ Public Class VectorComponentsTests
     Assert.Equal(4, r.Out("c", 0).Length)
     Assert.Contains("{2, 2, 0}", r.Out("c", 1))
     Assert.Contains("栅格尺度不能小于。", r.Do("set c.Ex 0").Messages("c", Err))
+    ' Two planes give two grids, each cell and its corner points in branches of their own.
+    r = Run("Component_SquareGrid", "P=0,0,0 | 0,0,5", "Ex=1", "Ey=1")
+    Assert.Equal({2, 4}, {r("c").Params.Output(0).VolatileData.PathCount, r("c").Params.Output(1).VolatileData.PathCount})
     r = Run("Component_SquareGrid", "S=2", "Ex=1", "Ey=1")
     Assert.Equal({"{0, 0, 0}", "{0, 2, 0}", "{2, 0, 0}", "{2, 2, 0}"}, r.Out("c", 1))
     Assert.Contains("栅格尺度不能小于。", r.Do("set c.Ey 0").Messages("c", Err))
@@ -272,7 +280,10 @@ Public Class VectorComponentsTests
     r.Do("menu c 模糊一点(B)", "copy d c")
     Assert.Equal("模糊", r("d").Message)
     Assert.Contains("你必须提供相同量的颜色和点", r.Do("set c.C 255,0,0 | 0,255,0 | 0,0,255 | 1,1,1").Messages("c", Err))
+    Assert.DoesNotContain("Exception", r.Do("set c.P 0,0,0 | 1,0,0 | 2,0,0 | 3,0,0 | 4,0,0", "draw c").Log.ToString())
     Assert.Contains("尺寸必须为正数", r.Do("set c.S 0").Messages("c", Err))
+    ' A zero-size dot would have no sphere mesh.
+    Assert.Contains("尺寸必须大于零。", Run("Component_DotDisplay", "P=0,0,0", "S=0").Messages("c", Err))
   End Sub
 
   <Fact>
@@ -288,6 +299,13 @@ Public Class VectorComponentsTests
     r("d").Attributes.Selected = True
     r.Do("draw d")
     Assert.Contains("arrow {0, 0, 0} to {1, 0, 0} colour 255,0,150,0", r.Log.ToString())
+    ' A file without a Gradient chunk draws with the default ramp.
+    r = Run("Component_VectorDisplay", "A=0,0,0 | 0,1,0")
+    Dim old As New GH_IO.Serialization.GH_LooseChunk("Object")
+    old.SetBoolean("ApplyGradient", True)
+    r("c").Read(old)
+    r.Do("set c.V 1,0,0 | 3,0,0", "draw c")
+    Assert.Contains("arrow {0, 1, 0} to {3, 1, 0} colour 255,124,252,0", r.Log.ToString())
     r = Run("Component_VectorDisplay2", "P=1,1,1", "V=0,0,5", "C=0,0,255", "W=3").Do("draw c")
     Assert.Contains("arrow {1, 1, 1} to {1, 1, 6} colour 0,0,255 thickness 3 head 1", r.Log.ToString())
   End Sub
@@ -328,6 +346,14 @@ Public Class VectorComponentsTests
     r = Run("Component_CurvePerpFrames", "C=0,0,0,10,0,0", "N=2")
     Assert.Equal({"O:{0, 0, 0} Z:{1, 0, 0}", "O:{5, 0, 0} Z:{1, 0, 0}", "O:{10, 0, 0} Z:{1, 0, 0}"}, r.Out("c", 0))
     Assert.Equal({"O:{5, 0, 0} Z:{1, 0, 0}"}, r.Do("set c.N 2", "set c.A false").Out("c", 0).Skip(1).Take(1))
+    ' On a closed curve the frames turn to close the seam whichever way they twist, so the last comes back near the first.
+    For Each s In {1, -1}
+      r = New HostRun().Do("place n Component_Curve", $"set n.V 4,0,0 | 2,3,{3 * s} | -2,3,0 | -4,0,{2 * s} | -2,-3,{-s} | 2,-3,{s}", "set n.D 3",
+                           "set n.P true", "place c Component_CurvePerpFrames", "wire n.C c.C", "set c.N 10")
+      Dim fs = r("c").Params.Output(0).VolatileData.AllData(True).Select(Function(g) DirectCast(g, GH_Plane).Value).ToArray()
+      Dim gap = Vector3d.VectorAngle(fs(0).XAxis, fs(0).ClosestPoint(fs(0).Origin + fs(9).XAxis) - fs(0).Origin)
+      Assert.True(gap < 0.1, $"seam gap {gap}")
+    Next
     Assert.Contains("O:{10, 0, 0} Z:{1, 0, 0}", Run("Component_CurvePerpendicular_OBSOLETE", "C=0,0,0,10,0,0", "N=2").Out("c", 0))
   End Sub
 
