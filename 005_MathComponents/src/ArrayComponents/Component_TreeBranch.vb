@@ -73,21 +73,21 @@ Namespace ArrayComponents
 
             Dim output As New GH_Structure(Of IGH_Goo)
 
-            ' This is the output path. When paths are not kept it becomes {iteration}, so the
-            ' third iteration writes to {2}.
-            Dim hack As GH_Path = path
+            ' When paths are not kept the output path becomes {iteration}, so the third iteration
+            ' writes to {2}.
+            Dim outputPath As GH_Path = path
 
             If Not m_maintainPaths Then
-                hack = New GH_Path(DA.Iteration)
+                outputPath = New GH_Path(DA.Iteration)
             End If
 
             ' A missing path still creates an empty branch at the output path, so each iteration
             ' yields one branch.
             If Not tree.PathExists(path) Then
                 AddRuntimeMessage(GH_RuntimeMessageLevel.Warning, String.Format("路径{0}不存在于此树中", path))
-                output.EnsurePath(hack)
+                output.EnsurePath(outputPath)
             Else
-                output.AppendRange(tree.Branch(path), hack)
+                output.AppendRange(tree.Branch(path), outputPath)
             End If
 
             DA.SetDataTree(0, output)
