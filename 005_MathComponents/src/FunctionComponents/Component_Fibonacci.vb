@@ -72,8 +72,9 @@ Namespace FunctionComponents
                 Dim field1 As Double = seed1
                 Dim list As New List(Of GH_Number)
 
-                ' The seeds are emitted before the loop (the second only when N > 1), so count N yields N values. For
-                ' example, A = 0, B = 1, N = 10 gives 0, 1, 1, 2, 3, 5, 8, 13, 21, 34.
+                ' The seeds are emitted before the loop (the second only when N > 1), so count N
+                ' yields N values. For example, A = 0, B = 1, N = 10 gives 0, 1, 1, 2, 3, 5, 8, 13,
+                ' 21, 34.
                 list.Add(New GH_Number(field0))
                 If (count > 1) Then list.Add(New GH_Number(field1))
 
