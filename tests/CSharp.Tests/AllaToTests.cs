@@ -130,6 +130,22 @@ namespace CSharp.Tests
             var run = Run("place bx Param_Box", "set bx 0,0,0,1000,200,300").Do(Place("i", "CreateSteelItemComponent")).Do("wire bx i.G", "set i.L 0,0,0,0,0,1000");
             Assert.NotEmpty(run.Out("i", 0));
             Assert.DoesNotContain(run.Messages("i", GH_RuntimeMessageLevel.Warning), m => m.Contains("Mesh not closed"));
+            // Turned onto the line's direction and placed back along it, the box stands where it was, 0 to 300 high.
+            run.Do("place d AllaTo.Components.DeconstructItemComponent", "wire i.0 d.0");
+            var box = ((Grasshopper.Kernel.Types.GH_Mesh)run["d"].Params.Output[0].VolatileData.AllData(true).Single()).Value.GetBoundingBox(true);
+            Assert.Equal((0.0, 300.0), (Math.Round(box.Min.Z, 6), Math.Round(box.Max.Z, 6)));
+        }
+
+        [Fact]
+        public void AShapeThatNowMatchesAnotherHandsItsItemsToThatShape()
+        {
+            var run = Run("place bx Param_Box", "set bx 0,0,0,1000,200,300", "place s AllaTo.Components.CreateShapeComponent", "wire bx s.G", "set s.N _MOVED",
+                "place bx2 Param_Box", "set bx2 0,0,0,100,100,100", "place o AllaTo.Components.CreateShapeComponent", "wire bx2 o.G", "set o.N _KEPT");
+            run.Do(Place("it", "CreateSteelItemComponent")).Do("set it.L 0,0,0,2000,0,0", "set it.Pr _MOVED");
+            var item = Made<Tekla.Structures.Model.Brep>(run, "it").Single();
+            run.Do("set bx 0,0,0,100,100,100");
+            Assert.Equal(new[] { "_KEPT" }, run.Out("s", 0));
+            Assert.Equal("_KEPT", Stored<Tekla.Structures.Model.Brep>(item.Identifier.ID).Profile.ProfileString);
         }
 
         [Fact]
@@ -188,6 +204,39 @@ namespace CSharp.Tests
             var group = Made<RebarGroup>(run, "g").Single();
             Assert.Equal((100.0, 5900.0), (group.StartPoint.X, group.EndPoint.X));
             Assert.Equal((beam.Identifier.ID, "12"), (group.Father.Identifier.ID, group.Size));
+        }
+
+        // Each shape branch makes its own bars over its own range, whichever solver takes it.
+        [Fact]
+        public void EachRebarShapeKeepsItsOwnRange()
+        {
+            var square = new PolylineCurve(new[] { new Point3d(100, -150, -250), new Point3d(100, -150, 250), new Point3d(100, 150, 250), new Point3d(100, 150, -250) });
+            RebarGroup[] Groups(Action<HostRun> shapes)
+            {
+                var run = Run(Place("b", "CreateConcreteBeamComponent"));
+                Line(run, "b.0", new Line(0, 0, 0, 6000, 0, 0));
+                run.Do("set b.1 400*600").Do(Place("g", "CreateRebarGroupComponent")).Do("wire b.0 g.0");
+                shapes(run);
+                run.Do("menu b 重新计算");
+                Assert.Empty(run.Messages("g", GH_RuntimeMessageLevel.Error));
+                var made = run["g"].Params.Output[0].VolatileData.AllData(true).Select(g => ((AllaTo.Types.TeklaModelObjectGoo)g).Value);
+                return made.OfType<RebarGroup>().Select(g => Stored<RebarGroup>(g.Identifier.ID)).ToArray();
+            }
+
+            // Without ranges, a branch after the square's that gives no polygon leaves the square its own range,
+            // and a null first shape counts as no input even with a square after it.
+            var line = new LineCurve(new Point3d(100, 0, 0), new Point3d(200, 0, 0));
+            Assert.Equal(100, Groups(run => Feed(run, "g.1", new Param_Curve(), square, line)).Single().StartPoint.X);
+            Assert.Empty(Groups(run => Feed(run, "g.1", new Param_Curve(), null, square)));
+
+            // An arc goes to the curved solver, the square after it to the group solver with the second range.
+            var arc = new ArcCurve(new Arc(new Point3d(50, -150, 0), new Point3d(50, 0, 150), new Point3d(50, 150, 0)));
+            var group = Groups(run =>
+            {
+                Feed(run, "g.1", new Param_Curve(), arc, square);
+                Line(run, "g.2", new Line(50, 0, 0, 2000, 0, 0), new Line(3000, 0, 0, 5900, 0, 0));
+            }).Single();
+            Assert.Equal((3000.0, 5900.0), (group.StartPoint.X, group.EndPoint.X));
         }
 
         [Fact]

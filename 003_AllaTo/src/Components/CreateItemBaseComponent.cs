@@ -169,8 +169,9 @@ namespace AllaTo.Components
                             trans = Transform.Rotation(targetVector, yVector, zeroes) * trans;
                         }
 
-                        // Transforms the duplicate in place; the original input is left unchanged.
-                        geometry.Transform(trans);
+                        // The transformed duplicate takes the item's place; the original input is
+                        // left unchanged.
+                        inputGeometryList[i] = geometry.Transform(trans);
                     }
                 }
 

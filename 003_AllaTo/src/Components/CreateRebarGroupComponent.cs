@@ -74,10 +74,10 @@ namespace AllaTo.Components
 
             // Without range points, each group's first and last polygon starts become the range. A
             // single polygon gets a second point offset by (2000, 2000, 20000) from its start so
-            // the range has nonzero length.
-            if (!rangePointBranches.Any() && goosGroupedPolygons.Any() && goosGroupedPolygons[0].Any())
+            // the range has nonzero length. An empty group gets an empty range.
+            if (!rangePointBranches.Any() && goosGroupedPolygons.Any(g => g.Any()))
             {
-                rangePointBranches = new List<IList<Point>>(goosGroupedPolygons.Select(l => new List<Point>
+                rangePointBranches = new List<IList<Point>>(goosGroupedPolygons.Select(l => !l.Any() ? new List<Point>() : new List<Point>
                 {
                     (Point)l.First().Points[0],
                     l.Count > 1 ? (Point)l.Last().Points[0] : (Point)l.First().Points[0] + new Point(2000, 2000, 20000)
@@ -88,6 +88,10 @@ namespace AllaTo.Components
             var straightRebarPolygons = new List<Polygon>();
             var circlesPolygonsList = new List<Polygon>();
             var groupOverridesList = new List<RebarGroup.RebarGroupStirrupTypeEnum>();
+            // The range of each group that a solver takes, in that solver's order.
+            var groupRanges = new List<IList<Point>>();
+            var straightRanges = new List<IList<Point>>();
+            var circleRanges = new List<IList<Point>>();
 
             for (var i = 0; i < goosGroupedPolygons.Count; i++)
             {
@@ -104,6 +108,7 @@ namespace AllaTo.Components
                     polygonGroup[0].Points.Count == 3 && polygonGroup[0].Points[1] is ContourPoint)
                 {
                     straightRebarPolygons.Add(polygonGroup[0]);
+                    straightRanges.Add(rangePointList);
                     continue;
                 }
 
@@ -116,6 +121,7 @@ namespace AllaTo.Components
                     // points.
                     polygonGroup[0].Points.RemoveAt(polygonGroup[0].Points.Count - 1);
                     circlesPolygonsList.Add(polygonGroup[0]);
+                    circleRanges.Add(rangePointList);
                     continue;
                 }
 
@@ -180,6 +186,7 @@ namespace AllaTo.Components
                 // Added once per non-empty group that was not routed elsewhere, so overrides line
                 // up with PolygonGroups by index.
                 groupOverridesList.Add(overrideStirType);
+                groupRanges.Add(rangePointList);
             }
 
             var standardRebarInput = new RebarGroupSolverInput
@@ -204,12 +211,13 @@ namespace AllaTo.Components
             if (circularRebarInput.Count > 0)
                 solverInputs.Add(circularRebarInput);
 
-            // Each solver input gets the same start and end points, one pair per range branch; an
-            // empty branch gives null for both.
+            // Each solver input gets the start and end points of its own groups' ranges, one pair
+            // per group.
             foreach (IBaseRebarGroupSolverInput solverInput in solverInputs)
             {
-                solverInput.StartPoints = rangePointBranches.Select(g => g.FirstOrDefault()).ToList();
-                solverInput.EndPoints = rangePointBranches.Select(g => g.LastOrDefault()).ToList();
+                var ranges = solverInput is RebarGroupSolverInput ? groupRanges : solverInput is CurvedRebarGroupSolverInput ? straightRanges : circleRanges;
+                solverInput.StartPoints = ranges.Select(g => g.FirstOrDefault()).ToList();
+                solverInput.EndPoints = ranges.Select(g => g.LastOrDefault()).ToList();
 
                 // A failure to read the shared attributes marks the whole result as empty, not
                 // bad.

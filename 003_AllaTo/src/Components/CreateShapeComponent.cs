@@ -244,7 +244,7 @@ namespace AllaTo.Components
                     var existingProfilesToEdit = existingShapesToEdit.Select(s => s.Name).ToList();
 
                     // Model breps using any shape about to be deleted are collected first, so they
-                    // can be pointed at the recreated shape afterwards.
+                    // can be pointed at the shape that is output afterwards.
                     foreach (BrepTS brepFromModel in new Model().GetModelObjectSelector().GetAllObjectsWithType(ModelObject.ModelObjectEnum.BREP))
                     {
                         if (existingProfilesToEdit.Contains(brepFromModel.Profile.ProfileString))
@@ -254,27 +254,27 @@ namespace AllaTo.Components
                     //For some reason we can't just edit existing shapes, because that would change which input point gets attached to which mesh.
                     foreach (var existingShape in existingShapesToEdit)
                     {
-                        // Deletion runs even when an existing shape is output instead; then
-                        // existingShapesToEdit holds only the new profile, which is not in the
-                        // catalog yet.
+                        // Deletion runs even when an existing shape is output instead; then the
+                        // shapes deleted here hand their model breps to the shape that is output.
                         existingShape.Delete();
                     }
 
-                    // Only a newly inserted shape is recorded and has model breps re-pointed to
-                    // it.
+                    // Only a newly inserted shape is recorded.
                     if (editedProfileString is null)
                     {
                         profile.InsertUsingNormals();
                         _nowCreatedShapes.Add(profile);
-                        foreach (var model in allBrepsInModel)
-                        {
-                            model.Profile.ProfileString = profileString;
-                            model.Modify();
-                        }
                     }
 
                     else
                         profileString = editedProfileString;
+
+                    // Model breps are re-pointed to the shape that is output.
+                    foreach (var model in allBrepsInModel)
+                    {
+                        model.Profile.ProfileString = profileString;
+                        model.Modify();
+                    }
                 }
 
                 // Commits after the lock is released; an exception anywhere above skips the commit

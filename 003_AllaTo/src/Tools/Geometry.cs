@@ -121,8 +121,8 @@ namespace AllaTo.Tools
             // Arc
             RG.Arc arc;
             // Zero tolerance keeps only exact arcs and circles; near-arcs fall through to
-            // resampling.
-            if (curve.TryGetArc(out arc, 0.0))
+            // resampling. A full circle also reads as an arc and is left to the circle branch.
+            if (curve.TryGetArc(out arc, 0.0) && !arc.IsCircle)
             {
                 return GetArcVertices(arc);
             }
